@@ -1,0 +1,13 @@
+Imports System.Windows.Forms
+
+<CommandAttribute("DoCompanySetupWizard")> _
+Public Class DoCompanySetupWizardCommand
+    Inherits BaseCommand
+
+
+    Public Overrides Sub OnExecute()
+        ' Modal over Services.Main; the result is not used here.
+        Dim wiz As New CompanySetupWizard
+        wiz.ShowDialog(Services.Main)
+    End Sub
+End Class
