@@ -980,7 +980,7 @@ Public Class Budget
             Try
                 Dim removeTaxRates As New List(Of TaxRate)
                 DeleteTaxes.ExecuteNonQuery()
-                For Each rate In _TaxRates
+                For Each rate As TaxRate In _TaxRates
                     If String.IsNullOrEmpty(rate.AccountId) Then
                         removeTaxRates.Add(rate)
                     Else
@@ -1037,7 +1037,7 @@ Public Class Budget
         For Each subjob In Job.Jobs
             DeleteJobRecusive(subjob, Commands)
         Next
-        For Each Command In Commands
+        For Each Command As SQLiteCommand In Commands
             Command.Parameters("JobId").Value = Job.id
             Command.ExecuteNonQuery()
         Next

@@ -76,7 +76,7 @@ Public Class KeyedList(Of KeyType, ItemType)
     ''' A missing key reads as the type's default (Nothing, 0 or False) instead of throwing
     ''' KeyNotFoundException. Use ContainsKey to tell a stored default from an absent key.
     ''' </summary>
-    Public Property Item(ByVal key As KeyType) As ItemType Implements System.Collections.Generic.IDictionary(Of KeyType, ItemType).Item
+    Default Public Property Item(ByVal key As KeyType) As ItemType Implements System.Collections.Generic.IDictionary(Of KeyType, ItemType).Item
         Get
             If InnerList.ContainsKey(key) Then
                 Return InnerList(key)

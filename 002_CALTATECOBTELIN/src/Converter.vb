@@ -206,11 +206,11 @@ Public Class Converter
     ''' </summary>
     Public Shared Function PoolTypeToPoolClass(PoolType As PoolTypeEnum) As PoolClassEnum
         Select Case PoolType
-            Case PoolTypeEnum.Direct
+            Case PoolTypeEnum.Direct, PoolTypeEnum.Labor
                 Return PoolClassEnum.Direct
-            Case PoolTypeEnum.Fringe, PoolTypeEnum.Overhead, PoolTypeEnum.GA
+            Case PoolTypeEnum.Fringe, PoolTypeEnum.Overhead, PoolTypeEnum.GA, PoolTypeEnum.SchedB, PoolTypeEnum.SchedCS, PoolTypeEnum.SchedCF, PoolTypeEnum.SchedG, PoolTypeEnum.Corporate, PoolTypeEnum.Pass_Through_Final, PoolTypeEnum.UnitRate
                 Return PoolClassEnum.Indirect
-            Case PoolTypeEnum.AllocationCenter
+            Case PoolTypeEnum.AllocationCenter, PoolTypeEnum.SchedD, PoolTypeEnum.Driver, PoolTypeEnum.Locations
                 Return PoolClassEnum.AllocationCenter
             Case PoolTypeEnum.Unallowable
                 Return PoolClassEnum.Unallowable

@@ -2,6 +2,12 @@ Public Enum AccountClassEnum As Integer
     Other = 0
     Expense = 1
     Income = 2
+    Summary = 3
+    ExpenseAccount = Expense
+    GeneralLedger = Expense
+    NotSet = Other
+    Revenue = Income
+    Revenues = Income
 End Enum
 
 Public Enum AccountTypeEnum As Integer
@@ -21,6 +27,8 @@ Public Enum AccountTypeEnum As Integer
     OtherCurrentLiability = 13
     OtherExpense = 14
     OtherIncome = 15
+    Fixed = FixedAsset
+    Revenue = Income
 End Enum
 
 Public Enum BudgetUnitEnum As Integer
@@ -33,6 +41,10 @@ Public Enum BudgetUnitEnum As Integer
     ''' the others.
     ''' </summary>
     PercentChange = 5
+    dollar = Dollars
+    hr = Hours
+    escalator = PercentChange
+    cost_escalator = PercentChange
 End Enum
 
 Public Enum BudgetingMethodEnum As Integer
@@ -41,6 +53,11 @@ Public Enum BudgetingMethodEnum As Integer
     FixedAmount = 2
     Detailed = 3
     Calculated = 4
+    Detail_List = 5
+    Detail_List_Totalled = 6
+    Undefined = None
+    EscalatedAmount = Escalation
+    DetailedBudget = Detailed
 End Enum
 
 ''' <summary>
@@ -57,18 +74,23 @@ Public Enum CommandStatusEnum As Integer
     Success = 1
     Failure = 2
     Cancelled = 3
+    Succeeded = Success
+    Canceled = Cancelled
 End Enum
 
 Public Enum ComponentSourceEnum As Integer
     Account = 0
     Component = 1
     Value = 2
+    CostComponent = Component
+    ComponentBased = Component
 End Enum
 
 Public Enum ContractBillingMethodEnum As Integer
     TimeAndMaterials = 0
     CostPlus = 1
     FixedPrice = 2
+    CostPlusFixedFee = CostPlus
 End Enum
 
 Public Enum ContractTypeEnum As Integer
@@ -78,6 +100,13 @@ Public Enum ContractTypeEnum As Integer
     OtherFlexiblyPriced = 3
     TimeAndMaterials = 4
     FirmFixedPrice = 5
+    Vendor = 6
+    FixedPriceLOE = 7
+    Unassigned = None
+    CostPlus = CostType
+    FixedPriceFPI = OtherFlexiblyPriced
+    FFP = FirmFixedPrice
+    TM = TimeAndMaterials
 End Enum
 
 Public Enum DateMacroEnum As Integer
@@ -101,6 +130,17 @@ Public Enum DateMacroEnum As Integer
     LastQuarterToDate = 17
     LastYear = 18
     LastYearToDate = 19
+    ' Presets that DateRange computes itself. Unspecified and NONE are Custom (explicit dates).
+    ReportTaxYear = 20
+    LastTaxYear = 21
+    CurrentMonth = 22
+    TwelveMonth = 23
+    CurrentFiscalMonth = 24
+    LastBillingBalance = 25
+    SlidingLast30Days = 26
+    BudgetYear = 27
+    Unspecified = Custom
+    NONE = Custom
 End Enum
 
 ''' <summary>
@@ -123,6 +163,27 @@ Public Enum PoolClassEnum As Integer
     Indirect = 2
     Unallowable = 3
     AllocationCenter = 4
+    Home = Indirect
+    IndirectRate = Indirect
+    Rate = Indirect
+    RegularPool = Indirect
+    Pool = Indirect
+    OverheadPool = Indirect
+    Overhead = Indirect
+    ClassIndirect = Indirect
+    PrimaryIndirect = Indirect
+    SecondaryIndirect = Indirect
+    Allocation = AllocationCenter
+    DirectNonLabor = Direct
+    Fringe = 5
+    Monetary = 6
+    Hybrid = 7
+    Revenue = 8
+    Lump = 9
+    Base = 10
+    Labor = 11
+    Equipment = 12
+    Expense = 13
 End Enum
 
 Public Enum PoolTypeEnum As Integer
@@ -132,11 +193,44 @@ Public Enum PoolTypeEnum As Integer
     AllocationCenter = 3
     GA = 4
     Unallowable = 5
+    ' Pool types of the incurred-cost proposal schedules and supplements.
+    SchedB = 6
+    SchedCS = 7
+    SchedCF = 8
+    SchedD = 9
+    SchedG = 10
+    Driver = 11
+    Locations = 12
+    Corporate = 13
+    Pass_Through_Final = 14
+    UnitRate = 15
+    Labor = 16
+    Allocation = AllocationCenter
+    AllocationPool = AllocationCenter
+    DirectCostPool = Direct
+    GandA = GA
+    General = GA
+    Indirect = Overhead
+    Indirect_Fringe = Fringe
+    Indirect_Overhead = Overhead
+    Rate = Overhead
+    Regular = Overhead
 End Enum
 
 Public Enum RateTypeEnum As Integer
     Actual = 0
     Provisional = 1
+    Budget = 2
+    Budget_LE = 3
+    Budget_Std = 4
+    Billing = 5
+    Forcast = 6
+    FullyBurdened = 7
+    None = -1
+    Final = Actual
+    Generic = Actual
+    QuoteRate = Actual
+    Disbursement = Actual
 End Enum
 
 <Flags()>
@@ -160,6 +254,48 @@ Public Enum ReportingCategoryFlags As Integer
     DirectLabor = Direct Or Labor
     IndirectLabor = Indirect Or Labor
     UnallowableLabor = Unallowable Or Labor
+    ODC = 1
+    CostPoolLabor = 2
+    CostPoolRate = 4
+    ThirdLevel = 32768
+    ProposedDirectLabor = 65536
+    Salary = 131072
+    NOTCAPI = 262144
+    NOTCAPI2 = 524288
+    IRDLaborPlace = 1048576
+    IRDLaborFringe = 2097152
+    IsEnabled = 4194304
+    NeedsRate = 8388608
+    SalesTaxes = 16777216
+    Equipment = 33554432
+    FixedAssetMaintenance = 67108864
+    BondCommissionFees = 134217728
+    PurchasedServices = 268435456
+    Benefit = GroupBenefit
+    Benefits = GroupBenefit
+    GroupBenefits = GroupBenefit
+    Bonus = EmployeeBonus
+    BP = BidAndPropsal
+    RD = ResearchAndDevelopment
+    IRD = Indirect Or ResearchAndDevelopment
+    DirectCost = Direct
+    DirectBP = Direct Or BidAndPropsal
+    DirectRD = Direct Or ResearchAndDevelopment
+    DirectMaterials = Direct Or Materials
+    DirectSubcontractors = Direct Or SubcontractorExpenses
+    DirectTravel = Direct Or Travel
+    LaborDirect = DirectLabor
+    LaborIndirect = IndirectLabor
+    Material = Materials
+    Subcontract = SubcontractorExpenses
+    Subcontractor = SubcontractorExpenses
+    Subcontracts = SubcontractorExpenses
+    OtherDirectCosts = ODC
+    IsLabor = Labor
+    LaborMask = Labor
+    LaborUI = DirectLabor
+    BenefitUI = PayrollTax
+    DirectOtherUI = Travel Or Materials Or SubcontractorExpenses Or ODC
     ''' <summary>
     ''' Other shares 0 with None, so the two cannot be told apart and HasFlag(Other) is always
     ''' true.

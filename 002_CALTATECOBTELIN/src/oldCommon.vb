@@ -261,6 +261,24 @@ Public Class DateRange
                 Dim s As Date = New Date(t.Year, t.Month - 2, 1) ' start of last quarter
                 _Start = s
                 _End = Now
+            Case DateMacroEnum.CurrentMonth, DateMacroEnum.CurrentFiscalMonth
+                _Start = New Date(Now.Year, Now.Month, 1)
+                _End = New Date(Now.Year, Now.Month, Date.DaysInMonth(Now.Year, Now.Month))
+            Case DateMacroEnum.ReportTaxYear, DateMacroEnum.LastTaxYear
+                _Start = New Date(Now.Year - 1, 1, 1)
+                _End = New Date(Now.Year - 1, 12, 31)
+            Case DateMacroEnum.TwelveMonth
+                _End = Now.AddDays(-1 * Now.Day) ' last day of last month
+                _Start = New Date(_End.Year, _End.Month, 1).AddMonths(-11)
+            Case DateMacroEnum.LastBillingBalance
+                _End = Now.AddDays(-1 * Now.Day)
+                _Start = New Date(_End.Year, _End.Month, 1)
+            Case DateMacroEnum.SlidingLast30Days
+                _Start = Now.AddDays(-30)
+                _End = Now
+            Case DateMacroEnum.BudgetYear
+                _Start = New Date(Now.Year + 1, 1, 1)
+                _End = New Date(Now.Year + 1, 12, 31)
         End Select
     End Sub
 
@@ -454,6 +472,14 @@ Public Class DataCache
             SetValue(CacheKey(3, DateRange.DateKey, JobId, AccountId), value)
         End Set
     End Property
+
+    Public Sub SetAccountAmount(DateRange As DateRange, AccountId As String, Amount As Double)
+        Me(DateRange, AccountId) = Amount
+    End Sub
+
+    Public Sub SetJobAccountAmount(DateRange As DateRange, JobId As String, AccountId As String, Amount As Double)
+        JobAccountAmount(DateRange, JobId, AccountId) = Amount
+    End Sub
 
     ''' <summary>
     ''' _QueryKeys is kept sorted and without duplicates, so recording the same query twice
