@@ -323,8 +323,8 @@ Namespace SpreadsheetGear
                 If v.IsBoolean Then Return If(v.GetBoolean(), "TRUE", "FALSE")
                 Return v.ToString()
             End Get
-            Set(value As String)
-                Value = ParseEntry(value)
+            Set(entry As String)
+                Me.Value = ParseEntry(entry)
             End Set
         End Property
 
@@ -360,7 +360,6 @@ Namespace SpreadsheetGear
             Try
                 Dim v = c.Value
                 If v.IsError Then Return ErrorText(v.GetError())
-                If v.IsNumber AndAlso v.GetNumber() = 0 AndAlso Not c.Worksheet.ShowZeros Then Return ""
                 Return c.GetFormattedString()
             Catch ex As Exception
                 Return "#VALUE!"
