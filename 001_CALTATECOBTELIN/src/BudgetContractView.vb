@@ -15,7 +15,7 @@ Public Class BudgetContractView
     End Property
 
     Private _BudgetView As BudgetView
-    Public Property BudgetView As BudgetView
+    Public Property BudgetView As BudgetView Implements IBudgetSubView.BudgetView
         Get
             Return _BudgetView
         End Get

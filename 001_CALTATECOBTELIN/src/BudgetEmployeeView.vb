@@ -12,8 +12,8 @@ Imports System.Text.RegularExpressions
 Public Class BudgetEmployeeView
     Implements IBudgetSubView
 
-    Property Budget As Budget
-    Property BudgetView As BudgetView
+    Property Budget As Budget Implements IBudgetSubView.Budget
+    Property BudgetView As BudgetView Implements IBudgetSubView.BudgetView
 
     Private InsertCommand As SQLiteCommand
     Private DeleteCommand As SQLiteCommand

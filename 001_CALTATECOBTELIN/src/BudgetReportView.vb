@@ -538,7 +538,7 @@ Public Class BudgetReportView
 
 #End Region
 
-    Public Sub EditReportSetup()
+    Public Sub EditReportSetup() Implements IReportView.EditReportSetup
         If (_Builder IsNot Nothing) Then
             If (_Builder.SupportsReportSetup) Then
                 _Builder.EditReportSetup()
@@ -585,6 +585,34 @@ Public Class BudgetReportView
         End If
     End Sub
 
+    ''' <summary>
+    ''' Command handler: "Provisional" selects provisional rates, any other Value final rates. The
+    ''' choice is handed on to the builder, whose RateType ignores an unchanged value.
+    ''' </summary>
+    Public Sub SetRateType(ByVal sender As Object, ByVal e As CommandEventArgs) Implements IReportView.SetRateType
+        If (e.Command.Parameters.ContainsKey("Value")) Then
+            If (_Builder IsNot Nothing) Then
+                If (e.Command.Parameters("Value") = "Provisional") Then
+                    _Builder.RateType = RateTypeEnum.Provisional
+                Else
+                    _Builder.RateType = RateTypeEnum.Final
+                End If
+            End If
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Command handler: flips the builder's ShowEmployeeDetail, for builders that have one.
+    ''' </summary>
+    Public Sub ToggleEmployeeDetail(ByVal sender As Object, ByVal e As CommandEventArgs) Implements IReportView.ToggleEmployeeDetail
+        If (_Builder IsNot Nothing) Then
+            Dim Prop As Reflection.PropertyInfo = _Builder.GetType.GetProperty("ShowEmployeeDetail")
+            If (Prop IsNot Nothing) Then
+                Prop.SetValue(_Builder, Not CBool(Prop.GetValue(_Builder, Nothing)), Nothing)
+            End If
+        End If
+    End Sub
+
 #Region "IBudgetSubView Members"
 
     Public Property Budget() As Budget Implements IBudgetSubView.Budget
@@ -605,18 +633,18 @@ Public Class BudgetReportView
         End Set
     End Property
 
-    Public Sub InitView() Implements IView.InitView
+    Public Sub InitView() Implements IBudgetSubView.InitView
 
     End Sub
 
 #End Region
 
 
-    Public Sub UpdateDisplay()
+    Public Sub UpdateDisplay() Implements IBudgetSubView.UpdateDisplay
         RefreshReport()
     End Sub
 
-    Public Sub ApplyChanges()
+    Public Sub ApplyChanges() Implements IBudgetSubView.ApplyChanges
         Return
     End Sub
 

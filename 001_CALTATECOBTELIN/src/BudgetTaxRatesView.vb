@@ -4,8 +4,8 @@ Imports Infragistics.Win.UltraWinEditors
 
 Public Class BudgetTaxRatesView
     Implements IBudgetSubView
-    Public Property Budget As Budget
-    Public Property BudgetView As BudgetView
+    Public Property Budget As Budget Implements IBudgetSubView.Budget
+    Public Property BudgetView As BudgetView Implements IBudgetSubView.BudgetView
     Private cmbStates As UltraComboEditor
     Private cmbStateTaxTypes As UltraComboEditor
     Private cmbFederalTaxTypes As UltraComboEditor

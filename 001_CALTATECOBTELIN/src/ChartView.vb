@@ -11,7 +11,7 @@ Imports System.Xml
 Public Class ChartView
     Implements IView
 
-    Public ReadOnly Property UltraChart() As Infragistics.Win.UltraWinChart.UltraChart Implements IView.UltraChart
+    Public ReadOnly Property UltraChart() As Infragistics.Win.UltraWinChart.UltraChart
         Get
             Return Chart
         End Get

@@ -157,7 +157,7 @@ Public Class CostAllocationWorkbook
         End Try
         Me.BuildWorkbook()
     End Sub
-    Public Sub FileSave() Implements IView.FileSave
+    Public Sub FileSave()
         Me.ExportToExcel()
     End Sub
     Public Sub PrintPreview()

@@ -88,7 +88,7 @@ Public Class CostProposalView
         End If
     End Sub
 
-    Public Sub FileSave() Implements IView.FileSave
+    Public Sub FileSave()
         ExportToExcel()
     End Sub
 

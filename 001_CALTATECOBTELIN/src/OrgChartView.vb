@@ -8,8 +8,8 @@ Public Class OrgChartView
     Implements IBudgetSubView
     Implements IPrintableView
 
-    Public Property Budget As Budget
-    Public Property BudgetView As BudgetView
+    Public Property Budget As Budget Implements IBudgetSubView.Budget
+    Public Property BudgetView As BudgetView Implements IBudgetSubView.BudgetView
 
     Private WithEvents PrintDocument As New PrintDocument
     Private _PageImages As List(Of Image)
@@ -83,7 +83,7 @@ Public Class OrgChartView
 #End Region
 
 #Region "Printing"
-    Public Sub PageSetup()
+    Public Sub PageSetup() Implements IPrintableView.PageSetup
         Using dialog = New PageSetupDialog()
             dialog.Document = PrintDocument
             If dialog.ShowDialog() = Windows.Forms.DialogResult.OK Then

@@ -23,7 +23,7 @@ Public Class ReportView
     ''' Assigning a builder links it back to this view, initialises its parameters and refreshes the
     ''' toolbar. Assigning Nothing leaves the title, icon and toolbar as they were.
     ''' </summary>
-    Public Property Builder As Report
+    Public Property Builder As Report Implements IReportView.Builder
         Get
             Return _Builder
         End Get
@@ -47,7 +47,7 @@ Public Class ReportView
         Me.wv.BringToFront()
     End Sub
 
-    Public Sub BuildReport()
+    Public Sub BuildReport() Implements IReportView.BuildReport
         If Not _Builder Is Nothing Then
             ' The displayed workbook is replaced only when Build reports success. The toolbar is
             ' refreshed either way.
@@ -342,13 +342,13 @@ Public Class ReportView
 
     End Function
 
-    Public Sub RefreshReport()
+    Public Sub RefreshReport() Implements IReportView.RefreshReport
         If Not _Builder Is Nothing Then
             _Builder.ReBuild()
         End If
     End Sub
 
-    Public Sub ExportToExcel()
+    Public Sub ExportToExcel() Implements IReportView.ExportToExcel
         If Not _Builder Is Nothing Then
             ' Single-job reports export one sheet per chosen job. All other reports save the
             ' workbook currently displayed.
@@ -358,7 +358,7 @@ Public Class ReportView
                 Dim sf As New SaveFileDialog
                 sf.Filter = ExcelUtil.FileDialogFilter
                 sf.FileName = _Builder.GetExportFilename
-                If sf.ShowDialog = Windows.Forms.DialogResult.OK Then
+                If sf.ShowDialog = Global.System.Windows.Forms.DialogResult.OK Then
                     Me.ExportToExcelFile(sf.FileName)
                 End If
             End If
@@ -380,7 +380,7 @@ Public Class ReportView
                 Dim sf As New SaveFileDialog
                 sf.Filter = ExcelUtil.FileDialogFilter
                 sf.FileName = baseBuilder.Title
-                If sf.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
+                If sf.ShowDialog(Me) = Global.System.Windows.Forms.DialogResult.OK Then
                     Try
                         Me.UseWaitCursor = True
                         Dim fn As String = sf.FileName
@@ -520,7 +520,7 @@ Public Class ReportView
     ''' mode. In report mode the workbook tabs stay visible when there is more than one worksheet.
     ''' Every GetLock here is paired with a ReleaseLock.
     ''' </summary>
-    Public Sub UpdateViewMode(ByVal Mode As ViewModeEnum)
+    Public Sub UpdateViewMode(ByVal Mode As ViewModeEnum) Implements IReportView.UpdateViewMode
         Me.wv.GetLock()
         Me.wv.SuspendLayout()
         If Mode = ViewModeEnum.Worksheet Then
@@ -625,7 +625,7 @@ Public Class ReportView
         setup.Margins.Bottom = sh.BottomMargin
         Dim dia As New PageSetupDialog
         dia.PageSettings = setup
-        If dia.ShowDialog = Windows.Forms.DialogResult.OK Then
+        If dia.ShowDialog = Global.System.Windows.Forms.DialogResult.OK Then
             If setup.Landscape Then
                 sh.Orientation = PageOrientation.Landscape
             Else
@@ -711,15 +711,15 @@ Public Class ReportView
     ''' <summary>
     ''' Lets callers lock the workbook view. Each call must be paired with ReleaseLock.
     ''' </summary>
-    Public Sub GetLock()
+    Public Sub GetLock() Implements IReportView.GetLock
         wv.GetLock()
     End Sub
 
-    Public Sub ReleaseLock()
+    Public Sub ReleaseLock() Implements IReportView.ReleaseLock
         wv.ReleaseLock()
     End Sub
 
-    Public Sub ToggleFreezePanes()
+    Public Sub ToggleFreezePanes() Implements IReportView.ToggleFreezePanes
         If Not _Builder Is Nothing Then _Builder.ToggleFreezePanes()
     End Sub
 End Class

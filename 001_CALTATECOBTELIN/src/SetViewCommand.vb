@@ -103,7 +103,7 @@ Imports System.Xml
                         Dim p As System.Reflection.PropertyInfo = frm.GetType().GetProperty(key)
                         If p Is Nothing OrElse Not p.CanWrite OrElse p.GetIndexParameters().Length <> 0 Then Continue For
 
-                        Dim conv As ComponentModel.TypeConverter = ComponentModel.TypeDescriptor.GetConverter(p.PropertyType)
+                        Dim conv As Global.System.ComponentModel.TypeConverter = Global.System.ComponentModel.TypeDescriptor.GetConverter(p.PropertyType)
                         If conv Is Nothing Then Continue For
 
                         Try
