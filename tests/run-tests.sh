@@ -1,0 +1,22 @@
+#!/usr/bin/env bash
+# Builds the solution and runs the xunit tests under Mono (and Xvfb when there is no display).
+# Prints "N passed, N failed, N skipped"; exits non-zero when the build or a test fails.
+set -u
+cd "$(dirname "$0")/.."
+export LC_ALL=C.UTF-8 MONO_IOMAP=all
+dotnet build OBTELIN.sln -c Debug -nologo -v q || { echo "0 passed, 1 failed"; exit 1; }
+PKGS="${NUGET_PACKAGES:-$(dotnet nuget locals global-packages --list | sed -n 's/^global-packages: *//p')}"
+XUNIT="${PKGS%/}/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
+mkdir -p TestResults
+RUN=(mono "$XUNIT" tests/bin/Debug/net48/CALTATEC.OBTELIN.Tests.dll -nologo -noColor -parallel none -xml TestResults/xunit.xml)
+if [ -z "${DISPLAY:-}" ]; then RUN=(xvfb-run -a "${RUN[@]}"); fi
+"${RUN[@]}"
+rc=$?
+if [ -f TestResults/xunit.xml ]; then
+  grep -o '<assembly [^>]*>' TestResults/xunit.xml |
+  awk '{ for (i=1;i<=NF;i++) { split($i,kv,"="); gsub(/"/,"",kv[2]); v[kv[1]]+=kv[2] } }
+       END { printf "%d passed, %d failed, %d skipped\n", v["passed"], v["failed"]+v["errors"], v["skipped"] }'
+else
+  echo "0 passed, 1 failed"; [ $rc -eq 0 ] && rc=1
+fi
+exit $rc
