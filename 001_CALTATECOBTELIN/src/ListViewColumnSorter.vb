@@ -70,6 +70,9 @@ Public Class ListViewColumnSorter
     End Function
 
     Private Sub _ListView_ColumnClick(ByVal sender As Object, ByVal e As ColumnClickEventArgs) Handles _ListView.ColumnClick
+        ' A sorter replaced by a newer one on the same list leaves the clicks to that one.
+        If _ListView.ListViewItemSorter IsNot Me Then Exit Sub
+
         If e.Column = _Column Then
             If _Order = SortOrder.Ascending Then
                 _Order = SortOrder.Descending
