@@ -1,5 +1,3 @@
-Imports System.ComponentModel
-
 ''' <summary>
 ''' Single-account chooser shown in a toolbar popup, the account counterpart of SingleJobPicker.
 ''' It lists the model's expense accounts (cost of goods sold, expense and other expense) as a
@@ -31,7 +29,7 @@ Public Class ExpenseAccountPicker
     Public Function ShouldSerializeSelectedAccount() As Boolean
         Return False
     End Function
-    <Browsable(True)> _
+    <System.ComponentModel.Browsable(True)> _
     Public Property SelectedAccount As Account
         Get
             Return _SelectedAccount

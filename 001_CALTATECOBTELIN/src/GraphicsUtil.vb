@@ -1,5 +1,3 @@
-Imports System.Drawing.Drawing2D
-
 Public Class GraphicsUtil
     ''' <summary>
     ''' The four colours of a highlight (hover) gradient, all with the given alpha: 0 to 1 fill the
@@ -16,8 +14,8 @@ Public Class GraphicsUtil
     ''' A closed path round Rect with corners of the given radius. The radius is cut down to half
     ''' the shorter side; a radius of 0 or less gives a plain rectangle.
     ''' </summary>
-    Public Shared Function RoundedRectangle(ByVal Rect As RectangleF, ByVal Radius As Integer) As GraphicsPath
-        Dim Path As New GraphicsPath
+    Public Shared Function RoundedRectangle(ByVal Rect As RectangleF, ByVal Radius As Integer) As Drawing2D.GraphicsPath
+        Dim Path As New Drawing2D.GraphicsPath
         Dim d As Single = Math.Min(2 * Radius, Math.Min(Rect.Width, Rect.Height))
 
         If d <= 0 Then
@@ -32,7 +30,7 @@ Public Class GraphicsUtil
         Return Path
     End Function
 
-    Public Shared Function RoundedRectangle(ByVal Rect As Rectangle, ByVal Radius As Integer) As GraphicsPath
+    Public Shared Function RoundedRectangle(ByVal Rect As Rectangle, ByVal Radius As Integer) As Drawing2D.GraphicsPath
         Return RoundedRectangle(New RectangleF(Rect.X, Rect.Y, Rect.Width, Rect.Height), Radius)
     End Function
 End Class
