@@ -47,6 +47,12 @@ Namespace SpreadsheetGear.Windows.Forms
             Dim used = _ws.XL.RangeUsed(XLCellsUsedOptions.All)
             Dim lastRow = If(used Is Nothing, 0, used.RangeAddress.LastAddress.RowNumber - 1)
             Dim lastCol = If(used Is Nothing, 0, used.RangeAddress.LastAddress.ColumnNumber - 1)
+            ' Charts extend the printed area.
+            Dim wi = _ws.WindowInfo
+            For Each shape In _ws.Shapes
+                While lastRow < IRange.MaxRow AndAlso wi.RowToPoints(lastRow + 1) < shape.Top + shape.Height : lastRow += 1 : End While
+                While lastCol < IRange.MaxCol AndAlso wi.ColumnToPoints(lastCol + 1) < shape.Left + shape.Width : lastCol += 1 : End While
+            Next
             Dim titleRows = _ws.PageSetup.TitleRowArea
             Dim titleCols = _ws.PageSetup.TitleColumnArea
             Dim titleH As Single = 0, titleW As Single = 0
@@ -150,8 +156,13 @@ Namespace SpreadsheetGear.Windows.Forms
                     Dim w = SheetRenderer.ColumnPoints(_ws, c) * k
                     cols.Add(New Band(c, x, w)) : x += w
                 Next
-                Dim chartOffset As PointF? = Nothing
-                If _page = 0 Then chartOffset = New PointF(x0, y0)
+                ' Charts sit at sheet positions; place them relative to this page's first row and column.
+                Dim wi = _ws.WindowInfo
+                Dim firstRowBand = rows.FirstOrDefault(Function(b) b.Index = page.Key.FirstOrDefault())
+                Dim firstColBand = cols.FirstOrDefault(Function(b) b.Index = page.Value.FirstOrDefault())
+                Dim chartOffset As New PointF(firstColBand.Pos - k * CSng(wi.ColumnToPoints(firstColBand.Index)),
+                                              firstRowBand.Pos - k * CSng(wi.RowToPoints(firstRowBand.Index)))
+                g.SetClip(New RectangleF(x0, y0, mb.Width * hundredth, mb.Height * hundredth))
                 _renderer.Draw(g, _ws, rows, cols, False, _ws.WindowInfo.DisplayZeros, k, chartOffset)
                 _page += 1
                 Return _page < _pages.Count
