@@ -233,6 +233,22 @@ Namespace SpreadsheetGear
             Return Nothing
         End Function
 
+        ''' <summary>
+        ''' Sets again every formula that mentions the token (a name or sheet name just defined), so
+        ''' ClosedXML links the formula to it and later changes recompute it.
+        ''' </summary>
+        Friend Sub RelinkFormulas(token As String)
+            If String.IsNullOrEmpty(token) Then Return
+            For Each xs In XL.Worksheets
+                For Each c In xs.CellsUsed(XLCellsUsedOptions.Contents, Function(x) x.HasFormula)
+                    Dim f As String = c.FormulaA1
+                    If f.IndexOf(token, StringComparison.OrdinalIgnoreCase) >= 0 Then
+                        c.FormulaA1 = f
+                    End If
+                Next
+            Next
+        End Sub
+
         Public Sub SaveAs(filename As String, format As FileFormat)
             FileWriter.Save(Me, filename, format)
             FullName = filename

@@ -50,7 +50,10 @@ Namespace SpreadsheetGear
             End Get
             Set(value As String)
                 Dim n As String = SafeName(_wb, value, Me)
-                If n <> XL.Name Then XL.Name = n
+                If n <> XL.Name Then
+                    XL.Name = n
+                    _wb.RelinkFormulas(n)
+                End If
             End Set
         End Property
 
@@ -289,6 +292,7 @@ Namespace SpreadsheetGear
             End If
             Remove(name)
             Store.Add(name, target)
+            _wb.RelinkFormulas(name)
             Return New IName(Me, name)
         End Function
 
