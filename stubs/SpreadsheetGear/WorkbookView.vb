@@ -54,6 +54,7 @@ Namespace SpreadsheetGear.Windows.Forms
         Private _shownSheet As IWorksheet
         Private _editRow, _editCol As Integer
         Private _dpi As Single = 96
+        Private _tabsLaidOut As Boolean
         Private Const TabBarHeight As Integer = 22
         Private Const RowHeaderPts As Single = 30
         Private Const ColHeaderPts As Single = 14
@@ -153,7 +154,7 @@ Namespace SpreadsheetGear.Windows.Forms
 
         Public Sub ReleaseLock()
             If _set IsNot Nothing Then _set.ReleaseLock()
-            Invalidate()
+            If Not InvokeRequired Then Invalidate()
         End Sub
 
         Private Sub AttachSet(value As IWorkbookSet)
@@ -208,6 +209,7 @@ Namespace SpreadsheetGear.Windows.Forms
 
         Protected Overrides Sub OnLayout(e As LayoutEventArgs)
             MyBase.OnLayout(e)
+            _tabsLaidOut = TabsShown
             _vs.Height = GridRect.Height
             _vs.Top = 0
             _vs.Left = ClientSize.Width - _vs.Width
@@ -256,6 +258,10 @@ Namespace SpreadsheetGear.Windows.Forms
             End If
             Try
                 SheetShown()
+                If TabsShown <> _tabsLaidOut Then
+                    _tabsLaidOut = TabsShown
+                    PerformLayout()
+                End If
                 UpdateScrollRanges(ws)
                 Dim grid = GridRect
                 Dim headings As Boolean = ws.WindowInfo.DisplayHeadings
