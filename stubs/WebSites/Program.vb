@@ -44,7 +44,12 @@ Module Program
         For Each p As Integer In Ports
             listener.Prefixes.Add(String.Format("http://localhost:{0}/", p))
         Next
-        listener.Start()
+        Try
+            listener.Start()
+        Catch ex As Exception
+            Console.Error.WriteLine("Cannot listen on ports {0}: {1}", String.Join(",", Ports), ex.Message)
+            Return 1
+        End Try
         Console.WriteLine("Activation site http://localhost:{0} (always refuses)", Ports(0))
         Console.WriteLine("Update site     http://localhost:{0} serving {1}", Ports(1), updateFolder)
         Console.WriteLine("Help site       http://localhost:{0} serving {1}", Ports(2), helpFolder)
