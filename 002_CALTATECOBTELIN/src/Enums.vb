@@ -292,6 +292,7 @@ Public Enum ReportingCategoryFlags As Integer
     Subcontracts = SubcontractorExpenses
     OtherDirectCosts = ODC
     IsLabor = Labor
+    LaborCategories = Labor
     LaborMask = Labor
     LaborUI = DirectLabor
     BenefitUI = PayrollTax
