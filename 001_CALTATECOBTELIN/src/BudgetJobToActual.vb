@@ -95,7 +95,7 @@ Public Class BudgetJobToActual
 		Result.Columns.Add("ActualAmount", GetType(Decimal))
 
 		Dim Emps As New HashSet(Of String)
-		For Each r In Me.GetBudgetLaborData(AccountId, JobId).Rows
+		For Each r As DataRow In Me.GetBudgetLaborData(AccountId, JobId).Rows
 			Dim dr = Result.Rows.Add(r("Name"), r("TotalHours"), r("TotalPay"), 0D, 0D)
 
 			' Quotes in the name are doubled so the DataTable filter still parses a name that
@@ -149,7 +149,7 @@ Public Class BudgetJobToActual
 		Dim MaxBillableHours = Me.Budget.AnnualHours
 
 		Result.Columns.Add("TotalPay", GetType(Decimal))
-		For Each r In Result.Rows
+		For Each r As DataRow In Result.Rows
 			fe = Me.Budget.GetEffectiveHourlyRate(DBUtil.GetRowValue(Of String)(r, "EmployeeId", ""), DBUtil.GetRowValue(Of Decimal)(r, "BasePay", 0D), DBUtil.GetRowValue(Of Int32)(r, "Hourly", 0))
 			' Budget pay is hours times the effective hourly rate. For example, 120 hours at 45.50
 			' gives 5460.00.

@@ -23,7 +23,7 @@ Public Class CommandDebugger
         End If
 
         ' The command is listed before it runs, so a failing command can still be picked again.
-        Command.CommandProcessor.Execute(strCommand)
+        CommandProcessor.Execute(strCommand)
     End Sub
 
     Private Sub lstCommands_DoubleClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lstCommands.DoubleClick

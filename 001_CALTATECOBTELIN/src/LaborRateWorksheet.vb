@@ -436,7 +436,7 @@ Public Class LaborRateWorksheet
 
     Public Overrides Sub EditReportSetup()
         Dim dlg As New LaborAccountsDialog
-        If dlg.ShowDialog(ReportView) = Windows.Forms.DialogResult.OK Then
+        If dlg.ShowDialog(ReportView) = Global.System.Windows.Forms.DialogResult.OK Then
             ReBuild()
         End If
     End Sub

@@ -28,7 +28,7 @@ Public Class SchedF1
     Public Overrides Sub Calculate()
         BalanceSheetQuery = New BalanceSheetComparisonQuery
         BalanceSheetQuery.DateRange = Builder.DateRange
-        BalanceSheetQuery.AccountTypes.Add(MasterEnums.AccountTypeEnum.Fixed)
+        BalanceSheetQuery.AccountTypes.Add(AccountTypeEnum.Fixed)
         BalanceSheetQuery.LoadData()
 
         Pools = New List(Of CostPool)
@@ -273,7 +273,7 @@ Public Class SchedF1
         For Each P As CostPool In Model.CostPools
             ' Returns the first allocation-type pool flagged for COM, in model order, or Nothing
             ' when there is none.
-            If P.PoolType = MasterEnums.PoolTypeEnum.Allocation AndAlso P.UseForCOM Then Return P
+            If P.PoolType = PoolTypeEnum.Allocation AndAlso P.UseForCOM Then Return P
         Next
         Return Nothing
     End Function

@@ -239,6 +239,9 @@ Partial Public Class SchedL
     Partial Private Class AccountSorter
         Implements IComparer(Of Account)
 
+        Public Function Compare(ByVal x As Account, ByVal y As Account) As Integer Implements IComparer(Of Account).Compare
+            Return New CALTATEC.OBTELIN.AccountSorter().Compare(x, y)
+        End Function
     End Class
 
 #End Region

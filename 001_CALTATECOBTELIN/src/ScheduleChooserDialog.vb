@@ -1,4 +1,4 @@
-Imports CALTATEC.Core.XMLUtil
+Imports CALTATEC.OBTELIN.XMLUtil
 Imports CALTATEC.Core.StringUtil
 Imports System.Xml
 
@@ -89,7 +89,7 @@ Public Class ScheduleChooserDialog
         lblDescription.Text = NodeValue(Node, "s:Title", Builder.NamespaceManager, "")
         ' Labels treat a single & as a mnemonic prefix, so ampersands are doubled to show
         ' literally in the guidance text.
-        lblGuidance.Text = NormalizeText(NodeValue(Node, "s:Guidance", Builder.NamespaceManager, "")).Replace("&", "&&")
+        lblGuidance.Text = StringUtil.NormalizeText(NodeValue(Node, "s:Guidance", Builder.NamespaceManager, "")).Replace("&", "&&")
         ' Present schedules offer Add only if CanAddMultiple and Remove unless Required; absent
         ' ones offer Add unless Required and never offer Remove.
         If Builder.HasAnySchedule(Name) Then
