@@ -1,0 +1,1220 @@
+' Stand-in for the Infragistics controls (a plain replacement on Windows Forms).
+' UltraGrid: a Control wrapping a DataGridView, with the Infragistics object model and events.
+
+Imports Infragistics.Win
+Imports System.Globalization
+
+Namespace Infragistics.Win.UltraWinGrid
+
+    ''' <summary>
+    ''' Grid over a DataGridView. Events mapped: CellBeginEdit -> BeforeEnterEditMode;
+    ''' CellValidating (while editing) -> BeforeExitEditMode, BeforeCellUpdate; CellValueChanged -> AfterCellUpdate;
+    ''' RowValidated of a changed row -> AfterRowUpdate; UserAddedRow / Band.AddNew -> AfterRowInsert;
+    ''' current row change -> AfterRowActivate; SelectionChanged -> AfterSelectChange; button cell click ->
+    ''' ClickCellButton; binding / list add / list item change -> InitializeRow (not re-entrant per row).
+    ''' </summary>
+    Public Class UltraGrid
+        Inherits Control
+        Implements ISupportInitialize
+
+        Private ReadOnly _dgv As GridView
+        Private ReadOnly _layout As UltraGridLayout
+        Private ReadOnly _rows As RowsCollection
+        Private ReadOnly _selected As Selected
+        Private ReadOnly _wrappers As New Dictionary(Of DataGridViewRow, UltraGridRow)
+        Private _dataSource As Object
+        Private _dataMember As String = ""
+        Private _initializing As Boolean
+        Private _bindPending As Boolean
+        Private _hookedList As IBindingList
+        Private _props As PropertyDescriptorCollection
+        Private ReadOnly _initializingRows As New HashSet(Of Object)
+        Private _lastActiveRow As DataGridViewRow
+        Private _dirtyRow As DataGridViewRow
+        Private _editText As String
+        Private _inExitEdit As Boolean
+        Private _hasPending As Boolean
+        Private _pendingValue As Object
+        Private _pendingCell As UltraGridCell
+        Private _applyingFilters As Boolean
+        Private _combo As ComboBox
+        Private _comboCell As UltraGridCell
+        Private _comboItems As ValueListItemsCollection
+        Private _suppressEvents As Integer
+
+        Public Event BeforeEnterEditMode(sender As Object, e As CancelEventArgs)
+        Public Event BeforeExitEditMode(sender As Object, e As BeforeExitEditModeEventArgs)
+        Public Event BeforeCellUpdate(sender As Object, e As BeforeCellUpdateEventArgs)
+        Public Event AfterCellUpdate(sender As Object, e As CellEventArgs)
+        Public Event AfterRowUpdate(sender As Object, e As RowEventArgs)
+        Public Event AfterRowInsert(sender As Object, e As RowEventArgs)
+        Public Event AfterRowActivate(sender As Object, e As EventArgs)
+        Public Event AfterSelectChange(sender As Object, e As AfterSelectChangeEventArgs)
+        Public Event ClickCellButton(sender As Object, e As CellEventArgs)
+        Public Event InitializeRow(sender As Object, e As InitializeRowEventArgs)
+
+        Friend Class GridView
+            Inherits DataGridView
+            Public Sub New()
+                Me.DoubleBuffered = True
+            End Sub
+        End Class
+
+        Public Sub New()
+            _layout = New UltraGridLayout(Me)
+            _rows = New RowsCollection(Me)
+            _selected = New Selected(Me)
+            _dgv = New GridView()
+            _dgv.Dock = DockStyle.Fill
+            _dgv.AutoGenerateColumns = False
+            _dgv.AllowUserToAddRows = False
+            _dgv.AllowUserToDeleteRows = False
+            _dgv.AllowUserToResizeRows = False
+            _dgv.RowHeadersWidth = 24
+            _dgv.SelectionMode = DataGridViewSelectionMode.RowHeaderSelect
+            _dgv.EditMode = DataGridViewEditMode.EditOnKeystrokeOrF2
+            _dgv.BackgroundColor = SystemColors.Window
+            _dgv.ShowCellErrors = True
+            _dgv.ShowRowErrors = True
+            Me.Controls.Add(_dgv)
+            AddHandler _dgv.CellBeginEdit, AddressOf Dgv_CellBeginEdit
+            AddHandler _dgv.EditingControlShowing, AddressOf Dgv_EditingControlShowing
+            AddHandler _dgv.CellValidating, AddressOf Dgv_CellValidating
+            AddHandler _dgv.CellParsing, AddressOf Dgv_CellParsing
+            AddHandler _dgv.CellEndEdit, AddressOf Dgv_CellEndEdit
+            AddHandler _dgv.CellValueChanged, AddressOf Dgv_CellValueChanged
+            AddHandler _dgv.RowValidated, AddressOf Dgv_RowValidated
+            AddHandler _dgv.UserAddedRow, AddressOf Dgv_UserAddedRow
+            AddHandler _dgv.CurrentCellChanged, AddressOf Dgv_CurrentCellChanged
+            AddHandler _dgv.SelectionChanged, AddressOf Dgv_SelectionChanged
+            AddHandler _dgv.CellContentClick, AddressOf Dgv_CellContentClick
+            AddHandler _dgv.CellClick, AddressOf Dgv_CellClick
+            AddHandler _dgv.CellFormatting, AddressOf Dgv_CellFormatting
+            AddHandler _dgv.CellPainting, AddressOf Dgv_CellPainting
+            AddHandler _dgv.DataBindingComplete, AddressOf Dgv_DataBindingComplete
+            AddHandler _dgv.DataError, AddressOf Dgv_DataError
+            AddHandler _dgv.Scroll, Sub(s, e) CloseCombo(True)
+            AddHandler _dgv.ColumnWidthChanged, Sub(s, e) CloseCombo(True)
+        End Sub
+
+        Friend ReadOnly Property View As DataGridView
+            Get
+                Return _dgv
+            End Get
+        End Property
+
+        ' ------------------------------------------------------------ public surface
+
+        Public ReadOnly Property DisplayLayout As UltraGridLayout
+            Get
+                Return _layout
+            End Get
+        End Property
+        Public ReadOnly Property Rows As RowsCollection
+            Get
+                Return _rows
+            End Get
+        End Property
+        Public ReadOnly Property Selected As Selected
+            Get
+                Return _selected
+            End Get
+        End Property
+
+        Public Property DataSource As Object
+            Get
+                Return _dataSource
+            End Get
+            Set(value As Object)
+                _dataSource = value
+                Bind()
+            End Set
+        End Property
+
+        Public Property DataMember As String
+            Get
+                Return _dataMember
+            End Get
+            Set(value As String)
+                _dataMember = If(value, "")
+                Bind()
+            End Set
+        End Property
+
+        Public Sub SetDataBinding(dataSource As Object, dataMember As String)
+            _dataSource = dataSource
+            _dataMember = If(dataMember, "")
+            Bind()
+        End Sub
+
+        Public Property ActiveRow As UltraGridRow
+            Get
+                Dim r As DataGridViewRow = _dgv.CurrentRow
+                If r Is Nothing Then Return Nothing
+                Return Wrap(r)
+            End Get
+            Set(value As UltraGridRow)
+                If value Is Nothing Then Return
+                Try
+                    Dim col As DataGridViewColumn = FirstVisibleColumn()
+                    If col IsNot Nothing AndAlso value.GridRow.Visible Then _dgv.CurrentCell = value.GridRow.Cells(col.Index)
+                Catch ex As Exception
+                End Try
+            End Set
+        End Property
+
+        Public Property ActiveCell As UltraGridCell
+            Get
+                Dim c As DataGridViewCell = _dgv.CurrentCell
+                If c Is Nothing Then Return Nothing
+                Dim col As UltraGridColumn = ColumnOf(_dgv.Columns(c.ColumnIndex))
+                If col Is Nothing Then Return Nothing
+                Return Wrap(_dgv.Rows(c.RowIndex)).Cells(col.Key)
+            End Get
+            Set(value As UltraGridCell)
+                If value IsNot Nothing Then ActivateCell(value)
+            End Set
+        End Property
+
+        Public Sub DeleteSelectedRows(displayPrompt As Boolean)
+            For Each r As UltraGridRow In SelectedDataRows()
+                DeleteRow(r)
+            Next
+        End Sub
+
+        Public Sub DeleteSelectedRows()
+            DeleteSelectedRows(False)
+        End Sub
+
+        Public Sub UpdateData()
+            Try
+                If _dgv.IsCurrentCellInEditMode Then _dgv.EndEdit()
+                Dim cm As CurrencyManager = GetCurrencyManager()
+                If cm IsNot Nothing Then cm.EndCurrentEdit()
+            Catch ex As Exception
+            End Try
+        End Sub
+
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+            _initializing = True
+        End Sub
+
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
+            _initializing = False
+            If _bindPending OrElse _dataSource IsNot Nothing Then Bind() Else RebuildColumns()
+        End Sub
+
+        ' ------------------------------------------------------------ binding and columns
+
+        Private ReadOnly Property Band0 As UltraGridBand
+            Get
+                Return _layout.Bands(0)
+            End Get
+        End Property
+
+        Private Sub Bind()
+            If _initializing Then
+                _bindPending = True
+                Return
+            End If
+            _bindPending = False
+            CloseCombo(False)
+            UnhookList()
+            _wrappers.Clear()
+            _props = Nothing
+            If _dataSource IsNot Nothing Then
+                Try
+                    _props = ListBindingHelper.GetListItemProperties(_dataSource, _dataMember, Nothing)
+                Catch ex As Exception
+                    _props = Nothing
+                End Try
+            End If
+            MergeColumns()
+            _suppressEvents += 1
+            Try
+                _dgv.DataSource = Nothing
+                BuildGridColumns()
+                If _dataSource IsNot Nothing Then
+                    _dgv.DataMember = _dataMember
+                    _dgv.DataSource = _dataSource
+                End If
+            Finally
+                _suppressEvents -= 1
+            End Try
+            ApplyOverrides()
+            If _dgv.DataSource IsNot Nothing AndAlso _dgv.Rows.Count > 0 Then AfterBinding()
+        End Sub
+
+        ''' <summary>Marks designer columns bound when the data has their key and adds the data's other properties.</summary>
+        Private Sub MergeColumns()
+            Dim cols As ColumnsCollection = Band0.Columns
+            For Each c As UltraGridColumn In cols
+                c.IsBound = False
+                c.DataType = Nothing
+            Next
+            If _props Is Nothing Then Return
+            For Each pd As PropertyDescriptor In _props
+                If GetType(IList).IsAssignableFrom(pd.PropertyType) AndAlso pd.PropertyType IsNot GetType(Byte()) Then Continue For
+                Dim i As Integer = cols.IndexOf(pd.Name)
+                Dim c As UltraGridColumn
+                If i < 0 Then
+                    c = New UltraGridColumn(pd.Name)
+                    cols.AddColumn(c)
+                Else
+                    c = cols(i)
+                End If
+                c.IsBound = True
+                c.DataType = pd.PropertyType
+            Next
+        End Sub
+
+        Friend Sub RebuildColumns()
+            If _initializing Then Return
+            _suppressEvents += 1
+            Try
+                BuildGridColumns()
+            Finally
+                _suppressEvents -= 1
+            End Try
+        End Sub
+
+        Private Sub BuildGridColumns()
+            _dgv.Columns.Clear()
+            For Each c As UltraGridColumn In Band0.Columns
+                Dim gc As DataGridViewColumn
+                Dim t As Type = c.DataType
+                If t IsNot Nothing AndAlso Nullable.GetUnderlyingType(t) IsNot Nothing Then t = Nullable.GetUnderlyingType(t)
+                If c.IsButton OrElse (Not c.IsBound AndAlso c.Key.IndexOf("Button", StringComparison.OrdinalIgnoreCase) >= 0) Then
+                    Dim bc As New DataGridViewButtonColumn()
+                    bc.FlatStyle = FlatStyle.Flat
+                    gc = bc
+                ElseIf t Is GetType(Boolean) Then
+                    gc = New DataGridViewCheckBoxColumn()
+                Else
+                    gc = New DataGridViewTextBoxColumn()
+                End If
+                gc.Name = c.Key
+                gc.Tag = c
+                If c.IsBound Then gc.DataPropertyName = c.Key
+                gc.SortMode = DataGridViewColumnSortMode.NotSortable
+                _dgv.Columns.Add(gc)
+                ApplyColumnCore(c, gc)
+            Next
+            ApplyDisplayOrder()
+        End Sub
+
+        Friend Function GridColumnOf(c As UltraGridColumn) As DataGridViewColumn
+            If Not _dgv.Columns.Contains(c.Key) Then Return Nothing
+            Return _dgv.Columns(c.Key)
+        End Function
+
+        Friend Function ColumnOf(gc As DataGridViewColumn) As UltraGridColumn
+            Return TryCast(gc.Tag, UltraGridColumn)
+        End Function
+
+        Friend Sub ApplyColumn(c As UltraGridColumn)
+            If _initializing Then Return
+            Dim gc As DataGridViewColumn = GridColumnOf(c)
+            If gc Is Nothing Then Return
+            ApplyColumnCore(c, gc)
+            ApplyDisplayOrder()
+            _dgv.Invalidate()
+        End Sub
+
+        Private Sub ApplyColumnCore(c As UltraGridColumn, gc As DataGridViewColumn)
+            gc.HeaderText = c.Header.Caption
+            Try
+                gc.Visible = Not c.Hidden
+            Catch ex As InvalidOperationException
+                ' The current cell's column cannot be hidden while editing.
+            End Try
+            If c.MinWidth > 0 Then gc.MinimumWidth = Math.Max(2, c.MinWidth)
+            If c.DeclaredWidth > 0 Then gc.Width = Math.Max(gc.MinimumWidth, c.DeclaredWidth)
+            gc.ReadOnly = c.CellActivation = Activation.NoEdit OrElse c.CellActivation = Activation.Disabled OrElse c.IsButton
+            gc.HeaderCell.Style.Alignment = ToAlignment(c.Header.Appearance.TextHAlign)
+        End Sub
+
+        Private Sub ApplyDisplayOrder()
+            Dim list As New List(Of UltraGridColumn)(Band0.Columns)
+            Dim order As New Dictionary(Of UltraGridColumn, Integer)
+            For i As Integer = 0 To list.Count - 1
+                order(list(i)) = i
+            Next
+            list.Sort(Function(a, b)
+                          Dim pa As Integer = If(a.Header.VisiblePosition < 0, Integer.MaxValue, a.Header.VisiblePosition)
+                          Dim pb As Integer = If(b.Header.VisiblePosition < 0, Integer.MaxValue, b.Header.VisiblePosition)
+                          Dim r As Integer = pa.CompareTo(pb)
+                          If r = 0 Then r = order(a).CompareTo(order(b))
+                          Return r
+                      End Function)
+            Dim n As Integer = 0
+            For Each c As UltraGridColumn In list
+                Dim gc As DataGridViewColumn = GridColumnOf(c)
+                If gc Is Nothing Then Continue For
+                Try
+                    gc.DisplayIndex = n
+                Catch ex As Exception
+                End Try
+                n += 1
+            Next
+        End Sub
+
+        Friend Function GetColumnWidth(c As UltraGridColumn) As Integer
+            Dim gc As DataGridViewColumn = GridColumnOf(c)
+            If gc Is Nothing Then Return 0
+            Return gc.Width
+        End Function
+
+        Friend Sub AutoResizeColumns(includeHeader As Boolean)
+            For Each gc As DataGridViewColumn In _dgv.Columns
+                If Not gc.Visible Then Continue For
+                Try
+                    _dgv.AutoResizeColumn(gc.Index, If(includeHeader, DataGridViewAutoSizeColumnMode.DisplayedCells, DataGridViewAutoSizeColumnMode.DisplayedCellsExceptHeader))
+                Catch ex As Exception
+                End Try
+                Dim c As UltraGridColumn = ColumnOf(gc)
+                If c IsNot Nothing AndAlso c.MaxWidth > 0 AndAlso gc.Width > c.MaxWidth Then gc.Width = c.MaxWidth
+            Next
+        End Sub
+
+        Friend Sub ApplyOverrides()
+            If _initializing Then Return
+            Dim lo As UltraGridOverride = _layout.Override
+            Dim bo As UltraGridOverride = Band0.Override
+            Dim addNew As AllowAddNew = If(bo.AllowAddNew <> AllowAddNew.Default, bo.AllowAddNew, lo.AllowAddNew)
+            Dim allowDelete As DefaultableBoolean = If(bo.AllowDelete <> DefaultableBoolean.Default, bo.AllowDelete, lo.AllowDelete)
+            Dim allowUpdate As DefaultableBoolean = If(bo.AllowUpdate <> DefaultableBoolean.Default, bo.AllowUpdate, lo.AllowUpdate)
+            Dim selectors As DefaultableBoolean = If(bo.RowSelectors <> DefaultableBoolean.Default, bo.RowSelectors, lo.RowSelectors)
+            Dim sel As SelectType = If(bo.SelectTypeRow <> SelectType.Default, bo.SelectTypeRow, lo.SelectTypeRow)
+
+            Dim canAdd As Boolean = addNew <> AllowAddNew.Default AndAlso addNew <> AllowAddNew.No
+            If Band0.MaxRows > 0 AndAlso DataRows().Count >= Band0.MaxRows Then canAdd = False
+            Dim bl As IBindingList = TryCast(CurrentList(), IBindingList)
+            If bl IsNot Nothing AndAlso Not bl.AllowNew Then canAdd = False
+            If CurrentList() Is Nothing Then canAdd = False
+            Try
+                If _dgv.AllowUserToAddRows <> canAdd Then _dgv.AllowUserToAddRows = canAdd
+            Catch ex As Exception
+            End Try
+            _dgv.AllowUserToDeleteRows = allowDelete = DefaultableBoolean.True
+            _dgv.ReadOnly = allowUpdate = DefaultableBoolean.False
+            _dgv.RowHeadersVisible = selectors <> DefaultableBoolean.False
+            Try
+                If sel = SelectType.None Then
+                    _dgv.SelectionMode = DataGridViewSelectionMode.CellSelect
+                    _dgv.MultiSelect = False
+                Else
+                    _dgv.SelectionMode = DataGridViewSelectionMode.RowHeaderSelect
+                    _dgv.MultiSelect = sel <> SelectType.Single AndAlso sel <> SelectType.SingleAutoDrag
+                End If
+            Catch ex As Exception
+            End Try
+        End Sub
+
+        ' ------------------------------------------------------------ list / rows
+
+        Friend Function GetCurrencyManager() As CurrencyManager
+            If _dataSource Is Nothing Then Return Nothing
+            Dim bc As BindingContext = _dgv.BindingContext
+            If bc Is Nothing Then bc = Me.BindingContext
+            If bc Is Nothing Then Return Nothing
+            Try
+                Return TryCast(bc(_dataSource, _dataMember), CurrencyManager)
+            Catch ex As Exception
+                Return Nothing
+            End Try
+        End Function
+
+        Private Function CurrentList() As IList
+            Dim cm As CurrencyManager = GetCurrencyManager()
+            If cm Is Nothing Then Return Nothing
+            Return cm.List
+        End Function
+
+        Private Sub HookList()
+            Dim bl As IBindingList = TryCast(CurrentList(), IBindingList)
+            If bl Is _hookedList Then Return
+            UnhookList()
+            _hookedList = bl
+            If bl IsNot Nothing Then AddHandler bl.ListChanged, AddressOf List_ListChanged
+        End Sub
+
+        Private Sub UnhookList()
+            If _hookedList IsNot Nothing Then RemoveHandler _hookedList.ListChanged, AddressOf List_ListChanged
+            _hookedList = Nothing
+        End Sub
+
+        Private Sub Dgv_DataBindingComplete(sender As Object, e As DataGridViewBindingCompleteEventArgs)
+            If e.ListChangedType = ListChangedType.Reset Then AfterBinding()
+        End Sub
+
+        Private _afterBindingRunning As Boolean
+        ''' <summary>After (re)binding: hook the list, initialize every row, filter, limit add rows.</summary>
+        Private Sub AfterBinding()
+            If _afterBindingRunning OrElse _initializing Then Return
+            _afterBindingRunning = True
+            Try
+                HookList()
+                _wrappers.Clear()
+                For Each r As DataGridViewRow In _dgv.Rows
+                    If Not r.IsNewRow Then RaiseInitializeRow(r, False)
+                Next
+                ApplyFilters()
+                ApplyOverrides()
+                ApplyDisplayOrder()
+            Finally
+                _afterBindingRunning = False
+            End Try
+        End Sub
+
+        Private Sub List_ListChanged(sender As Object, e As ListChangedEventArgs)
+            Select Case e.ListChangedType
+                Case ListChangedType.ItemAdded
+                    If e.NewIndex >= 0 AndAlso e.NewIndex < _dgv.Rows.Count Then
+                        Dim r As DataGridViewRow = _dgv.Rows(e.NewIndex)
+                        If Not r.IsNewRow Then RaiseInitializeRow(r, False)
+                    End If
+                    ApplyFiltersLater()
+                    ApplyOverrides()
+                Case ListChangedType.ItemChanged
+                    If e.NewIndex >= 0 AndAlso e.NewIndex < _dgv.Rows.Count Then
+                        Dim r As DataGridViewRow = _dgv.Rows(e.NewIndex)
+                        If Not r.IsNewRow Then RaiseInitializeRow(r, True)
+                        _dgv.InvalidateRow(e.NewIndex)
+                    End If
+                    ApplyFiltersLater()
+                Case ListChangedType.ItemDeleted
+                    ApplyOverrides()
+                Case ListChangedType.Reset
+                    ' DataBindingComplete follows.
+            End Select
+        End Sub
+
+        Private Sub RaiseInitializeRow(r As DataGridViewRow, reInit As Boolean)
+            If _suppressEvents > 0 Then Return
+            Dim item As Object = Nothing
+            Try
+                item = r.DataBoundItem
+            Catch ex As Exception
+            End Try
+            Dim key As Object = If(item, r)
+            If _initializingRows.Contains(key) Then Return
+            _initializingRows.Add(key)
+            Try
+                RaiseEvent InitializeRow(Me, New InitializeRowEventArgs(Wrap(r), reInit))
+            Finally
+                _initializingRows.Remove(key)
+            End Try
+        End Sub
+
+        Friend Function Wrap(r As DataGridViewRow) As UltraGridRow
+            Dim w As UltraGridRow = Nothing
+            If Not _wrappers.TryGetValue(r, w) Then
+                w = New UltraGridRow(Me, r)
+                _wrappers(r) = w
+            End If
+            Return w
+        End Function
+
+        Private Function PeekWrapper(r As DataGridViewRow) As UltraGridRow
+            Dim w As UltraGridRow = Nothing
+            _wrappers.TryGetValue(r, w)
+            Return w
+        End Function
+
+        Friend Function DataRows() As List(Of UltraGridRow)
+            Dim list As New List(Of UltraGridRow)
+            For Each r As DataGridViewRow In _dgv.Rows
+                If Not r.IsNewRow Then list.Add(Wrap(r))
+            Next
+            Return list
+        End Function
+
+        Friend Function SelectedDataRows() As List(Of UltraGridRow)
+            Dim list As New List(Of UltraGridRow)
+            For Each r As DataGridViewRow In _dgv.SelectedRows
+                If Not r.IsNewRow AndAlso r.Index >= 0 Then list.Add(Wrap(r))
+            Next
+            list.Sort(Function(a, b) a.Index.CompareTo(b.Index))
+            Return list
+        End Function
+
+        Friend Sub InvalidateRow(r As DataGridViewRow)
+            If r IsNot Nothing AndAlso r.Index >= 0 AndAlso r.DataGridView Is _dgv Then _dgv.InvalidateRow(r.Index)
+        End Sub
+
+        Private Function FirstVisibleColumn() As DataGridViewColumn
+            Return _dgv.Columns.GetFirstColumn(DataGridViewElementStates.Visible)
+        End Function
+
+        Friend Sub ActivateCell(cell As UltraGridCell)
+            Dim gc As DataGridViewColumn = GridColumnOf(cell.Column)
+            If gc Is Nothing OrElse Not gc.Visible OrElse Not cell.Row.GridRow.Visible Then Return
+            Try
+                _dgv.CurrentCell = cell.Row.GridRow.Cells(gc.Index)
+            Catch ex As Exception
+            End Try
+        End Sub
+
+        Friend Sub SetRowVisible(r As DataGridViewRow, visible As Boolean)
+            If r.IsNewRow OrElse r.Visible = visible Then Return
+            Try
+                If Not visible AndAlso _dgv.CurrentCell IsNot Nothing AndAlso _dgv.CurrentCell.RowIndex = r.Index Then
+                    If _dgv.IsCurrentCellInEditMode Then _dgv.EndEdit()
+                    _dgv.CurrentCell = Nothing
+                End If
+                r.Visible = visible
+            Catch ex As Exception
+                Try
+                    Dim cm As CurrencyManager = GetCurrencyManager()
+                    If cm IsNot Nothing Then cm.SuspendBinding()
+                    r.Visible = visible
+                    If cm IsNot Nothing Then cm.ResumeBinding()
+                Catch ex2 As Exception
+                End Try
+            End Try
+        End Sub
+
+        ' ------------------------------------------------------------ row operations
+
+        Friend Function AddNewRow() As UltraGridRow
+            Dim cm As CurrencyManager = GetCurrencyManager()
+            If cm Is Nothing Then Return Nothing
+            CloseCombo(True)
+            Try
+                If _dgv.IsCurrentCellInEditMode Then _dgv.EndEdit()
+                cm.EndCurrentEdit()
+            Catch ex As Exception
+            End Try
+            cm.AddNew()
+            Dim idx As Integer = cm.Position
+            If idx < 0 OrElse idx >= _dgv.Rows.Count Then Return Nothing
+            Dim r As DataGridViewRow = _dgv.Rows(idx)
+            Dim w As UltraGridRow = Wrap(r)
+            ApplyDefaults(w)
+            RaiseEvent AfterRowInsert(Me, New RowEventArgs(w))
+            ActiveRow = w
+            _dirtyRow = r
+            ApplyFilters()
+            Return w
+        End Function
+
+        Private Sub ApplyDefaults(w As UltraGridRow)
+            For Each c As UltraGridColumn In Band0.Columns
+                If c.DefaultCellValue Is Nothing OrElse Not c.IsBound Then Continue For
+                Dim v As Object = GetCellValue(w.Cells(c.Key))
+                If v Is Nothing OrElse TypeOf v Is DBNull Then
+                    Try
+                        SetCellValue(w.Cells(c.Key), c.DefaultCellValue)
+                    Catch ex As Exception
+                    End Try
+                End If
+            Next
+        End Sub
+
+        Friend Function DeleteRow(w As UltraGridRow) As Boolean
+            Dim r As DataGridViewRow = w.GridRow
+            If r.IsNewRow OrElse r.Index < 0 Then Return False
+            CloseCombo(False)
+            Try
+                If _dgv.IsCurrentCellInEditMode Then _dgv.CancelEdit()
+                Dim cm As CurrencyManager = GetCurrencyManager()
+                If cm IsNot Nothing Then
+                    If r.Index = cm.Position Then cm.CancelCurrentEdit()
+                    If r.Index < cm.Count Then cm.RemoveAt(r.Index)
+                Else
+                    _dgv.Rows.Remove(r)
+                End If
+                _wrappers.Remove(r)
+                If _dirtyRow Is r Then _dirtyRow = Nothing
+                ApplyOverrides()
+                Return True
+            Catch ex As Exception
+                Return False
+            End Try
+        End Function
+
+        ' ------------------------------------------------------------ filtering
+
+        Private _filterQueued As Boolean
+        Private Sub ApplyFiltersLater()
+            If Not Band0.ColumnFilters.HasConditions Then Return
+            If _filterQueued OrElse Not IsHandleCreated Then
+                If Not IsHandleCreated Then ApplyFilters()
+                Return
+            End If
+            _filterQueued = True
+            BeginInvoke(New MethodInvoker(Sub()
+                                              _filterQueued = False
+                                              ApplyFilters()
+                                          End Sub))
+        End Sub
+
+        ''' <summary>Hides rows for which a filter condition's MeetsCriteria returns False.</summary>
+        Friend Sub ApplyFilters()
+            If _applyingFilters OrElse _initializing Then Return
+            _applyingFilters = True
+            Try
+                Dim filters As ColumnFiltersCollection = Band0.ColumnFilters
+                For Each r As DataGridViewRow In _dgv.Rows
+                    If r.IsNewRow Then Continue For
+                    Dim ok As Boolean = True
+                    Try
+                        ok = filters.RowPasses(Wrap(r))
+                    Catch ex As Exception
+                        ok = True
+                    End Try
+                    SetRowVisible(r, ok)
+                Next
+            Finally
+                _applyingFilters = False
+            End Try
+        End Sub
+
+        ' ------------------------------------------------------------ cell values
+
+        Private Function FindProperty(key As String) As PropertyDescriptor
+            If _props Is Nothing Then Return Nothing
+            Return _props.Find(key, True)
+        End Function
+
+        Friend Function GetCellValue(cell As UltraGridCell) As Object
+            Dim r As DataGridViewRow = cell.Row.GridRow
+            If cell.Column.IsBound AndAlso Not r.IsNewRow Then
+                Dim item As Object = r.DataBoundItem
+                Dim pd As PropertyDescriptor = FindProperty(cell.Column.Key)
+                If item IsNot Nothing AndAlso pd IsNot Nothing Then
+                    Try
+                        Return pd.GetValue(item)
+                    Catch ex As Exception
+                        Return Nothing
+                    End Try
+                End If
+            End If
+            Dim gc As DataGridViewColumn = GridColumnOf(cell.Column)
+            If gc Is Nothing OrElse r.Index < 0 Then Return Nothing
+            Return r.Cells(gc.Index).Value
+        End Function
+
+        Friend Sub SetCellValue(cell As UltraGridCell, value As Object)
+            If _inExitEdit AndAlso _dgv.CurrentCell IsNot Nothing AndAlso IsActive(cell) Then
+                ' Set from BeforeExitEditMode: this value is committed instead of the editor text.
+                _hasPending = True
+                _pendingValue = value
+                _pendingCell = cell
+                Return
+            End If
+            WriteValue(cell, value)
+        End Sub
+
+        Private Function IsActive(cell As UltraGridCell) As Boolean
+            Dim c As DataGridViewCell = _dgv.CurrentCell
+            If c Is Nothing Then Return False
+            Return c.RowIndex = cell.Row.GridRow.Index AndAlso String.Equals(_dgv.Columns(c.ColumnIndex).Name, cell.Column.Key, StringComparison.OrdinalIgnoreCase)
+        End Function
+
+        Private Sub WriteValue(cell As UltraGridCell, value As Object)
+            Dim r As DataGridViewRow = cell.Row.GridRow
+            If cell.Column.IsBound AndAlso Not r.IsNewRow Then
+                Dim item As Object = r.DataBoundItem
+                Dim pd As PropertyDescriptor = FindProperty(cell.Column.Key)
+                If item IsNot Nothing AndAlso pd IsNot Nothing Then
+                    pd.SetValue(item, ConvertTo(value, pd.PropertyType))
+                    InvalidateRow(r)
+                    Return
+                End If
+            End If
+            Dim gc As DataGridViewColumn = GridColumnOf(cell.Column)
+            If gc Is Nothing OrElse r.Index < 0 Then Return
+            _suppressEvents += 1
+            Try
+                r.Cells(gc.Index).Value = value
+            Finally
+                _suppressEvents -= 1
+            End Try
+        End Sub
+
+        Friend Shared Function ConvertTo(value As Object, t As Type) As Object
+            If t Is Nothing OrElse t Is GetType(Object) Then Return value
+            Dim under As Type = Nullable.GetUnderlyingType(t)
+            If value Is Nothing OrElse TypeOf value Is DBNull Then
+                If under IsNot Nothing OrElse Not t.IsValueType Then Return Nothing
+                Return value
+            End If
+            If under IsNot Nothing Then t = under
+            If t.IsInstanceOfType(value) Then Return value
+            Try
+                If t.IsEnum Then
+                    If TypeOf value Is String Then Return [Enum].Parse(t, CStr(value), True)
+                    Return [Enum].ToObject(t, Convert.ToInt64(value))
+                End If
+                If TypeOf value Is String AndAlso t IsNot GetType(String) Then
+                    Dim parsed As Object = ParseText(CStr(value), t)
+                    If parsed IsNot Nothing Then Return parsed
+                End If
+                Return Convert.ChangeType(value, t, CultureInfo.CurrentCulture)
+            Catch ex As Exception
+                Return value
+            End Try
+        End Function
+
+        ''' <summary>Reads edited text as a number/date/boolean, allowing currency, grouping and percent signs.</summary>
+        Friend Shared Function ParseText(text As String, t As Type) As Object
+            If t Is Nothing Then Return Nothing
+            Dim under As Type = Nullable.GetUnderlyingType(t)
+            If under IsNot Nothing Then t = under
+            Dim s As String = If(text, "").Trim()
+            If t Is GetType(String) Then Return s
+            If s.Length = 0 Then Return Nothing
+            If t.IsEnum Then
+                Try
+                    Return [Enum].Parse(t, s, True)
+                Catch ex As Exception
+                    Return Nothing
+                End Try
+            End If
+            Select Case Type.GetTypeCode(t)
+                Case TypeCode.Decimal, TypeCode.Double, TypeCode.Single, TypeCode.Int16, TypeCode.Int32, TypeCode.Int64, TypeCode.Byte, TypeCode.UInt16, TypeCode.UInt32, TypeCode.UInt64
+                    Dim pct As Boolean = s.Contains("%")
+                    Dim nf As NumberFormatInfo = NumberFormatInfo.CurrentInfo
+                    s = s.Replace("%", "").Replace(nf.CurrencySymbol, "").Replace("$", "").Trim()
+                    Dim neg As Boolean = s.StartsWith("(") AndAlso s.EndsWith(")")
+                    If neg Then s = s.Substring(1, s.Length - 2)
+                    Dim d As Decimal
+                    If Not Decimal.TryParse(s, NumberStyles.Any, CultureInfo.CurrentCulture, d) Then Return Nothing
+                    If neg Then d = -d
+                    If pct Then d = d / 100D
+                    Return Convert.ChangeType(d, t, CultureInfo.InvariantCulture)
+                Case TypeCode.DateTime
+                    Dim dt As DateTime
+                    If DateTime.TryParse(s, dt) Then Return dt
+                    Return Nothing
+                Case TypeCode.Boolean
+                    Dim b As Boolean
+                    If Boolean.TryParse(s, b) Then Return b
+                    Return Nothing
+            End Select
+            Try
+                Return Convert.ChangeType(s, t, CultureInfo.CurrentCulture)
+            Catch ex As Exception
+                Return Nothing
+            End Try
+        End Function
+
+        Friend Function GetCellText(cell As UltraGridCell) As String
+            If IsActive(cell) Then
+                If _editText IsNot Nothing Then Return _editText
+                If _combo IsNot Nothing AndAlso _comboCell IsNot Nothing Then Return _combo.Text
+                If _dgv.IsCurrentCellInEditMode AndAlso _dgv.EditingControl IsNot Nothing Then Return _dgv.EditingControl.Text
+            End If
+            Return FormatValue(cell, GetCellValue(cell))
+        End Function
+
+        Private Function ValueListOf(cell As UltraGridCell) As ValueListItemsCollection
+            Dim editor As Control = If(cell IsNot Nothing, cell.EditorComponent, Nothing)
+            If editor Is Nothing AndAlso cell IsNot Nothing Then editor = cell.Column.EditorComponent
+            Dim ce As Infragistics.Win.UltraWinEditors.UltraComboEditor = TryCast(editor, Infragistics.Win.UltraWinEditors.UltraComboEditor)
+            If ce Is Nothing Then Return Nothing
+            Return ce.Items
+        End Function
+
+        Private Function FormatOf(cell As UltraGridCell) As String
+            If cell.Editor IsNot Nothing AndAlso cell.Editor.Owner IsNot Nothing Then
+                Dim f As String = cell.Editor.Owner.FormatString
+                If Not String.IsNullOrEmpty(f) Then Return f
+            End If
+            Return cell.Column.Format
+        End Function
+
+        Private Function FormatValue(cell As UltraGridCell, value As Object) As String
+            If value Is Nothing OrElse TypeOf value Is DBNull Then Return ""
+            Dim items As ValueListItemsCollection = ValueListOf(cell)
+            If items IsNot Nothing Then
+                Dim i As Integer = items.IndexOfValue(value)
+                If i >= 0 Then Return items(i).DisplayText
+            End If
+            Dim fmt As String = FormatOf(cell)
+            If Not String.IsNullOrEmpty(fmt) AndAlso TypeOf value Is IFormattable Then
+                Try
+                    Return CType(value, IFormattable).ToString(fmt, CultureInfo.CurrentCulture)
+                Catch ex As Exception
+                End Try
+            End If
+            Return Convert.ToString(value, CultureInfo.CurrentCulture)
+        End Function
+
+        Private Shared Function ToAlignment(h As HAlign) As DataGridViewContentAlignment
+            Select Case h
+                Case HAlign.Right : Return DataGridViewContentAlignment.MiddleRight
+                Case HAlign.Center : Return DataGridViewContentAlignment.MiddleCenter
+                Case HAlign.Left : Return DataGridViewContentAlignment.MiddleLeft
+            End Select
+            Return DataGridViewContentAlignment.NotSet
+        End Function
+
+        Friend Sub ApplyCellActivation(cell As UltraGridCell)
+            Dim gc As DataGridViewColumn = GridColumnOf(cell.Column)
+            Dim r As DataGridViewRow = cell.Row.GridRow
+            If gc Is Nothing OrElse r.Index < 0 Then Return
+            Dim a As Activation = cell.Activation
+            Try
+                r.Cells(gc.Index).ReadOnly = a = Activation.NoEdit OrElse a = Activation.Disabled OrElse gc.ReadOnly
+                r.Cells(gc.Index).Style.ForeColor = If(a = Activation.Disabled, SystemColors.GrayText, Color.Empty)
+            Catch ex As Exception
+            End Try
+        End Sub
+
+        Private Function CellAt(rowIndex As Integer, colIndex As Integer) As UltraGridCell
+            If rowIndex < 0 OrElse colIndex < 0 Then Return Nothing
+            Dim c As UltraGridColumn = ColumnOf(_dgv.Columns(colIndex))
+            If c Is Nothing Then Return Nothing
+            Return Wrap(_dgv.Rows(rowIndex)).Cells(c.Key)
+        End Function
+
+        ' ------------------------------------------------------------ DataGridView events
+
+        Private Sub Dgv_CellFormatting(sender As Object, e As DataGridViewCellFormattingEventArgs)
+            If e.RowIndex < 0 OrElse e.ColumnIndex < 0 Then Return
+            Dim col As UltraGridColumn = ColumnOf(_dgv.Columns(e.ColumnIndex))
+            If col Is Nothing Then Return
+            Dim r As DataGridViewRow = _dgv.Rows(e.RowIndex)
+            Dim w As UltraGridRow = PeekWrapper(r)
+            Dim cell As UltraGridCell = If(w IsNot Nothing, w.Cells.Peek(col.Key), Nothing)
+            Dim align As DataGridViewContentAlignment = ToAlignment(col.CellAppearance.TextHAlign)
+            If align <> DataGridViewContentAlignment.NotSet Then e.CellStyle.Alignment = align
+            If TypeOf _dgv.Columns(e.ColumnIndex) Is DataGridViewButtonColumn OrElse TypeOf _dgv.Columns(e.ColumnIndex) Is DataGridViewCheckBoxColumn Then Return
+            If e.Value Is Nothing OrElse TypeOf e.Value Is DBNull Then Return
+            Dim editor As Control = If(cell IsNot Nothing AndAlso cell.EditorComponent IsNot Nothing, cell.EditorComponent, col.EditorComponent)
+            Dim ce As Infragistics.Win.UltraWinEditors.UltraComboEditor = TryCast(editor, Infragistics.Win.UltraWinEditors.UltraComboEditor)
+            If ce IsNot Nothing Then
+                Dim i As Integer = ce.Items.IndexOfValue(e.Value)
+                If i >= 0 Then
+                    e.Value = ce.Items(i).DisplayText
+                    e.FormattingApplied = True
+                    Return
+                End If
+            End If
+            Dim fmt As String = col.Format
+            If cell IsNot Nothing AndAlso cell.Editor IsNot Nothing AndAlso cell.Editor.Owner IsNot Nothing AndAlso Not String.IsNullOrEmpty(cell.Editor.Owner.FormatString) Then fmt = cell.Editor.Owner.FormatString
+            If Not String.IsNullOrEmpty(fmt) AndAlso TypeOf e.Value Is IFormattable Then
+                Try
+                    e.Value = CType(e.Value, IFormattable).ToString(fmt, CultureInfo.CurrentCulture)
+                    e.FormattingApplied = True
+                Catch ex As Exception
+                End Try
+            End If
+        End Sub
+
+        Private Sub Dgv_CellPainting(sender As Object, e As DataGridViewCellPaintingEventArgs)
+            If e.RowIndex < 0 OrElse e.ColumnIndex < 0 Then Return
+            If Not TypeOf _dgv.Columns(e.ColumnIndex) Is DataGridViewButtonColumn Then Return
+            Dim r As DataGridViewRow = _dgv.Rows(e.RowIndex)
+            If r.IsNewRow Then
+                e.PaintBackground(e.CellBounds, False)
+                e.Handled = True
+                Return
+            End If
+            Dim w As UltraGridRow = PeekWrapper(r)
+            Dim col As UltraGridColumn = ColumnOf(_dgv.Columns(e.ColumnIndex))
+            Dim cell As UltraGridCell = If(w IsNot Nothing AndAlso col IsNot Nothing, w.Cells.Peek(col.Key), Nothing)
+            Dim img As Image = Nothing
+            If cell IsNot Nothing AndAlso cell.HasButtonAppearance Then img = TryCast(cell.ButtonAppearance.Image, Image)
+            If img Is Nothing AndAlso col IsNot Nothing AndAlso col.CellButtonAppearance IsNot Nothing Then img = TryCast(col.CellButtonAppearance.Image, Image)
+            e.PaintBackground(e.CellBounds, False)
+            If img IsNot Nothing Then
+                Dim sz As Integer = Math.Min(Math.Min(e.CellBounds.Width, e.CellBounds.Height) - 2, 16)
+                Dim rc As New Rectangle(e.CellBounds.X + (e.CellBounds.Width - sz) \ 2, e.CellBounds.Y + (e.CellBounds.Height - sz) \ 2, sz, sz)
+                e.Graphics.DrawImage(img, rc)
+            Else
+                ControlPaint.DrawButton(e.Graphics, Rectangle.Inflate(e.CellBounds, -1, -1), ButtonState.Normal)
+            End If
+            e.Handled = True
+        End Sub
+
+        Private Sub Dgv_CellClick(sender As Object, e As DataGridViewCellEventArgs)
+            If e.RowIndex < 0 OrElse e.ColumnIndex < 0 Then Return
+            If TypeOf _dgv.Columns(e.ColumnIndex) Is DataGridViewButtonColumn Then Return
+            If Not _dgv.IsCurrentCellInEditMode AndAlso Not _dgv.Columns(e.ColumnIndex).ReadOnly Then
+                Try
+                    _dgv.BeginEdit(True)
+                Catch ex As Exception
+                End Try
+            End If
+        End Sub
+
+        Private Sub Dgv_CellContentClick(sender As Object, e As DataGridViewCellEventArgs)
+            If e.RowIndex < 0 OrElse e.ColumnIndex < 0 Then Return
+            If Not TypeOf _dgv.Columns(e.ColumnIndex) Is DataGridViewButtonColumn Then Return
+            If _dgv.Rows(e.RowIndex).IsNewRow Then Return
+            Dim cell As UltraGridCell = CellAt(e.RowIndex, e.ColumnIndex)
+            If cell Is Nothing Then Return
+            ' Raised after the click completes so the handler may delete the row.
+            BeginInvoke(New MethodInvoker(Sub() RaiseEvent ClickCellButton(Me, New CellEventArgs(cell))))
+        End Sub
+
+        Private Sub Dgv_CellBeginEdit(sender As Object, e As DataGridViewCellCancelEventArgs)
+            If _suppressEvents > 0 Then Return
+            Dim cell As UltraGridCell = CellAt(e.RowIndex, e.ColumnIndex)
+            If cell Is Nothing Then Return
+            If cell.Activation = Activation.NoEdit OrElse cell.Activation = Activation.Disabled Then
+                e.Cancel = True
+                Return
+            End If
+            If _dgv.Rows(e.RowIndex).IsNewRow Then Return
+            Dim args As New CancelEventArgs()
+            RaiseEvent BeforeEnterEditMode(Me, args)
+            If args.Cancel Then
+                e.Cancel = True
+                Return
+            End If
+            Dim items As ValueListItemsCollection = ValueListOf(cell)
+            If items IsNot Nothing Then
+                e.Cancel = True
+                Dim rowIndex As Integer = e.RowIndex, colIndex As Integer = e.ColumnIndex
+                BeginInvoke(New MethodInvoker(Sub() ShowCombo(cell, items, rowIndex, colIndex)))
+            End If
+        End Sub
+
+        Private Sub Dgv_EditingControlShowing(sender As Object, e As DataGridViewEditingControlShowingEventArgs)
+            ' Like the original editor, edit the raw value rather than its formatted text.
+            Dim cell As UltraGridCell = ActiveCell
+            If cell Is Nothing OrElse Not TypeOf e.Control Is TextBox Then Return
+            Dim v As Object = GetCellValue(cell)
+            Dim s As String
+            If v Is Nothing OrElse TypeOf v Is DBNull Then
+                s = ""
+            ElseIf TypeOf v Is IFormattable AndAlso Not TypeOf v Is [Enum] Then
+                s = CType(v, IFormattable).ToString(Nothing, CultureInfo.CurrentCulture)
+            Else
+                s = v.ToString()
+            End If
+            e.Control.Text = s
+            CType(e.Control, TextBox).SelectAll()
+        End Sub
+
+        Private Sub Dgv_CellValidating(sender As Object, e As DataGridViewCellValidatingEventArgs)
+            If _suppressEvents > 0 OrElse Not _dgv.IsCurrentCellInEditMode Then Return
+            Dim cell As UltraGridCell = CellAt(e.RowIndex, e.ColumnIndex)
+            If cell Is Nothing OrElse _dgv.Rows(e.RowIndex).IsNewRow AndAlso Not _dgv.IsCurrentRowDirty Then Return
+            _editText = Convert.ToString(e.FormattedValue)
+            _inExitEdit = True
+            _hasPending = False
+            Try
+                Dim args As New BeforeExitEditModeEventArgs(False, False)
+                RaiseEvent BeforeExitEditMode(Me, args)
+                If args.Cancel Then
+                    e.Cancel = True
+                    _hasPending = False
+                    Return
+                End If
+                If _dgv.IsCurrentCellDirty OrElse _hasPending Then
+                    Dim nv As Object = If(_hasPending, _pendingValue, ParseText(_editText, If(cell.Column.DataType, GetType(String))))
+                    Dim bu As New BeforeCellUpdateEventArgs(cell, nv)
+                    RaiseEvent BeforeCellUpdate(Me, bu)
+                    If bu.Cancel Then
+                        _hasPending = False
+                        _dgv.CancelEdit()
+                    End If
+                End If
+            Finally
+                _inExitEdit = False
+                _editText = Nothing
+            End Try
+        End Sub
+
+        Private Sub Dgv_CellParsing(sender As Object, e As DataGridViewCellParsingEventArgs)
+            If _hasPending Then
+                _hasPending = False
+                e.Value = ConvertTo(_pendingValue, e.DesiredType)
+                e.ParsingApplied = True
+                Return
+            End If
+            If e.Value Is Nothing OrElse Not TypeOf e.Value Is String Then Return
+            Dim t As Type = e.DesiredType
+            If t Is Nothing OrElse t Is GetType(String) OrElse t Is GetType(Object) Then Return
+            Dim s As String = CStr(e.Value)
+            If s.Trim().Length = 0 Then
+                e.Value = If(Nullable.GetUnderlyingType(t) IsNot Nothing OrElse Not t.IsValueType, Nothing, CObj(DBNull.Value))
+                e.ParsingApplied = True
+                Return
+            End If
+            Dim parsed As Object = ParseText(s, t)
+            If parsed IsNot Nothing Then
+                e.Value = parsed
+                e.ParsingApplied = True
+            End If
+        End Sub
+
+        Private Sub Dgv_CellEndEdit(sender As Object, e As DataGridViewCellEventArgs)
+            If _hasPending Then
+                ' The editor text was unchanged, so no parse ran: write the handler's value now.
+                _hasPending = False
+                Dim cell As UltraGridCell = _pendingCell
+                _pendingCell = Nothing
+                If cell IsNot Nothing Then
+                    Try
+                        WriteValue(cell, _pendingValue)
+                    Catch ex As Exception
+                    End Try
+                End If
+            End If
+        End Sub
+
+        Private Sub Dgv_CellValueChanged(sender As Object, e As DataGridViewCellEventArgs)
+            If _suppressEvents > 0 OrElse e.RowIndex < 0 OrElse e.ColumnIndex < 0 Then Return
+            Dim r As DataGridViewRow = _dgv.Rows(e.RowIndex)
+            If r.IsNewRow Then Return
+            _dirtyRow = r
+            Dim cell As UltraGridCell = CellAt(e.RowIndex, e.ColumnIndex)
+            If cell IsNot Nothing Then RaiseEvent AfterCellUpdate(Me, New CellEventArgs(cell))
+        End Sub
+
+        Private Sub Dgv_RowValidated(sender As Object, e As DataGridViewCellEventArgs)
+            If _suppressEvents > 0 OrElse e.RowIndex < 0 OrElse e.RowIndex >= _dgv.Rows.Count Then Return
+            Dim r As DataGridViewRow = _dgv.Rows(e.RowIndex)
+            If _dirtyRow IsNot r Then Return
+            _dirtyRow = Nothing
+            If r.IsNewRow Then Return
+            Try
+                Dim cm As CurrencyManager = GetCurrencyManager()
+                If cm IsNot Nothing AndAlso cm.Position = e.RowIndex Then cm.EndCurrentEdit()
+            Catch ex As Exception
+            End Try
+            RaiseEvent AfterRowUpdate(Me, New RowEventArgs(Wrap(r)))
+        End Sub
+
+        Private Sub Dgv_UserAddedRow(sender As Object, e As DataGridViewRowEventArgs)
+            If _suppressEvents > 0 Then Return
+            ' The row the user started is the one before the new template row.
+            Dim idx As Integer = e.Row.Index - 1
+            If idx < 0 OrElse idx >= _dgv.Rows.Count Then Return
+            Dim r As DataGridViewRow = _dgv.Rows(idx)
+            _dirtyRow = r
+            Dim w As UltraGridRow = Wrap(r)
+            ApplyDefaults(w)
+            RaiseEvent AfterRowInsert(Me, New RowEventArgs(w))
+        End Sub
+
+        Private Sub Dgv_CurrentCellChanged(sender As Object, e As EventArgs)
+            If _suppressEvents > 0 OrElse _applyingFilters Then Return
+            CloseCombo(True)
+            Dim r As DataGridViewRow = _dgv.CurrentRow
+            If r IsNot _lastActiveRow Then
+                _lastActiveRow = r
+                If r IsNot Nothing Then RaiseEvent AfterRowActivate(Me, EventArgs.Empty)
+            End If
+        End Sub
+
+        Private Sub Dgv_SelectionChanged(sender As Object, e As EventArgs)
+            If _suppressEvents > 0 Then Return
+            RaiseEvent AfterSelectChange(Me, New AfterSelectChangeEventArgs(GetType(UltraGridRow)))
+        End Sub
+
+        Private Sub Dgv_DataError(sender As Object, e As DataGridViewDataErrorEventArgs)
+            e.ThrowException = False
+            If (e.Context And DataGridViewDataErrorContexts.Commit) <> 0 OrElse (e.Context And DataGridViewDataErrorContexts.Parsing) <> 0 Then
+                Try
+                    _dgv.Rows(e.RowIndex).Cells(e.ColumnIndex).ErrorText = e.Exception.Message
+                Catch ex As Exception
+                End Try
+                e.Cancel = True
+            End If
+        End Sub
+
+        ' ------------------------------------------------------------ value-list editor
+
+        Private Sub ShowCombo(cell As UltraGridCell, items As ValueListItemsCollection, rowIndex As Integer, colIndex As Integer)
+            CloseCombo(False)
+            If rowIndex >= _dgv.Rows.Count OrElse colIndex >= _dgv.Columns.Count Then Return
+            Dim rect As Rectangle = _dgv.GetCellDisplayRectangle(colIndex, rowIndex, True)
+            If rect.Width <= 0 OrElse rect.Height <= 0 Then Return
+            Dim cb As New ComboBox()
+            Dim restrict As Boolean = cell.Column.Style = ColumnStyle.DropDownValidate OrElse cell.Column.Style = ColumnStyle.DropDownList
+            Dim owner As Infragistics.Win.UltraWinEditors.UltraComboEditor = TryCast(If(cell.EditorComponent, cell.Column.EditorComponent), Infragistics.Win.UltraWinEditors.UltraComboEditor)
+            If owner IsNot Nothing AndAlso owner.DropDownStyle = DropDownStyle.DropDownList Then restrict = True
+            cb.DropDownStyle = If(restrict, ComboBoxStyle.DropDownList, ComboBoxStyle.DropDown)
+            For Each vi As ValueListItem In items
+                cb.Items.Add(vi)
+            Next
+            Dim v As Object = GetCellValue(cell)
+            Dim idx As Integer = items.IndexOfValue(v)
+            If idx >= 0 Then
+                cb.SelectedIndex = idx
+            ElseIf Not restrict AndAlso v IsNot Nothing AndAlso Not TypeOf v Is DBNull Then
+                cb.Text = v.ToString()
+            End If
+            cb.Bounds = New Rectangle(rect.X, rect.Y, Math.Max(rect.Width, 60), rect.Height)
+            _combo = cb
+            _comboCell = cell
+            _comboItems = items
+            _dgv.Controls.Add(cb)
+            AddHandler cb.SelectionChangeCommitted, Sub(s, e) BeginInvoke(New MethodInvoker(Sub() CloseCombo(True)))
+            AddHandler cb.Leave, Sub(s, e) CloseCombo(True)
+            AddHandler cb.KeyDown, Sub(s, e)
+                                       If e.KeyCode = Keys.Escape Then
+                                           CloseCombo(False)
+                                       ElseIf e.KeyCode = Keys.Enter OrElse e.KeyCode = Keys.Tab Then
+                                           CloseCombo(True)
+                                       End If
+                                   End Sub
+            cb.Focus()
+            If restrict Then cb.DroppedDown = True
+        End Sub
+
+        Private _closingCombo As Boolean
+        Private Sub CloseCombo(commit As Boolean)
+            If _combo Is Nothing OrElse _closingCombo Then Return
+            _closingCombo = True
+            Dim cb As ComboBox = _combo
+            Dim cell As UltraGridCell = _comboCell
+            Try
+                If commit AndAlso cell IsNot Nothing AndAlso cell.Row.GridRow.Index >= 0 Then
+                    Dim newValue As Object
+                    Dim vi As ValueListItem = TryCast(cb.SelectedItem, ValueListItem)
+                    If vi IsNot Nothing AndAlso (cb.DropDownStyle = ComboBoxStyle.DropDownList OrElse cb.Text = vi.DisplayText) Then
+                        newValue = vi.DataValue
+                    Else
+                        newValue = cb.Text
+                        For Each it As ValueListItem In _comboItems
+                            If String.Equals(it.DisplayText, cb.Text, StringComparison.CurrentCultureIgnoreCase) Then newValue = it.DataValue : Exit For
+                        Next
+                    End If
+                    Dim old As Object = GetCellValue(cell)
+                    _editText = cb.Text
+                    _inExitEdit = True
+                    _hasPending = False
+                    Dim args As New BeforeExitEditModeEventArgs(False, False)
+                    Try
+                        RaiseEvent BeforeExitEditMode(Me, args)
+                    Finally
+                        _inExitEdit = False
+                        _editText = Nothing
+                    End Try
+                    If _hasPending Then newValue = _pendingValue : _hasPending = False
+                    If Not args.Cancel AndAlso Not ValueListItemsCollection.ValuesEqual(old, newValue) Then
+                        Dim bu As New BeforeCellUpdateEventArgs(cell, newValue)
+                        RaiseEvent BeforeCellUpdate(Me, bu)
+                        If Not bu.Cancel Then
+                            WriteValue(cell, newValue)
+                            _dirtyRow = cell.Row.GridRow
+                            RaiseEvent AfterCellUpdate(Me, New CellEventArgs(cell))
+                        End If
+                    End If
+                End If
+            Finally
+                _combo = Nothing
+                _comboCell = Nothing
+                _comboItems = Nothing
+                Try
+                    _dgv.Controls.Remove(cb)
+                    cb.Dispose()
+                Catch ex As Exception
+                End Try
+                _closingCombo = False
+            End Try
+            If commit Then _dgv.Focus()
+        End Sub
+
+    End Class
+
+End Namespace
