@@ -94,7 +94,10 @@ Friend Class CompanyFile
     ''' <summary>Writes the data file to a temp file beside it, then renames it over the original.</summary>
     Public Sub Save()
         Dim tmp As String = Path & ".tmp" & Guid.NewGuid.ToString("N").Substring(0, 8)
-        Doc.Save(tmp, SaveOptions.DisableFormatting)
+        Dim settings As New Xml.XmlWriterSettings With {.OmitXmlDeclaration = Doc.Declaration Is Nothing, .Encoding = New Text.UTF8Encoding(False)}
+        Using w As Xml.XmlWriter = Xml.XmlWriter.Create(tmp, settings)
+            Doc.Save(w)
+        End Using
         Try
             File.Replace(tmp, Path, Nothing)
         Catch ex As Exception When TypeOf ex Is PlatformNotSupportedException OrElse TypeOf ex Is IOException
