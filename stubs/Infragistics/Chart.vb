@@ -398,7 +398,7 @@ Namespace Infragistics.Win.UltraWinChart
                 rows = CType(_dataSource, IList)
             End If
             If rows Is Nothing Then Return d
-            Dim props As PropertyDescriptorCollection = ListBindingHelper.GetListItemProperties(_dataSource)
+            Dim props As PropertyDescriptorCollection = Infragistics.Win.BindingHelper.GetItemProperties(_dataSource, Nothing)
             If props Is Nothing OrElse props.Count = 0 Then Return d
             Dim labelProp As PropertyDescriptor = Nothing
             Dim numeric As New List(Of PropertyDescriptor)

@@ -3,6 +3,7 @@
 
 Imports Infragistics.Win
 Imports System.Globalization
+Imports System.Data
 
 Namespace Infragistics.Win.UltraWinGrid
 
@@ -189,6 +190,7 @@ Namespace Infragistics.Win.UltraWinGrid
         Public Sub UpdateData()
             Try
                 If _dgv.IsCurrentCellInEditMode Then _dgv.EndEdit()
+                CommitDirtyRow()
                 Dim cm As CurrencyManager = GetCurrencyManager()
                 If cm IsNot Nothing Then cm.EndCurrentEdit()
             Catch ex As Exception
@@ -224,7 +226,7 @@ Namespace Infragistics.Win.UltraWinGrid
             _props = Nothing
             If _dataSource IsNot Nothing Then
                 Try
-                    _props = ListBindingHelper.GetListItemProperties(_dataSource, _dataMember, Nothing)
+                    _props = BindingHelper.GetItemProperties(_dataSource, _dataMember)
                 Catch ex As Exception
                     _props = Nothing
                 End Try
@@ -476,6 +478,7 @@ Namespace Infragistics.Win.UltraWinGrid
                     End If
                     ApplyFiltersLater()
                     ApplyOverrides()
+                    CheckRowCountLater()
                 Case ListChangedType.ItemChanged
                     If e.NewIndex >= 0 AndAlso e.NewIndex < _dgv.Rows.Count Then
                         Dim r As DataGridViewRow = _dgv.Rows(e.NewIndex)
@@ -485,6 +488,7 @@ Namespace Infragistics.Win.UltraWinGrid
                     ApplyFiltersLater()
                 Case ListChangedType.ItemDeleted
                     ApplyOverrides()
+                    CheckRowCountLater()
                 Case ListChangedType.Reset
                     ' DataBindingComplete follows.
             End Select
@@ -565,11 +569,22 @@ Namespace Infragistics.Win.UltraWinGrid
                 End If
                 r.Visible = visible
             Catch ex As Exception
+                ' The currency manager's position row cannot be hidden: move the position first.
                 Try
                     Dim cm As CurrencyManager = GetCurrencyManager()
-                    If cm IsNot Nothing Then cm.SuspendBinding()
-                    r.Visible = visible
-                    If cm IsNot Nothing Then cm.ResumeBinding()
+                    If cm Is Nothing Then Return
+                    Dim other As Integer = -1
+                    For i As Integer = 0 To Math.Min(cm.Count, _dgv.Rows.Count) - 1
+                        If i <> r.Index AndAlso _dgv.Rows(i).Visible AndAlso Not _dgv.Rows(i).IsNewRow Then other = i : Exit For
+                    Next
+                    If other >= 0 Then
+                        cm.Position = other
+                        r.Visible = visible
+                    Else
+                        cm.SuspendBinding()
+                        r.Visible = visible
+                        cm.ResumeBinding()
+                    End If
                 Catch ex2 As Exception
                 End Try
             End Try
@@ -583,6 +598,7 @@ Namespace Infragistics.Win.UltraWinGrid
             CloseCombo(True)
             Try
                 If _dgv.IsCurrentCellInEditMode Then _dgv.EndEdit()
+                CommitDirtyRow()
                 cm.EndCurrentEdit()
             Catch ex As Exception
             End Try
@@ -656,15 +672,52 @@ Namespace Infragistics.Win.UltraWinGrid
             _applyingFilters = True
             Try
                 Dim filters As ColumnFiltersCollection = Band0.ColumnFilters
-                For Each r As DataGridViewRow In _dgv.Rows
-                    If r.IsNewRow Then Continue For
+                Dim wanted As New List(Of Boolean)
+                Dim anyHidden As Boolean = False
+                For i As Integer = 0 To _dgv.Rows.Count - 1
+                    Dim r As DataGridViewRow = _dgv.Rows(i)
                     Dim ok As Boolean = True
+                    If Not r.IsNewRow Then
+                        Try
+                            ok = filters.RowPasses(Wrap(r))
+                        Catch ex As Exception
+                            ok = True
+                        End Try
+                    End If
+                    wanted.Add(ok)
+                    If Not ok AndAlso r.Visible Then anyHidden = True
+                Next
+                Dim cur As DataGridViewCell = _dgv.CurrentCell
+                If anyHidden AndAlso cur IsNot Nothing AndAlso cur.RowIndex >= 0 AndAlso cur.RowIndex < wanted.Count AndAlso Not wanted(cur.RowIndex) Then
+                    ' The current row is about to be hidden: commit it and move to a row that stays.
                     Try
-                        ok = filters.RowPasses(Wrap(r))
+                        If _dgv.IsCurrentCellInEditMode Then _dgv.EndEdit()
+                        If _dirtyRow IsNot Nothing Then CommitDirtyRow()
+                        Dim cm As CurrencyManager = GetCurrencyManager()
+                        If cm IsNot Nothing Then cm.EndCurrentEdit()
                     Catch ex As Exception
-                        ok = True
                     End Try
-                    SetRowVisible(r, ok)
+                    If _dgv.Rows.Count <> wanted.Count Then
+                        _applyingFilters = False
+                        ApplyFilters()
+                        Return
+                    End If
+                    Dim target As Integer = -1
+                    For i As Integer = 0 To wanted.Count - 1
+                        If wanted(i) AndAlso Not _dgv.Rows(i).IsNewRow Then target = i : Exit For
+                    Next
+                    Dim col As DataGridViewColumn = FirstVisibleColumn()
+                    Try
+                        If target >= 0 AndAlso col IsNot Nothing Then
+                            _dgv.CurrentCell = _dgv.Rows(target).Cells(col.Index)
+                        Else
+                            _dgv.CurrentCell = Nothing
+                        End If
+                    Catch ex As Exception
+                    End Try
+                End If
+                For i As Integer = 0 To Math.Min(wanted.Count, _dgv.Rows.Count) - 1
+                    SetRowVisible(_dgv.Rows(i), wanted(i))
                 Next
             Finally
                 _applyingFilters = False
@@ -1066,6 +1119,16 @@ Namespace Infragistics.Win.UltraWinGrid
             If r.IsNewRow Then Return
             _dirtyRow = r
             Dim cell As UltraGridCell = CellAt(e.RowIndex, e.ColumnIndex)
+            If _hasPending AndAlso _pendingCell IsNot Nothing Then
+                ' The value set in BeforeExitEditMode wins over the parsed editor text.
+                _hasPending = False
+                Dim pc As UltraGridCell = _pendingCell
+                _pendingCell = Nothing
+                Try
+                    WriteValue(pc, _pendingValue)
+                Catch ex As Exception
+                End Try
+            End If
             If cell IsNot Nothing Then RaiseEvent AfterCellUpdate(Me, New CellEventArgs(cell))
         End Sub
 
@@ -1073,14 +1136,43 @@ Namespace Infragistics.Win.UltraWinGrid
             If _suppressEvents > 0 OrElse e.RowIndex < 0 OrElse e.RowIndex >= _dgv.Rows.Count Then Return
             Dim r As DataGridViewRow = _dgv.Rows(e.RowIndex)
             If _dirtyRow IsNot r Then Return
+            CommitDirtyRow()
+        End Sub
+
+        ''' <summary>Commits the row changed last (if any) to the source and raises AfterRowUpdate.</summary>
+        Friend Sub CommitDirtyRow()
+            Dim r As DataGridViewRow = _dirtyRow
             _dirtyRow = Nothing
-            If r.IsNewRow Then Return
+            If r Is Nothing OrElse r.IsNewRow OrElse r.Index < 0 OrElse r.DataGridView IsNot _dgv Then Return
             Try
                 Dim cm As CurrencyManager = GetCurrencyManager()
-                If cm IsNot Nothing AndAlso cm.Position = e.RowIndex Then cm.EndCurrentEdit()
+                If cm IsNot Nothing AndAlso cm.Position = r.Index Then cm.EndCurrentEdit()
+                Dim drv As DataRowView = TryCast(r.DataBoundItem, DataRowView)
+                If drv IsNot Nothing AndAlso (drv.IsEdit OrElse drv.IsNew) Then drv.EndEdit()
             Catch ex As Exception
             End Try
             RaiseEvent AfterRowUpdate(Me, New RowEventArgs(Wrap(r)))
+            CheckRowCountLater()
+        End Sub
+
+        Private _countCheckQueued As Boolean
+        ''' <summary>Mono's DataGridView can show a committed new row twice; rebind rows when counts disagree.</summary>
+        Private Sub CheckRowCountLater()
+            If _countCheckQueued OrElse Not IsHandleCreated Then Return
+            _countCheckQueued = True
+            BeginInvoke(New MethodInvoker(Sub()
+                                              _countCheckQueued = False
+                                              Dim cm As CurrencyManager = GetCurrencyManager()
+                                              If cm Is Nothing OrElse _dgv.IsCurrentCellInEditMode Then Return
+                                              Dim expected As Integer = cm.Count + If(_dgv.AllowUserToAddRows, 1, 0)
+                                              If _dgv.Rows.Count <> expected Then
+                                                  Try
+                                                      cm.Refresh()
+                                                  Catch ex As Exception
+                                                  End Try
+                                                  AfterBinding()
+                                              End If
+                                          End Sub))
         End Sub
 
         Private Sub Dgv_UserAddedRow(sender As Object, e As DataGridViewRowEventArgs)

@@ -576,11 +576,24 @@ Namespace Infragistics.Win.UltraWinToolbars
                 Return
             End If
             _rebuildPending = True
+            If _posted Then Return
+            For Each a As UltraToolbarsDockArea In _areas
+                If a.IsHandleCreated AndAlso Not a.IsDisposed Then
+                    _posted = True
+                    a.BeginInvoke(New MethodInvoker(Sub()
+                                                        _posted = False
+                                                        RebuildIfPending()
+                                                    End Sub))
+                    Return
+                End If
+            Next
             If Not _idleHooked Then
                 _idleHooked = True
                 AddHandler Application.Idle, AddressOf OnIdle
             End If
         End Sub
+
+        Private _posted As Boolean
 
         Private Sub OnIdle(sender As Object, e As EventArgs)
             RemoveHandler Application.Idle, AddressOf OnIdle
@@ -611,7 +624,8 @@ Namespace Infragistics.Win.UltraWinToolbars
                 indexOf(ordered(i)) = i
             Next
             ordered.Sort(Function(a, b)
-                             Dim c As Integer = a.DockedRow.CompareTo(b.DockedRow)
+                             Dim c As Integer = b.IsMainMenuBar.CompareTo(a.IsMainMenuBar)
+                             If c = 0 Then c = a.DockedRow.CompareTo(b.DockedRow)
                              If c = 0 Then c = a.DockedColumn.CompareTo(b.DockedColumn)
                              If c = 0 Then c = indexOf(a).CompareTo(indexOf(b))
                              Return c

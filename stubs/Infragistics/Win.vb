@@ -330,3 +330,34 @@ Namespace Infragistics.UltraChart.Core.Layout
         End Sub
     End Class
 End Namespace
+
+Namespace Infragistics.Win
+    ''' <summary>Finds the item properties of a data source (+ member) the way the grid binding sees them.</summary>
+    Friend NotInheritable Class BindingHelper
+        Private Sub New()
+        End Sub
+
+        Friend Shared Function GetItemProperties(dataSource As Object, dataMember As String) As PropertyDescriptorCollection
+            If dataSource Is Nothing Then Return Nothing
+            Try
+                Dim list As Object = ListBindingHelper.GetList(dataSource)
+                If String.IsNullOrEmpty(dataMember) Then
+                    If TypeOf list Is ITypedList Then Return CType(list, ITypedList).GetItemProperties(Nothing)
+                    Return ListBindingHelper.GetListItemProperties(list)
+                End If
+                Dim parentProps As PropertyDescriptorCollection = GetItemProperties(dataSource, Nothing)
+                Dim pd As PropertyDescriptor = If(parentProps IsNot Nothing, parentProps.Find(dataMember, True), Nothing)
+                If pd Is Nothing Then Return Nothing
+                If TypeOf list Is ITypedList Then
+                    Dim r As PropertyDescriptorCollection = CType(list, ITypedList).GetItemProperties(New PropertyDescriptor() {pd})
+                    If r IsNot Nothing AndAlso r.Count > 0 Then Return r
+                End If
+                Dim t As Type = ListBindingHelper.GetListItemType(pd.PropertyType)
+                If t Is Nothing OrElse t Is pd.PropertyType Then Return Nothing
+                Return TypeDescriptor.GetProperties(t)
+            Catch ex As Exception
+                Return Nothing
+            End Try
+        End Function
+    End Class
+End Namespace
