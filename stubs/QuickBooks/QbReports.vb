@@ -225,8 +225,8 @@ Friend Module QbReports
         Return b.Finish
     End Function
 
-    ''' <summary>Sub-jobs first, then the job's own column ("Name - Other" when sub-jobs have lines too);
-    ''' titles are the name, then "(Parent)", "(Grandparent)", ...</summary>
+    ''' <summary>Sub-jobs first, then the job's own column. Titles: the name, "(Parent)", "(Grandparent)", ...;
+    ''' when sub-jobs have lines too: "Name - Other", "(Name)", "(Parent)", ...</summary>
     Private Sub AddJobColumns(b As ReportBuilder, n As ListNode, withLines As HashSet(Of ListNode), cols As List(Of KeyValuePair(Of ListNode, Integer)))
         If Not withLines.Any(Function(j) j.IsUnder(n)) Then Return
         Dim childHas As Boolean = False
@@ -235,8 +235,9 @@ Friend Module QbReports
             AddJobColumns(b, c, withLines, cols)
         Next
         If Not withLines.Contains(n) Then Return
+        ' An "Other" column sits under its own job's heading, so that heading comes first.
         Dim titles As New List(Of String) From {If(childHas, n.Name & " - Other", n.Name)}
-        Dim p As ListNode = n.Parent
+        Dim p As ListNode = If(childHas, n, n.Parent)
         While p IsNot Nothing
             titles.Add("(" & p.Name & ")")
             p = p.Parent
