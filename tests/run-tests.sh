@@ -8,8 +8,8 @@ dotnet build OBTELIN.sln -c Debug -nologo -v q || { echo "0 passed, 1 failed"; e
 PKGS="${NUGET_PACKAGES:-$(dotnet nuget locals global-packages --list | sed -n 's/^global-packages: *//p')}"
 XUNIT="${PKGS%/}/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 mkdir -p TestResults
-RUN=(mono "$XUNIT" tests/bin/Debug/net48/CALTATEC.OBTELIN.Tests.dll -nologo -noColor -parallel none -xml TestResults/xunit.xml)
-if [ -z "${DISPLAY:-}" ]; then RUN=(xvfb-run -a "${RUN[@]}"); fi
+RUN=(mono "$XUNIT" tests/bin/Debug/net48/CALTATEC.OBTELIN.Tests.dll -nologo -noColor -noshadow -parallel none -xml TestResults/xunit.xml)
+RUN=(xvfb-run -a -s "-screen 0 1280x1024x24" "${RUN[@]}")
 "${RUN[@]}"
 rc=$?
 if [ -f TestResults/xunit.xml ]; then
