@@ -236,9 +236,32 @@ Namespace Infragistics.Win.UltraWinGrid
             Try
                 _dgv.DataSource = Nothing
                 BuildGridColumns()
+                If _childSource IsNot Nothing Then
+                    RemoveHandler _childSource.ListChanged, AddressOf Child_ListChanged
+                    _childSource = Nothing
+                End If
                 If _dataSource IsNot Nothing Then
-                    _dgv.DataMember = _dataMember
-                    _dgv.DataSource = _dataSource
+                    If TypeOf _dataSource Is BindingSource AndAlso _dataMember.Length > 0 Then
+                        ' A chained BindingSource follows the parent's data (Mono's related currency
+                        ' managers do not when the parent's DataSource is replaced).
+                        _childSource = New BindingSource()
+                        _childList = Nothing
+                        ResolveChildList()
+                        AddHandler _childSource.ListChanged, AddressOf Child_ListChanged
+                        If _hookedParent IsNot _dataSource Then
+                            If _hookedParent IsNot Nothing Then
+                                RemoveHandler _hookedParent.ListChanged, AddressOf Parent_Changed
+                                RemoveHandler _hookedParent.CurrentChanged, AddressOf Parent_Changed
+                            End If
+                            _hookedParent = CType(_dataSource, BindingSource)
+                            AddHandler _hookedParent.ListChanged, AddressOf Parent_Changed
+                            AddHandler _hookedParent.CurrentChanged, AddressOf Parent_Changed
+                        End If
+                        _dgv.DataSource = _childSource
+                    Else
+                        _dgv.DataMember = _dataMember
+                        _dgv.DataSource = _dataSource
+                    End If
                 End If
             Finally
                 _suppressEvents -= 1
@@ -415,7 +438,67 @@ Namespace Infragistics.Win.UltraWinGrid
 
         ' ------------------------------------------------------------ list / rows
 
+        Private _childSource As BindingSource
+        Private _childList As Object
+        Private _hookedParent As BindingSource
+
+        ''' <summary>Points the grid's own BindingSource at parent.Current's DataMember list.</summary>
+        Private Function ResolveChildList() As Boolean
+            Dim parent As BindingSource = TryCast(_dataSource, BindingSource)
+            If parent Is Nothing OrElse _childSource Is Nothing Then Return False
+            Dim list As Object = Nothing
+            Try
+                Dim cur As Object = parent.Current
+                If cur IsNot Nothing AndAlso Not TypeOf cur Is Type Then
+                    Dim pd As PropertyDescriptor = TypeDescriptor.GetProperties(cur).Find(_dataMember, True)
+                    If pd IsNot Nothing Then list = pd.GetValue(cur)
+                End If
+            Catch ex As Exception
+            End Try
+            If list Is _childList AndAlso list IsNot Nothing Then Return False
+            _childList = list
+            _suppressEvents += 1
+            Try
+                If list IsNot Nothing Then
+                    _childSource.DataSource = list
+                Else
+                    Dim t As Type = Nothing
+                    Try
+                        Dim ppd As PropertyDescriptor = TypeDescriptor.GetProperties(If(TryCast(parent.DataSource, Type), GetType(Object))).Find(_dataMember, True)
+                        If ppd IsNot Nothing Then t = ListBindingHelper.GetListItemType(ppd.PropertyType)
+                    Catch ex As Exception
+                    End Try
+                    _childSource.DataSource = t
+                End If
+            Catch ex As Exception
+            Finally
+                _suppressEvents -= 1
+            End Try
+            Return True
+        End Function
+
+        Private Sub Parent_Changed(sender As Object, e As EventArgs)
+            If _childSource Is Nothing Then Return
+            If ResolveChildList() Then
+                If IsHandleCreated Then BeginInvoke(New MethodInvoker(AddressOf AfterBinding)) Else AfterBinding()
+            End If
+        End Sub
+
+        Private Sub Child_ListChanged(sender As Object, e As ListChangedEventArgs)
+            If e.ListChangedType = ListChangedType.Reset AndAlso Not _afterBindingRunning Then
+                If _props Is Nothing OrElse _props.Count = 0 Then
+                    _props = BindingHelper.GetItemProperties(_dataSource, _dataMember)
+                    If _props IsNot Nothing AndAlso _props.Count > 0 Then
+                        MergeColumns()
+                        RebuildColumns()
+                    End If
+                End If
+                If IsHandleCreated Then BeginInvoke(New MethodInvoker(AddressOf AfterBinding)) Else AfterBinding()
+            End If
+        End Sub
+
         Friend Function GetCurrencyManager() As CurrencyManager
+            If _childSource IsNot Nothing Then Return _childSource.CurrencyManager
             If _dataSource Is Nothing Then Return Nothing
             Dim bc As BindingContext = _dgv.BindingContext
             If bc Is Nothing Then bc = Me.BindingContext
@@ -602,7 +685,16 @@ Namespace Infragistics.Win.UltraWinGrid
                 cm.EndCurrentEdit()
             Catch ex As Exception
             End Try
-            cm.AddNew()
+            Try
+                cm.AddNew()
+            Catch ex As Exception
+                ' The view lagged behind its list: resynchronise and go on with the added item.
+                Try
+                    cm.Refresh()
+                Catch ex2 As Exception
+                End Try
+                AfterBinding()
+            End Try
             Dim idx As Integer = cm.Position
             If idx < 0 OrElse idx >= _dgv.Rows.Count Then Return Nothing
             Dim r As DataGridViewRow = _dgv.Rows(idx)

@@ -49,7 +49,7 @@ Public Class RequestProcessor2
                 If Not File.Exists(path) Then Throw New COMException("Could not find the QuickBooks company data file """ & qbFileName & """.")
             Else
                 path = DefaultCompanyPath()
-                If path Is Nothing Then Throw New COMException("Could not start a session: no QuickBooks company file is open.")
+                If path Is Nothing Then Throw New COMException("Could not start a session: no QuickBooks company file is open (QBSTUB_COMPANY_FILE=""" & Environment.GetEnvironmentVariable("QBSTUB_COMPANY_FILE") & """ does not exist, and there is no QBStubCompany.xml beside Interop.QBXMLRP2.dll).")
             End If
             Dim cf As CompanyFile = CompanyFile.Open(path)
             If cf.Flag("authDenied") Then
