@@ -10,6 +10,7 @@
 ' Optional root attributes of the data file: failOpenConnection="true", authDenied="true",
 ' delayMs="N", today="yyyy-MM-dd". QBSTUB_LENIENT_MACROS=1 maps the project's non-qbXML macro and
 ' account type names (ThisYear, LastQuarter, Fixed, ...) to qbXML ones instead of failing.
+' QBSTUB_TRACE=<file> appends every request and response (or exception) to that file.
 Imports System.IO
 Imports System.Runtime.InteropServices
 
@@ -81,7 +82,17 @@ Public Class RequestProcessor2
             Dim cf As CompanyFile = CompanyFile.Open(path)
             Dim delay As Integer
             If Integer.TryParse(cf.RootAttr("delayMs"), delay) AndAlso delay > 0 Then Threading.Thread.Sleep(delay)
-            Return QbxmlAnswer.Answer(cf, inputRequest)
+            Dim trace As String = Environment.GetEnvironmentVariable("QBSTUB_TRACE")
+            If String.IsNullOrEmpty(trace) Then Return QbxmlAnswer.Answer(cf, inputRequest)
+            File.AppendAllText(trace, "=== " & DateTime.Now.ToString("HH:mm:ss.fff") & " request" & vbLf & inputRequest & vbLf)
+            Try
+                Dim answer As String = QbxmlAnswer.Answer(cf, inputRequest)
+                File.AppendAllText(trace, "=== response" & vbLf & answer & vbLf)
+                Return answer
+            Catch ex As Exception
+                File.AppendAllText(trace, "=== " & ex.GetType.Name & ": " & ex.Message & vbLf)
+                Throw
+            End Try
         End SyncLock
     End Function
 
