@@ -459,6 +459,15 @@ Namespace Infragistics.Win.UltraWinGrid
             _childList = list
             _suppressEvents += 1
             Try
+                If _dgv.DataSource Is _childSource Then
+                    ' Mono's grid does not survive a data source swap under it: unbind, then bind a fresh source.
+                    _dgv.DataSource = Nothing
+                    RemoveHandler _childSource.ListChanged, AddressOf Child_ListChanged
+                    _childSource = New BindingSource()
+                    AddHandler _childSource.ListChanged, AddressOf Child_ListChanged
+                    BuildGridColumns()
+                    _rebindChild = True
+                End If
                 If list IsNot Nothing Then
                     _childSource.DataSource = list
                 Else
@@ -474,8 +483,16 @@ Namespace Infragistics.Win.UltraWinGrid
             Finally
                 _suppressEvents -= 1
             End Try
+            If _rebindChild Then
+                _rebindChild = False
+                _wrappers.Clear()
+                _dgv.DataSource = _childSource
+                ApplyOverrides()
+            End If
             Return True
         End Function
+
+        Private _rebindChild As Boolean
 
         Private Sub Parent_Changed(sender As Object, e As EventArgs)
             If _childSource Is Nothing Then Return
