@@ -85,9 +85,16 @@ Friend Class CompanyFile
     Public Sub Refresh()
         Dim stamp As DateTime = File.GetLastWriteTimeUtc(Path)
         If Doc Is Nothing OrElse stamp <> _Stamp Then
-            Doc = XDocument.Load(Path, LoadOptions.PreserveWhitespace)
-            _Stamp = stamp
-            BuildIndex()
+            ' A file that cannot be read is reported as QuickBooks reports a damaged company file:
+            ' a COMException, which the program shows instead of waiting for a session forever.
+            Try
+                Doc = XDocument.Load(Path, LoadOptions.PreserveWhitespace)
+                _Stamp = stamp
+                BuildIndex()
+            Catch ex As Exception When Not TypeOf ex Is Runtime.InteropServices.COMException
+                Doc = Nothing
+                Throw New Runtime.InteropServices.COMException("The company data file """ & Path & """ could not be read: " & ex.Message)
+            End Try
         End If
     End Sub
 
