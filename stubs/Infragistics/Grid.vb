@@ -590,7 +590,9 @@ Namespace Infragistics.Win.UltraWinGrid
                     ApplyOverrides()
                     CheckRowCountLater()
                 Case ListChangedType.Reset
-                    ' DataBindingComplete follows.
+                    If _suppressEvents = 0 AndAlso Not _afterBindingRunning Then
+                        If IsHandleCreated Then BeginInvoke(New MethodInvoker(AddressOf AfterBinding)) Else AfterBinding()
+                    End If
             End Select
         End Sub
 

@@ -653,6 +653,13 @@ Namespace Infragistics.Win.UltraWinToolbars
                 a.SetStrips(byArea(a))
                 a.Visible = _visible
             Next
+            ' A popup container's control shows only in its drop-down.
+            For Each t As ToolBase In _tools
+                Dim pc As PopupControlContainerTool = TryCast(t, PopupControlContainerTool)
+                If pc Is Nothing Then Continue For
+                Dim c As Control = pc.Control
+                If c IsNot Nothing AndAlso c IsNot _popupControl Then c.Visible = False
+            Next
         End Sub
 
         Private Function FindArea(pos As DockedPosition) As UltraToolbarsDockArea
