@@ -92,6 +92,15 @@ Friend Module QbWrites
         Next
         SetChild(acc.El, "EditSequence", NewSequence(current))
         SetChild(acc.El, "TimeModified", CompanyFile.Stamp)
+        ' As in QuickBooks, an inactive parent makes its sub-accounts inactive too (otherwise the
+        ' active list would hold sub-accounts whose parent it leaves out).
+        If String.Equals(CStr(m.Element("IsActive")), "false", StringComparison.OrdinalIgnoreCase) Then
+            For Each s As ListNode In cf.Accounts.Where(Function(a) a IsNot acc AndAlso a.IsUnder(acc) AndAlso a.IsActive)
+                SetChild(s.El, "IsActive", "false")
+                SetChild(s.El, "EditSequence", NewSequence(CStr(s.El.Element("EditSequence"))))
+                SetChild(s.El, "TimeModified", CompanyFile.Stamp)
+            Next
+        End If
         cf.Save()
         Dim r As New RqResult
         r.Items.Add(QbxmlAnswer.Shape(QbxmlAnswer.RetOf(CompanyFile.Find(cf.Accounts, id), True), rq))
