@@ -135,7 +135,7 @@ Public Class CompanySetupWizard
             ' The "cm" prefix must be registered against this document's NameTable after every
             ' load, because all cm: XPath queries use nm.
             nm = New Xml.XmlNamespaceManager(_Model.NameTable)
-            nm.AddNamespace("cm", "http://schemas.costmodel.example/CostModel")
+            nm.AddNamespace("cm", CostModel.NAMESPACE_URI)
             ShowModel()
         Catch ex As Exception
             SetError(ex.Message)
@@ -148,7 +148,7 @@ Public Class CompanySetupWizard
             _Model = New Xml.XmlDocument
             _Model.Load(x)
             nm = New Xml.XmlNamespaceManager(_Model.NameTable)
-            nm.AddNamespace("cm", "http://schemas.costmodel.example/CostModel")
+            nm.AddNamespace("cm", CostModel.NAMESPACE_URI)
             ShowModel()
         Catch ex As Exception
             SetError("Error loading company template. {0}", ex.Message)

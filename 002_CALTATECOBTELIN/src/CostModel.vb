@@ -3,7 +3,7 @@ Imports System.Text.RegularExpressions
 Imports System.Xml
 
 <Serializable()> Public Class CostModel : Inherits ModelElement
-    Public Const NAMESPACE_URI As String = "http://schemas.costmodel.example/CostModel"
+    Public Const NAMESPACE_URI As String = "http://schemas.syrofen.com/CostModel"
     Public Const NAMESPACE_PREFIX As String = "cm"
     Public Const MAX_SELECTED_JOBS As Integer = 5000
 
