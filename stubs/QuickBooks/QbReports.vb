@@ -390,18 +390,16 @@ Friend Module QbReports
         Return "PT" & (minutes \ 60).ToString(Inv) & "H" & (minutes Mod 60).ToString(Inv) & "M"
     End Function
 
-    ''' <summary>Time: posting lines whose name is an employee and that carry a quantity (hours).</summary>
+    ''' <summary>Time by job: posting lines with a job whose name is an employee and that carry a quantity (hours).</summary>
     Private Function TimeReport(cf As CompanyFile, rq As XElement) As RqResult
         Dim type As String = CStr(rq.Element("TimeReportType"))
         Dim empNames As New HashSet(Of String)(cf.Employees.Select(Function(e) e.Name), StringComparer.OrdinalIgnoreCase)
-        Dim lines As List(Of PostingLine) = Filtered(cf, rq, True).Where(Function(l) l.Qty.HasValue AndAlso empNames.Contains(If(l.Name, ""))).ToList
-        Dim titles As New Dictionary(Of String, String) From {{"TimeByJobSummary", "Time by Job Summary"}, {"TimeByJobDetail", "Time by Job Detail"},
-                                                              {"TimeByName", "Time by Name"}, {"TimeByItem", "Time by Item"}}
-        Dim b As New ReportBuilder(titles(type), Subtitle(QbDates.RequestPeriod(cf, rq)), Nothing)
+        Dim lines As List(Of PostingLine) = Filtered(cf, rq, True).Where(Function(l) l.Qty.HasValue AndAlso l.Job IsNot Nothing AndAlso empNames.Contains(If(l.Name, ""))).ToList
+        If type <> "TimeByJobSummary" AndAlso type <> "TimeByJobDetail" Then Return QbxmlAnswer.Unsupported(rq.Name.LocalName & " " & type)
+        Dim b As New ReportBuilder(If(type = "TimeByJobDetail", "Time by Job Detail", "Time by Job Summary"), Subtitle(QbDates.RequestPeriod(cf, rq)), Nothing)
         b.Col("STRTYPE", "Label")
         Dim hours As Func(Of IEnumerable(Of PostingLine), String) = Function(ls) Duration(ls.Sum(Function(l) l.Qty.Value))
         If type = "TimeByJobDetail" Then
-            lines = lines.Where(Function(l) l.Job IsNot Nothing).ToList
             b.Col("DATETYPE", "Date", "Date") : b.Col("STRTYPE", "Name", "Name") : b.Col("STRTYPE", "Item", "Service Item") : b.Col("DURATIONTYPE", "Duration", "Duration")
             Dim g As New GroupWriter With {.B = b, .Lines = lines, .RowType = "customer", .KeyOf = Function(l) l.Job,
                 .RowValue = Function(n) n.FullName, .Label = Function(n) n.Name,
@@ -413,44 +411,13 @@ Friend Module QbReports
             b.SumRow("TotalRow", New Cells From {{1, "TOTAL"}, {5, hours(lines)}})
             Return b.Finish
         End If
-        ' Summaries: one row per job, employee or item; employee columns when SummarizeColumnsBy=Employee.
-        Dim byEmployee As Boolean = CStr(rq.Element("SummarizeColumnsBy")) = "Employee"
-        Dim empCols As New List(Of KeyValuePair(Of String, Integer))
-        If byEmployee Then
-            For Each e As ListNode In cf.Employees.Where(Function(x) lines.Any(Function(l) String.Equals(l.Name, x.Name, StringComparison.OrdinalIgnoreCase)))
-                empCols.Add(New KeyValuePair(Of String, Integer)(e.Name, b.Col("DURATIONTYPE", "Duration", e.Name)))
-            Next
-        End If
+        ' TimeByJobSummary: one row per customer:job with time, then the total.
         Dim totalCol As Integer = b.Col("DURATIONTYPE", "Duration", "TOTAL")
-        Dim rowCells As Func(Of String, IEnumerable(Of PostingLine), Cells) =
-            Function(label, ls)
-                Dim r As New Cells From {{1, label}}
-                For Each ec As KeyValuePair(Of String, Integer) In empCols
-                    Dim mine As List(Of PostingLine) = ls.Where(Function(l) String.Equals(l.Name, ec.Key, StringComparison.OrdinalIgnoreCase)).ToList
-                    If mine.Count > 0 Then r.Add(ec.Value, hours(mine))
-                Next
-                r.Add(totalCol, hours(ls))
-                Return r
-            End Function
-        Select Case type
-            Case "TimeByJobSummary"
-                lines = lines.Where(Function(l) l.Job IsNot Nothing).ToList
-                For Each j As ListNode In cf.Customers
-                    Dim own As List(Of PostingLine) = lines.Where(Function(l) l.Job Is j).ToList
-                    If own.Count > 0 Then b.DataRow("customer", j.FullName, rowCells(j.FullName, own))
-                Next
-            Case "TimeByName"
-                For Each e As ListNode In cf.Employees
-                    Dim own As List(Of PostingLine) = lines.Where(Function(l) String.Equals(l.Name, e.Name, StringComparison.OrdinalIgnoreCase)).ToList
-                    If own.Count > 0 Then b.DataRow("employee", e.Name, rowCells(e.Name, own))
-                Next
-            Case Else
-                For Each item As String In lines.Select(Function(l) If(l.Item, "")).Distinct.OrderBy(Function(s) s, StringComparer.OrdinalIgnoreCase)
-                    Dim own As List(Of PostingLine) = lines.Where(Function(l) If(l.Item, "") = item).ToList
-                    b.DataRow("item", item, rowCells(If(item = "", "No item", item), own))
-                Next
-        End Select
-        b.SumRow("TotalRow", rowCells("TOTAL", lines))
+        For Each j As ListNode In cf.Customers
+            Dim own As List(Of PostingLine) = lines.Where(Function(l) l.Job Is j).ToList
+            If own.Count > 0 Then b.DataRow("customer", j.FullName, New Cells From {{1, j.FullName}, {totalCol, hours(own)}})
+        Next
+        b.SumRow("TotalRow", New Cells From {{1, "TOTAL"}, {totalCol, hours(lines)}})
         Return b.Finish
     End Function
 End Module
