@@ -1,6 +1,6 @@
 ' Stand-in for QuickBooks (a host program that cannot run here), answering from a company data
 ' file: the reports, computed from the file's <Posting> lines only (ProfitAndLossStandard, by
-' customer/job, BalanceSheetPrevYearComp/Standard, CustomTxnDetail, the time reports).
+' customer/job, BalanceSheetPrevYearComp/Standard, CustomTxnDetail, TimeByJobSummary/Detail).
 ' Layout rules the program's readers rely on: every P&L DataRow has ColData colID 2; custom-detail
 ' DataRows never carry colID 1; TextRow opens a group and SubtotalRow closes it; RowData/@value is
 ' the customer:job full name or the account display name ("6000 · Payroll Expenses:6010 · ...").

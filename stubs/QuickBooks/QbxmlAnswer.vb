@@ -75,7 +75,7 @@ Friend Module QbxmlAnswer
     Public Function Answer(cf As CompanyFile, requestXml As String) As String
         Dim doc As XDocument
         Try
-            doc = XDocument.Parse(requestXml)
+            doc = XDocument.Parse(If(requestXml, ""))
         Catch ex As Xml.XmlException
             Throw ParseError(ex.Message)
         End Try
