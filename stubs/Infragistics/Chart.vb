@@ -271,12 +271,6 @@ Namespace Infragistics.Win.UltraWinChart
         Private _dataSource As Object
         Private _columnChart As ColumnChartAppearance = New ColumnChartAppearance()
         Private _pieChart As PieChartAppearance = New PieChartAppearance()
-        Private ReadOnly _axis As New AxisAppearance()
-        Private ReadOnly _titleTop As New TitleAppearance()
-        Private ReadOnly _tooltips As New TooltipAppearance()
-        Private ReadOnly _legend As New LegendAppearance()
-        Private ReadOnly _colorModel As New ColorAppearance()
-        Private ReadOnly _effects As New EffectsAppearance()
 
         Private Shared ReadOnly Palette As Color() = {Color.FromArgb(79, 129, 189), Color.FromArgb(192, 80, 77), Color.FromArgb(155, 187, 89),
             Color.FromArgb(128, 100, 162), Color.FromArgb(75, 172, 198), Color.FromArgb(247, 150, 70), Color.FromArgb(44, 77, 117),
@@ -323,36 +317,12 @@ Namespace Infragistics.Win.UltraWinChart
                 Invalidate()
             End Set
         End Property
-        Public ReadOnly Property Axis As AxisAppearance
-            Get
-                Return _axis
-            End Get
-        End Property
-        Public ReadOnly Property TitleTop As TitleAppearance
-            Get
-                Return _titleTop
-            End Get
-        End Property
-        Public ReadOnly Property Tooltips As TooltipAppearance
-            Get
-                Return _tooltips
-            End Get
-        End Property
-        Public ReadOnly Property Legend As LegendAppearance
-            Get
-                Return _legend
-            End Get
-        End Property
-        Public ReadOnly Property ColorModel As ColorAppearance
-            Get
-                Return _colorModel
-            End Get
-        End Property
-        Public ReadOnly Property Effects As EffectsAppearance
-            Get
-                Return _effects
-            End Get
-        End Property
+        Public ReadOnly Property Axis As New AxisAppearance()
+        Public ReadOnly Property TitleTop As New TitleAppearance()
+        Public ReadOnly Property Tooltips As New TooltipAppearance()
+        Public ReadOnly Property Legend As New LegendAppearance()
+        Public ReadOnly Property ColorModel As New ColorAppearance()
+        Public ReadOnly Property Effects As New EffectsAppearance()
 
         ''' <summary>Back to a column chart; the column chart's chart-text entries are kept.</summary>
         Public Sub ResetChartType()

@@ -13,7 +13,6 @@ Namespace Infragistics.Win.UltraWinEditors
 
     Public Class DefaultEditorOwner
         Inherits EmbeddableEditorOwnerBase
-        Private ReadOnly _settings As DefaultEditorOwnerSettings
         Public Sub New()
             Me.New(New DefaultEditorOwnerSettings())
         End Sub
@@ -21,10 +20,6 @@ Namespace Infragistics.Win.UltraWinEditors
             _settings = If(settings, New DefaultEditorOwnerSettings())
         End Sub
         Public ReadOnly Property Settings As DefaultEditorOwnerSettings
-            Get
-                Return _settings
-            End Get
-        End Property
         Friend Overrides ReadOnly Property FormatString As String
             Get
                 Return _settings.Format

@@ -20,8 +20,6 @@ Namespace Infragistics.Win.UltraWinGrid
 
         Private ReadOnly _dgv As GridView
         Private ReadOnly _layout As UltraGridLayout
-        Private ReadOnly _rows As RowsCollection
-        Private ReadOnly _selected As Selected
         Private ReadOnly _wrappers As New Dictionary(Of DataGridViewRow, UltraGridRow)
         Private _dataSource As Object
         Private _dataMember As String = ""
@@ -112,15 +110,7 @@ Namespace Infragistics.Win.UltraWinGrid
             End Get
         End Property
         Public ReadOnly Property Rows As RowsCollection
-            Get
-                Return _rows
-            End Get
-        End Property
         Public ReadOnly Property Selected As Selected
-            Get
-                Return _selected
-            End Get
-        End Property
 
         Public Property DataSource As Object
             Get

@@ -236,7 +236,6 @@ Namespace Infragistics.Win.UltraWinGrid
 
     Public Class UltraGridLayout
         Private ReadOnly _grid As UltraGrid
-        Private ReadOnly _bands As BandsCollection
         Private ReadOnly _override As New UltraGridOverride()
         Private ReadOnly _empty As New EmptyRowSettings()
         Private ReadOnly _groupBy As New GroupByBox()
@@ -246,10 +245,6 @@ Namespace Infragistics.Win.UltraWinGrid
             _override.Owner = grid
         End Sub
         Public ReadOnly Property Bands As BandsCollection
-            Get
-                Return _bands
-            End Get
-        End Property
         Public ReadOnly Property BandsSerializer As BandsCollection
             Get
                 Return _bands
@@ -323,7 +318,6 @@ Namespace Infragistics.Win.UltraWinGrid
 
     Public Class UltraGridBand
         Private ReadOnly _key As String
-        Private ReadOnly _columns As ColumnsCollection
         Private ReadOnly _override As New UltraGridOverride()
         Private ReadOnly _filters As ColumnFiltersCollection
         Private _grid As UltraGrid
@@ -352,10 +346,6 @@ Namespace Infragistics.Win.UltraWinGrid
             End Get
         End Property
         Public ReadOnly Property Columns As ColumnsCollection
-            Get
-                Return _columns
-            End Get
-        End Property
         Public ReadOnly Property Override As UltraGridOverride
             Get
                 Return _override
@@ -454,7 +444,6 @@ Namespace Infragistics.Win.UltraWinGrid
         Private ReadOnly _column As UltraGridColumn
         Private _caption As String
         Private _visiblePosition As Integer = -1
-        Private ReadOnly _appearance As New Infragistics.Win.Appearance()
         Friend Sub New(column As UltraGridColumn)
             _column = column
         End Sub
@@ -477,17 +466,12 @@ Namespace Infragistics.Win.UltraWinGrid
                 _column.Changed()
             End Set
         End Property
-        Public ReadOnly Property Appearance As Infragistics.Win.Appearance
-            Get
-                Return _appearance
-            End Get
-        End Property
+        Public ReadOnly Property Appearance As New Infragistics.Win.Appearance()
     End Class
 
     ''' <summary>A grid column. New(key) is bound; New(key, n) is unbound unless the data has that key.</summary>
     Public Class UltraGridColumn
         Private ReadOnly _key As String
-        Private ReadOnly _header As ColumnHeader
         Private _hidden As Boolean
         Private _width As Integer = 100
         Private _minWidth As Integer
@@ -524,10 +508,6 @@ Namespace Infragistics.Win.UltraWinGrid
             End Get
         End Property
         Public ReadOnly Property Header As ColumnHeader
-            Get
-                Return _header
-            End Get
-        End Property
         Public Property Hidden As Boolean
             Get
                 Return _hidden
@@ -873,15 +853,10 @@ Namespace Infragistics.Win.UltraWinGrid
     End Class
 
     Public Class Selected
-        Private ReadOnly _rows As SelectedRowsCollection
         Friend Sub New(grid As UltraGrid)
             _rows = New SelectedRowsCollection(grid)
         End Sub
         Public ReadOnly Property Rows As SelectedRowsCollection
-            Get
-                Return _rows
-            End Get
-        End Property
     End Class
 
     ' ---------------------------------------------------------------- filters

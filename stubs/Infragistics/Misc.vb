@@ -143,7 +143,6 @@ Namespace Infragistics.Win.UltraWinStatusBar
     ''' <summary>Status bar docked at the bottom; panels laid out left to right, Spring panels share the rest.</summary>
     Public Class UltraStatusBar
         Inherits Control
-        Private ReadOnly _panels As StatusPanelsCollection
 
         Public Sub New()
             _panels = New StatusPanelsCollection(Me)
@@ -153,10 +152,6 @@ Namespace Infragistics.Win.UltraWinStatusBar
         End Sub
 
         Public ReadOnly Property Panels As StatusPanelsCollection
-            Get
-                Return _panels
-            End Get
-        End Property
         Public Property Appearance As Infragistics.Win.Appearance
         Public Property ViewStyle As ViewStyle
 
@@ -338,7 +333,6 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
         Implements ISupportInitialize
 
         Private ReadOnly _groupSettings As New MdiTabGroupSettings()
-        Private ReadOnly _tabSettings As New MdiTabSettings()
         Private _parent As Form
         Private _strip As ToolStrip
 
@@ -353,11 +347,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
                 Return _groupSettings
             End Get
         End Property
-        Public ReadOnly Property TabSettings As MdiTabSettings
-            Get
-                Return _tabSettings
-            End Get
-        End Property
+        Public ReadOnly Property TabSettings As New MdiTabSettings()
 
         Public Property MdiParent As Form
             Get
@@ -522,14 +512,9 @@ Namespace Infragistics.Win.UltraWinDock
 
     Public Class DockableGroupPane
         Inherits DockablePaneBase
-        Private ReadOnly _panes As New DockablePanesCollection()
         Public Sub New()
         End Sub
-        Public ReadOnly Property Panes As DockablePanesCollection
-            Get
-                Return _panes
-            End Get
-        End Property
+        Public ReadOnly Property Panes As New DockablePanesCollection()
         Public Property ChildPaneStyle As ChildPaneStyle
     End Class
 

@@ -284,7 +284,6 @@ Namespace Infragistics.Win.UltraWinTabControl
         Inherits Control
         Implements ISupportInitialize
 
-        Private ReadOnly _tabs As UltraTabsCollection
         Private ReadOnly _strip As TabStrip
         Private ReadOnly _sharedHolder As Control
         Private ReadOnly _shared As New List(Of Control)
@@ -309,10 +308,6 @@ Namespace Infragistics.Win.UltraWinTabControl
         End Sub
 
         Public ReadOnly Property Tabs As UltraTabsCollection
-            Get
-                Return _tabs
-            End Get
-        End Property
 
         Public ReadOnly Property SharedControls As Control.ControlCollection
             Get
@@ -467,6 +462,7 @@ Namespace Infragistics.Win.UltraWinTabControl
                     c.Visible = False
                 End If
             Next
+            LayoutPages()
             If page IsNot Nothing Then
                 For Each c As Control In _shared
                     If c.Parent IsNot page AndAlso Not c.IsDisposed Then page.Controls.Add(c)
@@ -488,7 +484,23 @@ Namespace Infragistics.Win.UltraWinTabControl
             End If
         End Sub
 
+        Protected Overrides Sub OnCreateControl()
+            MyBase.OnCreateControl()
+            ' Pages added while layout was suspended get their bounds once the control is created.
+            PerformLayout()
+        End Sub
+
         Protected Overrides Sub OnLayout(e As LayoutEventArgs)
+            LayoutPages()
+        End Sub
+
+        Protected Overrides Sub OnSizeChanged(e As EventArgs)
+            MyBase.OnSizeChanged(e)
+            LayoutPages()
+        End Sub
+
+        ''' <summary>Strip at the top (none for Wizard), every page filling the rest.</summary>
+        Private Sub LayoutPages()
             Dim stripHeight As Integer = If(_style = UltraTabControlStyle.Wizard, 0, 24)
             _strip.Visible = stripHeight > 0
             _strip.SetBounds(0, 0, Me.ClientSize.Width, stripHeight)

@@ -226,9 +226,7 @@ Namespace Infragistics.Win.UltraWinToolbars
     ''' instances that find their root by key and share its SharedProps and state.
     ''' </summary>
     Public MustInherit Class ToolBase
-        Private ReadOnly _key As String
         Private _ownProps As New SharedProps()
-        Private ReadOnly _instanceProps As New InstanceProps()
         Private _tag As Object
         Friend RootManager As UltraToolbarsManager        ' set when this tool is a root
         Friend ParentCollection As ToolsCollection         ' set when this tool is an instance
@@ -239,10 +237,6 @@ Namespace Infragistics.Win.UltraWinToolbars
         End Sub
 
         Public ReadOnly Property Key As String
-            Get
-                Return _key
-            End Get
-        End Property
 
         Friend ReadOnly Property IsRoot As Boolean
             Get
@@ -297,11 +291,7 @@ Namespace Infragistics.Win.UltraWinToolbars
             End Get
         End Property
 
-        Public ReadOnly Property InstanceProps As InstanceProps
-            Get
-                Return _instanceProps
-            End Get
-        End Property
+        Public ReadOnly Property InstanceProps As New InstanceProps()
 
         Public Property Tag As Object
             Get
@@ -551,7 +541,6 @@ Namespace Infragistics.Win.UltraWinToolbars
 
     Public Class PopupMenuTool
         Inherits PopupToolBase
-        Private ReadOnly _tools As ToolsCollection
         Public Sub New(key As String)
             MyBase.New(key)
             _tools = New ToolsCollection(Function() Me.Manager)
@@ -559,10 +548,6 @@ Namespace Infragistics.Win.UltraWinToolbars
         End Sub
         ''' <summary>The menu's items. A placement shows the items of the root menu when it has none itself.</summary>
         Public ReadOnly Property Tools As ToolsCollection
-            Get
-                Return _tools
-            End Get
-        End Property
         Friend ReadOnly Property EffectiveTools As ToolsCollection
             Get
                 If _tools.Count = 0 AndAlso Not IsRoot AndAlso Root IsNot Nothing Then Return CType(Root, PopupMenuTool)._tools
@@ -581,7 +566,6 @@ Namespace Infragistics.Win.UltraWinToolbars
 
     Public Class PopupGalleryTool
         Inherits PopupToolBase
-        Private ReadOnly _groups As New GalleryToolItemGroupCollection()
         Private ReadOnly _items As New GalleryToolItemCollection()
         Private ReadOnly _filters As New GalleryToolItemGroupFilterCollection()
         Public Sub New(key As String)
@@ -590,11 +574,7 @@ Namespace Infragistics.Win.UltraWinToolbars
         Public Property MinDropDownColumns As Integer
         Public Property MaxPreviewColumns As Integer
         Public Property ShowPreviewInRibbon As Boolean
-        Public ReadOnly Property Groups As GalleryToolItemGroupCollection
-            Get
-                Return _groups
-            End Get
-        End Property
+        Public ReadOnly Property Groups As New GalleryToolItemGroupCollection()
         Public ReadOnly Property Items As GalleryToolItemCollection
             Get
                 Return _items
@@ -666,18 +646,13 @@ Namespace Infragistics.Win.UltraWinToolbars
     End Class
 
     Public Class GalleryToolItem
-        Private ReadOnly _settings As New GalleryToolItemSettings()
         Public Sub New(key As String, title As String)
             Me.Key = key
             Me.Title = title
         End Sub
         Public ReadOnly Property Key As String
         Public Property Title As String
-        Public ReadOnly Property Settings As GalleryToolItemSettings
-            Get
-                Return _settings
-            End Get
-        End Property
+        Public ReadOnly Property Settings As New GalleryToolItemSettings()
     End Class
 
     Public Class GalleryToolItemGroup

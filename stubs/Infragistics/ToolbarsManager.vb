@@ -19,7 +19,6 @@ Namespace Infragistics.Win.UltraWinToolbars
     End Class
 
     Public Class UltraToolbar
-        Private ReadOnly _key As String
         Private ReadOnly _tools As ToolsCollection
         Private ReadOnly _settings As New ToolbarSettings()
         Private _visible As Boolean = True
@@ -39,10 +38,6 @@ Namespace Infragistics.Win.UltraWinToolbars
         End Sub
 
         Public ReadOnly Property Key As String
-            Get
-                Return _key
-            End Get
-        End Property
         Public Property Text As String
         Public ReadOnly Property Tools As ToolsCollection
             Get
@@ -255,18 +250,13 @@ Namespace Infragistics.Win.UltraWinToolbars
     End Class
 
     Public Class RibbonTab
-        Private ReadOnly _groups As New RibbonGroupCollection()
         Public Sub New(key As String, caption As String)
             Me.Key = key
             Me.Caption = caption
         End Sub
         Public ReadOnly Property Key As String
         Public Property Caption As String
-        Public ReadOnly Property Groups As RibbonGroupCollection
-            Get
-                Return _groups
-            End Get
-        End Property
+        Public ReadOnly Property Groups As New RibbonGroupCollection()
         Friend Sub Attach(m As UltraToolbarsManager)
             _groups.Manager = m
             For Each g As RibbonGroup In _groups
@@ -411,8 +401,6 @@ Namespace Infragistics.Win.UltraWinToolbars
         Implements ISupportInitialize
 
         Private ReadOnly _tools As RootToolsCollection
-        Private ReadOnly _toolbars As ToolbarsCollection
-        Private ReadOnly _optionSets As New OptionSetCollection()
         Private ReadOnly _settings As New ToolbarSettings()
         Private _ribbon As Ribbon
         Private ReadOnly _areas As New List(Of UltraToolbarsDockArea)
@@ -458,15 +446,7 @@ Namespace Infragistics.Win.UltraWinToolbars
             End Get
         End Property
         Public ReadOnly Property Toolbars As ToolbarsCollection
-            Get
-                Return _toolbars
-            End Get
-        End Property
-        Public ReadOnly Property OptionSets As OptionSetCollection
-            Get
-                Return _optionSets
-            End Get
-        End Property
+        Public ReadOnly Property OptionSets As New OptionSetCollection()
         Public ReadOnly Property ToolbarSettings As ToolbarSettings
             Get
                 Return _settings
