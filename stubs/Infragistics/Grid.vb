@@ -57,6 +57,16 @@ Namespace Infragistics.Win.UltraWinGrid
             Public Sub New()
                 Me.DoubleBuffered = True
             End Sub
+            Protected Overrides Sub OnPaint(e As PaintEventArgs)
+                ' Header alignment follows Header.Appearance, which logic may change at any time.
+                For Each gc As DataGridViewColumn In Me.Columns
+                    Dim c As UltraGridColumn = TryCast(gc.Tag, UltraGridColumn)
+                    If c Is Nothing Then Continue For
+                    Dim a As DataGridViewContentAlignment = ToAlignment(c.Header.Appearance.TextHAlign)
+                    If gc.HeaderCell.Style.Alignment <> a Then gc.HeaderCell.Style.Alignment = a
+                Next
+                MyBase.OnPaint(e)
+            End Sub
         End Class
 
         Public Sub New()
@@ -997,7 +1007,7 @@ Namespace Infragistics.Win.UltraWinGrid
             Return Convert.ToString(value, CultureInfo.CurrentCulture)
         End Function
 
-        Private Shared Function ToAlignment(h As HAlign) As DataGridViewContentAlignment
+        Friend Shared Function ToAlignment(h As HAlign) As DataGridViewContentAlignment
             Select Case h
                 Case HAlign.Right : Return DataGridViewContentAlignment.MiddleRight
                 Case HAlign.Center : Return DataGridViewContentAlignment.MiddleCenter

@@ -53,16 +53,24 @@ Namespace Infragistics.Win.UltraWinToolbars
     ' ---------------------------------------------------------------- appearances / props
 
     Public Class ToolAppearances
-        Private _appearance As Infragistics.Win.Appearance = New Infragistics.Win.Appearance()
+        Private _appearance As Infragistics.Win.Appearance
+        Public Sub New()
+            Appearance = New Infragistics.Win.Appearance()
+        End Sub
         Public Property Appearance As Infragistics.Win.Appearance
             Get
                 Return _appearance
             End Get
             Set(value As Infragistics.Win.Appearance)
+                If _appearance IsNot Nothing Then RemoveHandler _appearance.Changed, AddressOf OnAppearanceChanged
                 _appearance = If(value, New Infragistics.Win.Appearance())
+                AddHandler _appearance.Changed, AddressOf OnAppearanceChanged
                 RaiseEvent Changed(Me, EventArgs.Empty)
             End Set
         End Property
+        Private Sub OnAppearanceChanged(sender As Object, e As EventArgs)
+            RaiseEvent Changed(Me, EventArgs.Empty)
+        End Sub
         Friend Event Changed As EventHandler
     End Class
 
@@ -541,17 +549,16 @@ Namespace Infragistics.Win.UltraWinToolbars
 
     Public Class PopupMenuTool
         Inherits PopupToolBase
+        Private ReadOnly _tools As ToolsCollection
         Public Sub New(key As String)
             MyBase.New(key)
             _tools = New ToolsCollection(Function() Me.Manager)
             _tools.OwnerTool = Me
         End Sub
-        ''' <summary>The menu's items. A placement shows the items of the root menu when it has none itself.</summary>
+        ''' <summary>The menu's items, shared by every placement of the menu (held by the root).</summary>
         Public ReadOnly Property Tools As ToolsCollection
-        Friend ReadOnly Property EffectiveTools As ToolsCollection
             Get
-                If _tools.Count = 0 AndAlso Not IsRoot AndAlso Root IsNot Nothing Then Return CType(Root, PopupMenuTool)._tools
-                Return _tools
+                Return CType(StateOwner, PopupMenuTool)._tools
             End Get
         End Property
     End Class

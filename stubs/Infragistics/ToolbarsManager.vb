@@ -690,7 +690,7 @@ Namespace Infragistics.Win.UltraWinToolbars
                 Else
                     dd = New ToolStripDropDownButton()
                 End If
-                BuildItems(dd.DropDownItems, menu.EffectiveTools, r.Toolbar, True, dd)
+                BuildItems(dd.DropDownItems, menu.Tools, r.Toolbar, True, dd)
                 Return dd
             End If
             If TypeOf inst Is ComboBoxTool Then

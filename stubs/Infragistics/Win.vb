@@ -127,7 +127,18 @@ Namespace Infragistics.Win
         Public Property BackGradientStyle As GradientStyle
         Public Property BackGradientAlignment As GradientAlignment
         Public Property BorderAlpha As Alpha
+        Private _image As Object
+        ''' <summary>Raised when Image changes (toolbar items and grid buttons redraw).</summary>
+        Friend Event Changed As EventHandler
         Public Property Image As Object
+            Get
+                Return _image
+            End Get
+            Set(value As Object)
+                _image = value
+                RaiseEvent Changed(Me, EventArgs.Empty)
+            End Set
+        End Property
         Public Property ImageHAlign As HAlign
         Public Property ImageVAlign As VAlign
         Public Property TextHAlign As HAlign
