@@ -232,6 +232,7 @@ Namespace Infragistics.Win.UltraWinGrid
                 End Try
             End If
             MergeColumns()
+            _afterBindingQueued = True
             _suppressEvents += 1
             Try
                 _dgv.DataSource = Nothing
@@ -267,7 +268,14 @@ Namespace Infragistics.Win.UltraWinGrid
                 _suppressEvents -= 1
             End Try
             ApplyOverrides()
-            If _dgv.DataSource IsNot Nothing AndAlso _dgv.Rows.Count > 0 Then AfterBinding()
+            If _afterBindingQueued Then
+                _afterBindingQueued = False
+                If _dgv.DataSource IsNot Nothing AndAlso _dgv.Rows.Count > 0 Then
+                    AfterBinding()
+                ElseIf _dgv.DataSource IsNot Nothing Then
+                    RequestAfterBinding()
+                End If
+            End If
         End Sub
 
         ''' <summary>Marks designer columns bound when the data has their key and adds the data's other properties.</summary>
@@ -497,7 +505,7 @@ Namespace Infragistics.Win.UltraWinGrid
         Private Sub Parent_Changed(sender As Object, e As EventArgs)
             If _childSource Is Nothing Then Return
             If ResolveChildList() Then
-                If IsHandleCreated Then BeginInvoke(New MethodInvoker(AddressOf AfterBinding)) Else AfterBinding()
+                RequestAfterBinding()
             End If
         End Sub
 
@@ -510,7 +518,7 @@ Namespace Infragistics.Win.UltraWinGrid
                         RebuildColumns()
                     End If
                 End If
-                If IsHandleCreated Then BeginInvoke(New MethodInvoker(AddressOf AfterBinding)) Else AfterBinding()
+                RequestAfterBinding()
             End If
         End Sub
 
@@ -547,12 +555,27 @@ Namespace Infragistics.Win.UltraWinGrid
         End Sub
 
         Private Sub Dgv_DataBindingComplete(sender As Object, e As DataGridViewBindingCompleteEventArgs)
-            If e.ListChangedType = ListChangedType.Reset Then AfterBinding()
+            If e.ListChangedType = ListChangedType.Reset Then RequestAfterBinding()
         End Sub
 
         Private _afterBindingRunning As Boolean
         ''' <summary>After (re)binding: hook the list, initialize every row, filter, limit add rows.</summary>
+        Private _afterBindingQueued As Boolean
+        ''' <summary>Runs AfterBinding once after the current burst of list/binding notifications.</summary>
+        Private Sub RequestAfterBinding()
+            If Not IsHandleCreated Then
+                AfterBinding()
+                Return
+            End If
+            If _afterBindingQueued Then Return
+            _afterBindingQueued = True
+            BeginInvoke(New MethodInvoker(Sub()
+                                              If _afterBindingQueued Then AfterBinding()
+                                          End Sub))
+        End Sub
+
         Private Sub AfterBinding()
+            _afterBindingQueued = False
             If _afterBindingRunning OrElse _initializing Then Return
             _afterBindingRunning = True
             Try
@@ -591,7 +614,7 @@ Namespace Infragistics.Win.UltraWinGrid
                     CheckRowCountLater()
                 Case ListChangedType.Reset
                     If _suppressEvents = 0 AndAlso Not _afterBindingRunning Then
-                        If IsHandleCreated Then BeginInvoke(New MethodInvoker(AddressOf AfterBinding)) Else AfterBinding()
+                        RequestAfterBinding()
                     End If
             End Select
         End Sub
@@ -1304,6 +1327,8 @@ Namespace Infragistics.Win.UltraWinGrid
             Dim r As DataGridViewRow = _dgv.CurrentRow
             If r IsNot _lastActiveRow Then
                 _lastActiveRow = r
+                ' Leaving a changed row commits it (Mono raises no RowValidated for moves made in code).
+                If _dirtyRow IsNot Nothing AndAlso _dirtyRow IsNot r Then CommitDirtyRow()
                 If r IsNot Nothing Then RaiseEvent AfterRowActivate(Me, EventArgs.Empty)
             End If
         End Sub
