@@ -11,77 +11,39 @@ Namespace Infragistics.UltraChart.Shared.Styles
 
     Public Enum AxisIntervalType
         Auto = 0
-        Ticks = 1
-        Milliseconds = 2
-        Seconds = 3
-        Minutes = 4
-        Hours = 5
-        Days = 6
-        Weeks = 7
-        Months = 8
-        Years = 9
     End Enum
 
     Public Enum AxisLabelLayoutBehaviors
-        None = 0
         Auto = 1
-        UseCollection = 2
     End Enum
 
     Public Enum AxisTickStyle
-        Percentage = 0
-        DataInterval = 1
         Smart = 2
     End Enum
 
     Public Enum ChartType
-        AreaChart = 0
-        BarChart = 1
         ColumnChart = 2
-        LineChart = 3
         PieChart = 4
-        ScatterChart = 5
-        StackBarChart = 6
-        StackColumnChart = 7
-        AreaChart3D = 8
-        BarChart3D = 9
         ColumnChart3D = 10
         PieChart3D = 11
         DoughnutChart = 12
     End Enum
 
     Public Enum ColorModels
-        LinearRange = 0
-        CustomLinear = 1
-        CustomRandom = 2
         CustomSkin = 3
-        PureRandom = 4
-        Office2007Style = 5
     End Enum
 
     Public Enum LineDrawStyle
-        Solid = 0
-        Dash = 1
         Dot = 2
-        DashDot = 3
-        DashDotDot = 4
     End Enum
 
     Public Enum PaintElementType
         None = 0
-        SolidFill = 1
-        Gradient = 2
-        Hatch = 3
-        Image = 4
-        Texture = 5
-        CustomBrush = 6
     End Enum
 
     Public Enum TextOrientation
         Horizontal = 0
         VerticalLeftFacing = 1
-        VerticalRightFacing = 2
-        Custom = 3
     End Enum
 
 End Namespace

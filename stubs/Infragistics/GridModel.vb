@@ -7,7 +7,6 @@ Namespace Infragistics.Win.UltraWinGrid
 
     Public Enum Activation
         AllowEdit = 0
-        ActivateOnly = 1
         NoEdit = 2
         Disabled = 3
     End Enum
@@ -15,81 +14,47 @@ Namespace Infragistics.Win.UltraWinGrid
     Public Enum AllowAddNew
         [Default] = 0
         No = 1
-        Yes = 2
         TemplateOnBottom = 3
-        TemplateOnTop = 4
-        TemplateOnTopWithTabRepeat = 5
-        FixedAddRowOnTop = 6
-        FixedAddRowOnBottom = 7
     End Enum
 
     Public Enum AllowColSwapping
         [Default] = 0
         NotAllowed = 1
-        WithinBand = 2
-        WithinGroup = 3
     End Enum
 
     Public Enum ButtonDisplayStyle
         [Default] = 0
         Always = 1
-        OnMouseEnter = 2
-        OnCellActivate = 3
-        OnRowActivate = 4
     End Enum
 
     Public Enum CellClickAction
         [Default] = 0
-        Edit = 1
-        RowSelect = 2
-        CellSelect = 3
         EditAndSelectText = 4
-        ActivateOnly = 5
     End Enum
 
     Public Enum ColumnStyle
         [Default] = 0
-        Edit = 1
-        EditButton = 2
-        CheckBox = 3
-        DropDown = 4
         DropDownList = 5
         DropDownValidate = 6
         Button = 7
-        DropDownCalendar = 8
-        [Date] = 9
-        Currency = 10
-        [Double] = 11
-        [Integer] = 12
     End Enum
 
     Public Enum EmptyRowStyle
         AlignWithDataRows = 0
-        ExtendFirstCell = 1
-        ExtendRowSelector = 2
-        HideRowSelector = 3
-        PrefixWithEmptyCell = 4
     End Enum
 
     Public Enum HeaderClickAction
         [Default] = 0
-        [Select] = 1
-        SortSingle = 2
         SortMulti = 3
-        ExternalSortSingle = 4
-        ExternalSortMulti = 5
     End Enum
 
     Public Enum PerformAutoSizeType
-        None = 0
         VisibleRows = 1
-        AllRowsInBand = 2
     End Enum
 
     Public Enum RowFilterMode
         [Default] = 0
         AllRowsInBand = 1
-        SiblingRowsOnly = 2
     End Enum
 
     Public Enum ScrollBounds
@@ -100,37 +65,26 @@ Namespace Infragistics.Win.UltraWinGrid
     Public Enum ScrollStyle
         [Default] = 0
         Immediate = 1
-        Deferred = 2
     End Enum
 
     Public Enum SelectType
         [Default] = 0
         None = 1
         [Single] = 2
-        Extended = 3
         SingleAutoDrag = 4
-        ExtendedAutoDrag = 5
     End Enum
 
     Public Enum SortIndicator
-        None = 0
         Ascending = 1
-        Descending = 2
-        Disabled = 3
     End Enum
 
     Public Enum SummaryDisplayAreas
         None = 0
         [Default] = 1
-        Top = 2
-        Bottom = 4
     End Enum
 
     Public Enum SupportDataErrorInfo
         [Default] = 0
-        None = 1
-        RowsOnly = 2
-        CellsOnly = 3
         RowsAndCells = 4
     End Enum
 

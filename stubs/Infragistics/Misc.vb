@@ -7,35 +7,18 @@ Namespace Infragistics.Win.UltraWinStatusBar
 
     Public Enum PanelSizingMode
         [Default] = 0
-        Fixed = 1
-        Automatic = 2
         Spring = 3
-        Adjustable = 4
     End Enum
 
     Public Enum PanelStyle
         [Default] = 0
-        Text = 1
-        AutoStatusText = 2
-        Button = 3
-        StateButton = 4
-        [Date] = 5
-        Time = 6
-        Progress = 7
         Control = 8
-        KeyState = 9
-        MDIList = 10
-        Marquee = 11
-        Link = 12
         ControlContainer = 13
     End Enum
 
     Public Enum ViewStyle
         [Default] = 0
-        Standard = 1
-        Office2003 = 2
         VisualStudio2005 = 3
-        Office2007 = 4
     End Enum
 
     Public Class UltraStatusPanel
@@ -428,9 +411,6 @@ Namespace Infragistics.Win.UltraWinDock
     Public Enum CaptionStyle
         [Default] = 0
         None = 1
-        VSNet = 2
-        Office2003 = 3
-        VisualStudio2005 = 4
     End Enum
 
     Public Enum ChildPaneStyle
@@ -450,12 +430,7 @@ Namespace Infragistics.Win.UltraWinDock
 
     Public Enum WindowStyle
         [Default] = 0
-        VSNet = 1
-        Office2003 = 2
-        VisualStudio2005 = 3
-        Office2007 = 4
         Office2007AutoHide = 5
-        WindowsVista = 6
     End Enum
 
     Public Class DockablePaneSettings

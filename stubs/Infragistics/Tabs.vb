@@ -6,14 +6,11 @@ Imports Infragistics.Win
 Namespace Infragistics.Win.UltraWinTabs
 
     Public Enum TabCloseButtonLocation
-        None = 0
         Tab = 1
-        HeaderArea = 2
     End Enum
 
     Public Enum TabCloseButtonVisibility
         [Default] = 0
-        Always = 1
         Never = 2
         WhenSelected = 3
         WhenSelectedOrHotTracked = 4
@@ -23,24 +20,10 @@ Namespace Infragistics.Win.UltraWinTabs
     Public Enum TabOrientation
         [Default] = 0
         TopLeft = 1
-        TopRight = 2
-        BottomLeft = 3
-        BottomRight = 4
-        LeftTop = 5
-        LeftBottom = 6
-        RightTop = 7
-        RightBottom = 8
     End Enum
 
     Public Enum TabStyle
         [Default] = 0
-        Flat = 1
-        PropertyPage = 2
-        Excel = 3
-        VisualStudio = 4
-        Office2003 = 5
-        VisualStudio2005 = 6
-        Office2007Ribbon = 7
         Office2010 = 8
     End Enum
 
@@ -50,15 +33,8 @@ Namespace Infragistics.Win.UltraWinTabControl
 
     Public Enum UltraTabControlStyle
         [Default] = 0
-        Flat = 1
-        PropertyPage = 2
-        Excel = 3
-        VisualStudio = 4
-        Office2003 = 5
         VisualStudio2005 = 6
         Wizard = 7
-        Office2007Ribbon = 8
-        NotePage = 9
     End Enum
 
     Public Class UltraTabPageControl

@@ -15,29 +15,23 @@ Namespace Infragistics.Win.UltraWinToolbars
 
     Public Enum DropDownArrowStyle
         [Default] = 0
-        None = 1
         Standard = 2
-        Segmented = 3
     End Enum
 
     Public Enum GrabHandleStyle
         [Default] = 0
         None = 1
-        Standard = 2
-        Office2003 = 3
         Hidden = 4
     End Enum
 
     Public Enum RibbonToolSize
         [Default] = 0
-        ImageOnly = 1
         Normal = 2
         Large = 3
     End Enum
 
     Public Enum StateButtonMenuDisplayStyle
         [Default] = 0
-        DisplayCheckmark = 1
         DisplayToolImage = 2
     End Enum
 
@@ -745,13 +739,7 @@ Namespace Infragistics.Win.UltraWinToolbars
             Return -1
         End Function
 
-        Public Function IndexOf(tool As ToolBase) As Integer
-            Return List.IndexOf(tool)
-        End Function
 
-        Public Function Exists(key As String) As Boolean
-            Return IndexOf(key) >= 0
-        End Function
 
         Public Function GetEnumerator() As IEnumerator(Of ToolBase) Implements IEnumerable(Of ToolBase).GetEnumerator
             Return New List(Of ToolBase)(List).GetEnumerator()
@@ -788,10 +776,6 @@ Namespace Infragistics.Win.UltraWinToolbars
             _manager.RequestRebuild()
         End Sub
 
-        Public Sub Remove(tool As ToolBase)
-            List.Remove(tool)
-            _manager.RequestRebuild()
-        End Sub
 
         Public Sub Clear()
             List.Clear()
@@ -829,12 +813,6 @@ Namespace Infragistics.Win.UltraWinToolbars
             Return t
         End Function
 
-        Public Function InsertTool(index As Integer, key As String) As ToolBase
-            Dim t As ToolBase = AddTool(key)
-            List.Remove(t)
-            List.Insert(Math.Max(0, Math.Min(index, List.Count)), t)
-            Return t
-        End Function
 
         Public Sub AddRange(tools As ToolBase())
             For Each t As ToolBase In tools
@@ -846,11 +824,6 @@ Namespace Infragistics.Win.UltraWinToolbars
             If m IsNot Nothing Then m.RequestRebuild()
         End Sub
 
-        Public Sub Remove(tool As ToolBase)
-            List.Remove(tool)
-            Dim m As UltraToolbarsManager = Manager
-            If m IsNot Nothing Then m.RequestRebuild()
-        End Sub
 
         Public Sub Clear()
             List.Clear()
@@ -877,9 +850,6 @@ Namespace Infragistics.Win.UltraWinToolbars
             Dim o As New OptionSet(key, allowAllUp)
             _list.Add(o)
             Return o
-        End Function
-        Public Function Add(key As String) As OptionSet
-            Return Add(True, key)
         End Function
         Public Function IndexOf(key As String) As Integer
             For i As Integer = 0 To _list.Count - 1

@@ -7,7 +7,6 @@ Imports Infragistics.Win
 Namespace Infragistics.Win.UltraWinToolbars
 
     Public Class ToolbarSettings
-        Private _owner As Object
         Public Property AllowCustomize As DefaultableBoolean
         Public Property AllowFloating As DefaultableBoolean
         Public Property AllowHiding As DefaultableBoolean
@@ -18,87 +17,27 @@ Namespace Infragistics.Win.UltraWinToolbars
         Public Property CaptionPlacement As TextPlacement
     End Class
 
+    ''' <summary>A toolbar; its properties are read when the strips are next rebuilt.</summary>
     Public Class UltraToolbar
-        Private ReadOnly _tools As ToolsCollection
-        Private ReadOnly _settings As New ToolbarSettings()
-        Private _visible As Boolean = True
-        Private _isMainMenuBar As Boolean
-        Private _dockedRow As Integer
-        Private _dockedColumn As Integer
-        Private _dockedPosition As DockedPosition = DockedPosition.Top
         Friend Manager As UltraToolbarsManager
-
         Public Sub New(key As String)
-            _key = key
-            _tools = New ToolsCollection(Function() Me.Manager)
+            _Key = key
+            _Tools = New ToolsCollection(Function() Me.Manager)
         End Sub
-
-        Private Sub Changed()
-            If Manager IsNot Nothing Then Manager.RequestRebuild()
-        End Sub
-
         Public ReadOnly Property Key As String
         Public Property Text As String
         Public ReadOnly Property Tools As ToolsCollection
-            Get
-                Return _tools
-            End Get
-        End Property
         Public ReadOnly Property NonInheritedTools As ToolsCollection
             Get
-                Return _tools
+                Return _Tools
             End Get
         End Property
-        Public ReadOnly Property Settings As ToolbarSettings
-            Get
-                Return _settings
-            End Get
-        End Property
+        Public ReadOnly Property Settings As New ToolbarSettings()
         Public Property IsMainMenuBar As Boolean
-            Get
-                Return _isMainMenuBar
-            End Get
-            Set(value As Boolean)
-                _isMainMenuBar = value
-                Changed()
-            End Set
-        End Property
-        Public Property Visible As Boolean
-            Get
-                Return _visible
-            End Get
-            Set(value As Boolean)
-                _visible = value
-                Changed()
-            End Set
-        End Property
+        Public Property Visible As Boolean = True
         Public Property DockedRow As Integer
-            Get
-                Return _dockedRow
-            End Get
-            Set(value As Integer)
-                _dockedRow = value
-                Changed()
-            End Set
-        End Property
         Public Property DockedColumn As Integer
-            Get
-                Return _dockedColumn
-            End Get
-            Set(value As Integer)
-                _dockedColumn = value
-                Changed()
-            End Set
-        End Property
-        Public Property DockedPosition As DockedPosition
-            Get
-                Return _dockedPosition
-            End Get
-            Set(value As DockedPosition)
-                _dockedPosition = value
-                Changed()
-            End Set
-        End Property
+        Public Property DockedPosition As DockedPosition = DockedPosition.Top
         Public Property ShowInToolbarList As Boolean = True
     End Class
 
@@ -130,10 +69,6 @@ Namespace Infragistics.Win.UltraWinToolbars
             Next
             _manager.RequestRebuild()
         End Sub
-        Public Sub Remove(toolbar As UltraToolbar)
-            _list.Remove(toolbar)
-            _manager.RequestRebuild()
-        End Sub
         Public Sub Clear()
             _list.Clear()
             _manager.RequestRebuild()
@@ -148,9 +83,6 @@ Namespace Infragistics.Win.UltraWinToolbars
                 If String.Equals(_list(i).Key, key, StringComparison.OrdinalIgnoreCase) Then Return i
             Next
             Return -1
-        End Function
-        Public Function Exists(key As String) As Boolean
-            Return IndexOf(key) >= 0
         End Function
         Default Public ReadOnly Property Item(key As String) As UltraToolbar
             Get

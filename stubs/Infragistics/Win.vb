@@ -13,29 +13,22 @@ Namespace Infragistics.Win
         [Default] = 0
         Opaque = 1
         Transparent = 2
-        UseAlphaLevel = 3
     End Enum
 
     Public Enum AutoCompleteMode
         [Default] = 0
-        None = 1
         Append = 2
         Suggest = 3
-        SuggestAppend = 4
     End Enum
 
     Public Enum DropDownStyle
         [Default] = 0
-        DropDown = 1
         DropDownList = 2
     End Enum
 
     Public Enum GradientAlignment
         [Default] = 0
         Element = 1
-        Client = 2
-        Container = 3
-        Form = 4
     End Enum
 
     Public Enum GradientStyle
@@ -44,14 +37,6 @@ Namespace Infragistics.Win
         Vertical = 2
         Horizontal = 3
         ForwardDiagonal = 4
-        BackwardDiagonal = 5
-        Elliptical = 6
-        Rectangular = 7
-        Circular = 8
-        VerticalBump = 9
-        HorizontalBump = 10
-        GlassTop37 = 11
-        GlassTop50 = 12
     End Enum
 
     Public Enum HAlign
@@ -73,7 +58,6 @@ Namespace Infragistics.Win
         Standard = 1
         XPThemed = 2
         WindowsXPCommand = 3
-        WindowsVista = 4
     End Enum
 
     Public Enum TextPlacement
@@ -85,25 +69,13 @@ Namespace Infragistics.Win
 
     Public Enum TextTrimming
         [Default] = 0
-        None = 1
-        Character = 2
-        Word = 3
         EllipsisCharacter = 4
-        EllipsisWord = 5
-        EllipsisPath = 6
     End Enum
 
     Public Enum UIElementBorderStyle
         [Default] = 0
-        None = 1
         Dotted = 2
-        Dashed = 3
         Solid = 4
-        Inset = 5
-        Raised = 6
-        InsetSoft = 7
-        RaisedSoft = 8
-        Rounded1 = 9
     End Enum
 
     ''' <summary>Font settings of an appearance; Bold is read by the toolbar renderer.</summary>
