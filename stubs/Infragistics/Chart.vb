@@ -174,7 +174,6 @@ Namespace Infragistics.UltraChart.Resources.Appearance
 
     Public Class ColumnChart3DAppearance
         Public Property ColumnSpacing As Integer
-        Public Property SeriesSpacing As Integer
     End Class
 
     Public Class ColumnChartAppearance

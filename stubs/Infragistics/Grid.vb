@@ -142,11 +142,6 @@ Namespace Infragistics.Win.UltraWinGrid
             End Set
         End Property
 
-        Public Sub SetDataBinding(dataSource As Object, dataMember As String)
-            _dataSource = dataSource
-            _dataMember = If(dataMember, "")
-            Bind()
-        End Sub
 
         Public Property ActiveRow As UltraGridRow
             Get

@@ -591,17 +591,7 @@ Namespace Infragistics.Win.UltraWinGrid
                 Return Not GridRow.IsNewRow AndAlso GridRow.DataBoundItem IsNot Nothing
             End Get
         End Property
-        Public ReadOnly Property IsAddRow As Boolean
-            Get
-                Return GridRow.IsNewRow
-            End Get
-        End Property
         Public ReadOnly Property Index As Integer
-            Get
-                Return GridRow.Index
-            End Get
-        End Property
-        Public ReadOnly Property ListIndex As Integer
             Get
                 Return GridRow.Index
             End Get
@@ -868,9 +858,6 @@ Namespace Infragistics.Win.UltraWinGrid
                 Return _conditions
             End Get
         End Property
-        Public Sub ClearFilterConditions()
-            _conditions.Clear()
-        End Sub
     End Class
 
     Public Class ColumnFiltersCollection

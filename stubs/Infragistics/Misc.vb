@@ -606,11 +606,6 @@ Namespace Infragistics.Win.Misc
         Public Event Opened As EventHandler
         Public Event Closed As EventHandler
 
-        Public ReadOnly Property IsDisplayed As Boolean
-            Get
-                Return _dropDown IsNot Nothing
-            End Get
-        End Property
 
         Public Sub Show()
             Show(Cursor.Position)

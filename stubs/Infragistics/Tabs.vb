@@ -325,14 +325,6 @@ Namespace Infragistics.Win.UltraWinTabControl
         Public Property CloseButtonLocation As Infragistics.Win.UltraWinTabs.TabCloseButtonLocation
         Public Property TabOrientation As Infragistics.Win.UltraWinTabs.TabOrientation
 
-        Public Property ActiveTab As UltraTab
-            Get
-                Return _selected
-            End Get
-            Set(value As UltraTab)
-                SelectedTab = value
-            End Set
-        End Property
 
         Public Property SelectedTab As UltraTab
             Get

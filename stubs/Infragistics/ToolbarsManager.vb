@@ -9,7 +9,6 @@ Namespace Infragistics.Win.UltraWinToolbars
     Public Class ToolbarSettings
         Public Property AllowCustomize As DefaultableBoolean
         Public Property AllowFloating As DefaultableBoolean
-        Public Property AllowHiding As DefaultableBoolean
         Public Property FillEntireRow As DefaultableBoolean
         Public Property GrabHandleStyle As GrabHandleStyle
         Public Property UseLargeImages As DefaultableBoolean

@@ -83,7 +83,6 @@ Namespace Infragistics.Win
         Public Property Bold As DefaultableBoolean
         Public Property ItalicAsString As String
         Public Property Name As String
-        Public Property SizeInPoints As Single
     End Class
 
     ''' <summary>Appearance bag. Image, TextHAlign, FontData.Bold and BackColor are read by renderers.</summary>
@@ -114,7 +113,6 @@ Namespace Infragistics.Win
         Public Property ImageHAlign As HAlign
         Public Property ImageVAlign As VAlign
         Public Property TextHAlign As HAlign
-        Public Property TextVAlign As VAlign
         Public Property TextTrimming As TextTrimming
         Public Property TextHAlignAsString As String
             Get
