@@ -41,6 +41,7 @@ Friend Module AppHost
         CompanyFile = Path.Combine(Dir, "QBStubCompany.xml")
         File.Copy(Sample, CompanyFile)
         Environment.SetEnvironmentVariable("QBSTUB_COMPANY_FILE", CompanyFile)
+        Environment.SetEnvironmentVariable("QBSTUB_LENIENT_MACROS", "1")
         Return CompanyFile
     End Function
 
@@ -49,6 +50,9 @@ Friend Module AppHost
         CopyCompany()
         CommandRegistry.Register(GetType(MainForm).Assembly, GetType(CommandProcessor).Assembly)
         Main = New MainForm
+        ' The program's code reaches the main window as its default instance (My.Forms.MainForm).
+        Dim Forms As Object = GetType(MainForm).Assembly.GetType("CALTATEC.OBTELIN.My.MyProject").GetProperty("Forms", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
+        Forms.GetType.GetField("m_MainForm", BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).SetValue(Forms, Main)
         Dim Events As EventHandlerList = GetType(Component).GetProperty("Events", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Main)
         Events(GetType(Form).GetField("LoadEvent", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)) = Nothing
         Services.Main = Main
