@@ -13,7 +13,7 @@ fi
 cp stubs/Updater/*/bin/Debug/net48/CALTATEC.{Updater,UpdateMonitor}.exe "$BIN/" 2>/dev/null
 mkdir -p "$RUN/updates" "$RUN/help"
 [ -f "$RUN/QBStubCompany.xml" ] || cp stubs/QuickBooks/QBStubCompany.xml "$RUN/"
-export QBSTUB_COMPANY_FILE="$RUN/QBStubCompany.xml"
+export QBSTUB_COMPANY_FILE="$RUN/QBStubCompany.xml" QBSTUB_LENIENT_MACROS=1
 mono stubs/WebSites/bin/Debug/net48/CALTATEC.WebSites.exe "$RUN/updates" "$RUN/help" > "$RUN/websites.log" 2>&1 &
 SITES=$!
 trap 'kill $SITES 2>/dev/null' EXIT

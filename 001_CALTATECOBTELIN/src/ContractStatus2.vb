@@ -353,7 +353,7 @@ Public Class ContractStatus2
         For Each Account As Account In Services.Model.Accounts
             ' All revenue accounts and their sub-accounts are summed into the single Revenue row,
             ' not listed.
-            If Account.AccountType = AccountTypeEnum.Revenue Then
+            If Account.AccountType = AccountTypeEnum.Income Then
                 RollupDetail(Rollup, Account)
             End If
         Next

@@ -28,7 +28,7 @@ Public Class SchedF1
     Public Overrides Sub Calculate()
         BalanceSheetQuery = New BalanceSheetComparisonQuery
         BalanceSheetQuery.DateRange = Builder.DateRange
-        BalanceSheetQuery.AccountTypes.Add(AccountTypeEnum.Fixed)
+        BalanceSheetQuery.AccountTypes.Add(AccountTypeEnum.FixedAsset)
         BalanceSheetQuery.LoadData()
 
         Pools = New List(Of CostPool)
@@ -333,14 +333,14 @@ Public Class SchedF1
             Case "ROOT"
                 ' Only fixed-asset accounts are listed, at both the root and the child level.
                 For Each A As Account In Model.Accounts
-                    If A.AccountType = AccountTypeEnum.Fixed Then
+                    If A.AccountType = AccountTypeEnum.FixedAsset Then
                         L.Add(New CellInfo(A))
                     End If
                 Next
             Case "Account"
                 Dim A As Account = Item.Value
                 For Each A2 As Account In A.Accounts
-                    If A2.AccountType = AccountTypeEnum.Fixed Then
+                    If A2.AccountType = AccountTypeEnum.FixedAsset Then
                         L.Add(New CellInfo(A2))
                     End If
                 Next

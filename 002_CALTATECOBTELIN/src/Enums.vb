@@ -27,8 +27,6 @@ Public Enum AccountTypeEnum As Integer
     OtherCurrentLiability = 13
     OtherExpense = 14
     OtherIncome = 15
-    Fixed = FixedAsset
-    Revenue = Income
 End Enum
 
 Public Enum BudgetUnitEnum As Integer
