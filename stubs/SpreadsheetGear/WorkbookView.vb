@@ -81,6 +81,8 @@ Namespace SpreadsheetGear.Windows.Forms
                                         _retry.Stop()
                                         Invalidate()
                                     End Sub
+            ' As in SpreadsheetGear, a new view holds a workbook set with one empty workbook.
+            ActiveWorkbook = Factory.GetWorkbookSet().Workbooks.Add()
         End Sub
 
         ''' <summary>Kept for the designer; the state string is not interpreted.</summary>
