@@ -196,6 +196,18 @@ Namespace Infragistics.Win.UltraWinGrid
             _initializing = True
         End Sub
 
+        Protected Overrides Sub Dispose(disposing As Boolean)
+            If disposing Then
+                UnhookList()
+                If _hookedParent IsNot Nothing Then
+                    RemoveHandler _hookedParent.ListChanged, AddressOf Parent_Changed
+                    RemoveHandler _hookedParent.CurrentChanged, AddressOf Parent_Changed
+                    _hookedParent = Nothing
+                End If
+            End If
+            MyBase.Dispose(disposing)
+        End Sub
+
         Public Sub EndInit() Implements ISupportInitialize.EndInit
             _initializing = False
             If _bindPending OrElse _dataSource IsNot Nothing Then Bind() Else RebuildColumns()
