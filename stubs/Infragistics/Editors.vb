@@ -44,7 +44,11 @@ Namespace Infragistics.Win.UltraWinEditors
             AddHandler _items.Changed, AddressOf ItemsChanged
         End Sub
 
-        Private Sub ItemsChanged(sender As Object, e As EventArgs)
+        Private Sub ItemsChanged(sender As Object, added As ValueListItem)
+            If added IsNot Nothing Then
+                MyBase.Items.Add(added)
+                Return
+            End If
             Dim sel As ValueListItem = Me.SelectedItem
             MyBase.Items.Clear()
             For Each vi As ValueListItem In _items

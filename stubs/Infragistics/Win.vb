@@ -179,15 +179,16 @@ Namespace Infragistics.Win
     Public Class ValueListItemsCollection
         Implements IEnumerable(Of ValueListItem)
         Private ReadOnly _items As New List(Of ValueListItem)
-        Friend Event Changed As EventHandler
+        ''' <summary>Raised after a change; the item for an append, Nothing for any other change.</summary>
+        Friend Event Changed(sender As Object, added As ValueListItem)
 
         Friend Sub OnChanged()
-            RaiseEvent Changed(Me, EventArgs.Empty)
+            RaiseEvent Changed(Me, Nothing)
         End Sub
 
         Public Function Add(item As ValueListItem) As ValueListItem
             _items.Add(item)
-            OnChanged()
+            RaiseEvent Changed(Me, item)
             Return item
         End Function
         Public Function Add(dataValue As Object) As ValueListItem
@@ -199,10 +200,6 @@ Namespace Infragistics.Win
         End Function
         Public Sub Clear()
             _items.Clear()
-            OnChanged()
-        End Sub
-        Public Sub Remove(item As ValueListItem)
-            _items.Remove(item)
             OnChanged()
         End Sub
         Public ReadOnly Property Count As Integer
