@@ -778,6 +778,10 @@ Namespace Infragistics.Win.UltraWinToolbars
 
 
         Public Sub Clear()
+            ' Detach the old roots so stale placements look their key up again.
+            For Each t As ToolBase In List
+                t.RootManager = Nothing
+            Next
             List.Clear()
             _manager.RequestRebuild()
         End Sub
