@@ -233,6 +233,29 @@ Namespace Infragistics.Win.UltraWinChart
         Private _columnChart As ColumnChartAppearance = New ColumnChartAppearance()
         Private _pieChart As PieChartAppearance = New PieChartAppearance()
 
+        Private ReadOnly _hits As New List(Of KeyValuePair(Of GraphicsPath, String))
+        Private ReadOnly _tip As New ToolTip()
+        Private _tipText As String
+
+        Private Sub AddHit(path As GraphicsPath, value As Double, label As String, series As String)
+            Dim fmt As String = If(String.IsNullOrEmpty(_tooltips.FormatString), "<DATA_VALUE:#,##0.##>", _tooltips.FormatString)
+            Dim text As String = FormatValue(value, fmt).Replace("<ITEM_LABEL>", label).Replace("<SERIES_LABEL>", series)
+            _hits.Add(New KeyValuePair(Of GraphicsPath, String)(path, text))
+        End Sub
+
+        ''' <summary>Shows Tooltips.FormatString for the column or slice under the mouse.</summary>
+        Protected Overrides Sub OnMouseMove(e As MouseEventArgs)
+            MyBase.OnMouseMove(e)
+            Dim text As String = Nothing
+            For Each h As KeyValuePair(Of GraphicsPath, String) In _hits
+                If h.Key.IsVisible(e.Location) Then text = h.Value : Exit For
+            Next
+            If text <> _tipText Then
+                _tipText = text
+                _tip.SetToolTip(Me, text)
+            End If
+        End Sub
+
         Private Shared ReadOnly Palette As Color() = {Color.FromArgb(79, 129, 189), Color.FromArgb(192, 80, 77), Color.FromArgb(155, 187, 89),
             Color.FromArgb(128, 100, 162), Color.FromArgb(75, 172, 198), Color.FromArgb(247, 150, 70), Color.FromArgb(44, 77, 117),
             Color.FromArgb(119, 44, 42), Color.FromArgb(95, 117, 48), Color.FromArgb(77, 59, 98), Color.FromArgb(39, 106, 124), Color.FromArgb(182, 87, 8)}
@@ -403,6 +426,10 @@ Namespace Infragistics.Win.UltraWinChart
         Protected Overrides Sub OnPaint(e As PaintEventArgs)
             Dim g As Graphics = e.Graphics
             g.Clear(Me.BackColor)
+            For Each h As KeyValuePair(Of GraphicsPath, String) In _hits
+                h.Key.Dispose()
+            Next
+            _hits.Clear()
             g.SmoothingMode = SmoothingMode.AntiAlias
             Dim area As Rectangle = Me.ClientRectangle
             area.Inflate(-6, -6)
@@ -517,6 +544,9 @@ Namespace Infragistics.Win.UltraWinChart
                         g.FillRectangle(b, rc)
                     End Using
                     g.DrawRectangle(Pens.DimGray, rc.X, rc.Y, rc.Width, rc.Height)
+                    Dim hp As New GraphicsPath()
+                    hp.AddRectangle(rc)
+                    AddHit(hp, v, data.Labels(c), data.SeriesNames(s))
                     If showText AndAlso v <> 0 Then
                         Dim txt As String = FormatValue(v, valueFmt)
                         Using sf As New StringFormat() With {.Alignment = StringAlignment.Center, .LineAlignment = StringAlignment.Far}
@@ -570,6 +600,11 @@ Namespace Infragistics.Win.UltraWinChart
                     g.FillPie(b, pie, start, sweep)
                 End Using
                 g.DrawPie(Pens.White, pie, start, sweep)
+                If sweep > 0 Then
+                    Dim hp As New GraphicsPath()
+                    hp.AddPie(pie, start, sweep)
+                    AddHit(hp, values(i), data.Labels(i), data.SeriesNames(0))
+                End If
                 If showText AndAlso sweep > 8 Then
                     Dim mid As Double = (start + sweep / 2) * Math.PI / 180
                     Dim r As Single = size * 0.35F
