@@ -367,6 +367,20 @@ Namespace Infragistics.Win.UltraWinTabControl
             Return Nothing
         End Function
 
+        ''' <summary>The visible tab after t, else the one before it.</summary>
+        Private Function NearestVisibleTab(t As UltraTab) As UltraTab
+            Dim list As New List(Of UltraTab)(_tabs)
+            Dim i As Integer = list.IndexOf(t)
+            If i < 0 Then Return FirstVisibleTab(t)
+            For j As Integer = i + 1 To list.Count - 1
+                If list(j).Visible Then Return list(j)
+            Next
+            For j As Integer = i - 1 To 0 Step -1
+                If list(j).Visible Then Return list(j)
+            Next
+            Return Nothing
+        End Function
+
         Friend Sub TabsChanged()
             If Not _initializing AndAlso _selected Is Nothing Then
                 ' The first tab is selected without events, as during initialization.
@@ -377,7 +391,7 @@ Namespace Infragistics.Win.UltraWinTabControl
 
         Friend Sub OnTabVisibilityChanged(t As UltraTab)
             If Not t.Visible AndAlso t Is _selected AndAlso Not _initializing Then
-                SelectedTab = FirstVisibleTab(t)
+                SelectedTab = NearestVisibleTab(t)
             ElseIf t.Visible AndAlso _selected Is Nothing AndAlso Not _initializing Then
                 SelectedTab = t
             End If
@@ -392,7 +406,7 @@ Namespace Infragistics.Win.UltraWinTabControl
                 Me.Controls.Remove(t.TabPage)
             End If
             If t Is _selected Then
-                Dim nextTab As UltraTab = FirstVisibleTab(t)
+                Dim nextTab As UltraTab = NearestVisibleTab(t)
                 Dim previous As UltraTab = _selected
                 _selected = nextTab
                 ShowSelectedPage()
