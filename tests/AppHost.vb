@@ -12,6 +12,12 @@ Imports System.Xml
 Friend Module AppHost
     Public CompanyFile As String
     Public Main As MainForm
+    ''' <summary>
+    ''' The messages of the error dialogs shown since Start. Each is closed as soon as it shows, so
+    ''' an error never leaves a test waiting on a modal dialog.
+    ''' </summary>
+    Public Errors As New List(Of String)
+    Private ErrorCloser As Timer
 
     ''' <summary>
     ''' The licence a test runs under; FeatureLevel decides which reports, views and tools show.
@@ -62,6 +68,19 @@ Friend Module AppHost
             CallPrivate(Main, StepName)
         Next
         Main.Show()
+        Errors.Clear()
+        If ErrorCloser Is Nothing Then
+            ErrorCloser = New Timer With {.Interval = 150}
+            AddHandler ErrorCloser.Tick, Sub()
+                                             For Each F As ErrorDialog In Application.OpenForms.OfType(Of ErrorDialog).ToList
+                                                 If F.Visible Then
+                                                     Errors.Add(F.Message & vbLf & F.Details)
+                                                     F.Close()
+                                                 End If
+                                             Next
+                                         End Sub
+            ErrorCloser.Start()
+        End If
         Application.DoEvents()
         Return Main
     End Function

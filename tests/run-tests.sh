@@ -1,5 +1,6 @@
 #!/usr/bin/env bash
 # Builds the solution and runs the xunit tests under Mono (and Xvfb when there is no display).
+# Tests run in the runner's own AppDomain (-noappdomain), where Assembly.GetEntryAssembly is set as the program expects (ErrorDialog reads it).
 # Extra arguments go to xunit.console (e.g. -class Namespace.Class). Prints "N passed, N failed, N skipped"; exits non-zero when the build or a test fails.
 set -u
 cd "$(dirname "$0")/.."
@@ -8,7 +9,7 @@ dotnet build OBTELIN.sln -c Debug -nologo -v q || { echo "0 passed, 1 failed"; e
 PKGS="${NUGET_PACKAGES:-$(dotnet nuget locals global-packages --list | sed -n 's/^global-packages: *//p')}"
 XUNIT="${PKGS%/}/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 mkdir -p TestResults
-RUN=(mono "$XUNIT" tests/bin/Debug/net48/CALTATEC.OBTELIN.Tests.dll -nologo -noColor -noshadow -parallel none -xml TestResults/xunit.xml "$@")
+RUN=(mono "$XUNIT" tests/bin/Debug/net48/CALTATEC.OBTELIN.Tests.dll -nologo -noColor -noshadow -noappdomain -parallel none -xml TestResults/xunit.xml "$@")
 RUN=(xvfb-run -a -s "-screen 0 1280x1024x24" "${RUN[@]}")
 "${RUN[@]}"
 rc=$?

@@ -1395,7 +1395,7 @@ Public Class Budget
                 If GetRowValue(Of Boolean)(EntryRow, "Excluded", False) Then
                     EntryAmount = Decimal.Zero
                     EntryRow.Item("Amount") = Decimal.Zero
-                ElseIf GetRowValue(Of Integer)(EntryRow, "Unit", 0) = BudgetUnitEnum.PercentOfPay Then
+                ElseIf GetRowValue(Of Integer)(EntryRow, "Unit", 0) = BudgetUnitEnum.PercentChange Then
                     ' A percent-of-pay entry yields its quantity grown by the rate. For example,
                     ' Quantity 10000 and Rate 0.03 give 10300. For an escalation entry the
                     ' quantity is the base-period amount, so this is the escalated base.

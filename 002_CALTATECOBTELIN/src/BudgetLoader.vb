@@ -71,6 +71,11 @@ Public Class BudgetLoader
                     Good = LoadEmployees()
                 End If
 
+                '' base-period pay and hours; a failure is shown and the budget goes on without them
+                If Good AndAlso LoadEmployeePay() Then
+                    AdjustWorkingHours()
+                End If
+
                 '' save the cost model
 
                 If Good Then

@@ -264,7 +264,7 @@ Public Enum ReportingCategoryFlags As Integer
     IRDLaborFringe = 2097152
     IsEnabled = 4194304
     NeedsRate = 8388608
-    SalesTaxes = 16777216
+    SalesTaxes = PayrollTax
     Equipment = 33554432
     FixedAssetMaintenance = 67108864
     BondCommissionFees = 134217728
