@@ -584,15 +584,9 @@ End Namespace
 
 Namespace Infragistics.Win.Misc
 
-    ''' <summary>Shows PopupControl in a drop-down at the mouse; the control goes back to its parent on close.</summary>
     Public Class UltraPopupControlContainer
         Inherits Component
-        Private _dropDown As ToolStripDropDown
-        Private _parent As Control
-        Private _index As Integer
-        Private _visible As Boolean
-        Private _location As Point
-        Private _dock As DockStyle
+        Private _dropDown As ControlDropDown
 
         Public Sub New()
         End Sub
@@ -603,72 +597,20 @@ Namespace Infragistics.Win.Misc
         Public Property PopupControl As Control
         Public Property PreferredDropDownSize As Size
 
-        Public Event Opened As EventHandler
-        Public Event Closed As EventHandler
-
-
+        ''' <summary>Shows PopupControl at the mouse position.</summary>
         Public Sub Show()
-            Show(Cursor.Position)
-        End Sub
-
-        Public Sub Show(owner As Control)
-            If owner Is Nothing Then
-                Show()
-            Else
-                Show(owner.PointToScreen(New Point(0, owner.Height)))
-            End If
-        End Sub
-
-        Public Sub Show(screenLocation As Point)
-            Dim ctl As Control = PopupControl
-            If ctl Is Nothing Then Return
-            If _dropDown IsNot Nothing Then Close()
-            _parent = ctl.Parent
-            _index = If(_parent IsNot Nothing, _parent.Controls.GetChildIndex(ctl), -1)
-            _visible = ctl.Visible
-            _location = ctl.Location
-            _dock = ctl.Dock
-            Dim sz As Size = If(PreferredDropDownSize.Width > 0 AndAlso PreferredDropDownSize.Height > 0, PreferredDropDownSize, ctl.Size)
-            If _parent IsNot Nothing Then _parent.Controls.Remove(ctl)
-            ctl.Dock = DockStyle.None
-            ctl.Size = sz
-            ctl.Visible = True
-            Dim host As New ToolStripControlHost(ctl) With {.AutoSize = False, .Size = sz, .Margin = Padding.Empty, .Padding = Padding.Empty}
-            Dim dd As New ToolStripDropDown() With {.Padding = Padding.Empty}
-            dd.Items.Add(host)
-            _dropDown = dd
-            AddHandler dd.Closed, AddressOf OnClosed
-            dd.Show(screenLocation)
-            RaiseEvent Opened(Me, EventArgs.Empty)
+            If PopupControl Is Nothing Then Return
+            Close()
+            Dim sz As Size = If(PreferredDropDownSize.Width > 0 AndAlso PreferredDropDownSize.Height > 0, PreferredDropDownSize, PopupControl.Size)
+            _dropDown = New ControlDropDown(PopupControl, sz)
+            AddHandler _dropDown.Closed, Sub(s, e)
+                                             If s Is _dropDown Then _dropDown = Nothing
+                                         End Sub
+            _dropDown.Show(Nothing, Cursor.Position)
         End Sub
 
         Public Sub Close()
-            If _dropDown IsNot Nothing Then
-                Dim dd As ToolStripDropDown = _dropDown
-                dd.Close(ToolStripDropDownCloseReason.CloseCalled)
-                If _dropDown Is dd Then OnClosed(dd, Nothing)
-            End If
-        End Sub
-
-        Private Sub OnClosed(sender As Object, e As ToolStripDropDownClosedEventArgs)
-            Dim dd As ToolStripDropDown = CType(sender, ToolStripDropDown)
-            RemoveHandler dd.Closed, AddressOf OnClosed
-            If dd IsNot _dropDown Then Return
-            _dropDown = Nothing
-            Dim ctl As Control = PopupControl
-            Try
-                If dd.Items.Count > 0 Then dd.Items.Remove(dd.Items(0))
-                If ctl.Parent IsNot Nothing AndAlso ctl.Parent IsNot _parent Then ctl.Parent.Controls.Remove(ctl)
-                ctl.Visible = _visible
-                ctl.Dock = _dock
-                ctl.Location = _location
-                If _parent IsNot Nothing AndAlso Not _parent.IsDisposed Then
-                    _parent.Controls.Add(ctl)
-                    If _index >= 0 Then _parent.Controls.SetChildIndex(ctl, _index)
-                End If
-            Catch ex As Exception
-            End Try
-            RaiseEvent Closed(Me, EventArgs.Empty)
+            If _dropDown IsNot Nothing Then _dropDown.Close()
         End Sub
     End Class
 

@@ -345,15 +345,9 @@ Namespace Infragistics.Win.UltraWinToolbars
         Private _disposed As Boolean
 
         ' popup state
-        Private _popup As ToolStripDropDown
+        Private _popup As ControlDropDown
         Private _popupRoot As PopupControlContainerTool
         Private _popupInstance As ToolBase
-        Private _popupControl As Control
-        Private _popupParent As Control
-        Private _popupIndex As Integer
-        Private _popupVisible As Boolean
-        Private _popupDock As DockStyle
-        Private _popupLocation As Point
 
         Public Event ToolClick(sender As Object, e As ToolClickEventArgs)
         Public Event ToolValueChanged(sender As Object, e As ToolEventArgs)
@@ -569,7 +563,7 @@ Namespace Infragistics.Win.UltraWinToolbars
                 Dim pc As PopupControlContainerTool = TryCast(t, PopupControlContainerTool)
                 If pc Is Nothing Then Continue For
                 Dim c As Control = pc.Control
-                If c IsNot Nothing AndAlso c IsNot _popupControl Then c.Visible = False
+                If c IsNot Nothing AndAlso (_popup Is Nothing OrElse c IsNot _popup.Control) Then c.Visible = False
             Next
         End Sub
 
@@ -853,80 +847,20 @@ Namespace Infragistics.Win.UltraWinToolbars
             If args.Cancel Then Return
             Dim ctl As Control = root.Control
             If ctl Is Nothing Then Return
-
             _popupRoot = root
             _popupInstance = inst
-            _popupControl = ctl
-            _popupParent = ctl.Parent
-            _popupIndex = If(ctl.Parent IsNot Nothing, ctl.Parent.Controls.GetChildIndex(ctl), -1)
-            _popupVisible = ctl.Visible
-            _popupDock = ctl.Dock
-            _popupLocation = ctl.Location
-
-            Dim sz As Size = ctl.Size
-            If sz.Width < 50 Then sz.Width = 200
-            If sz.Height < 20 Then sz.Height = 150
-            If _popupParent IsNot Nothing Then _popupParent.Controls.Remove(ctl)
-            ctl.Dock = DockStyle.None
-            ctl.Size = sz
-            ctl.Visible = True
-            Dim host As New ToolStripControlHost(ctl)
-            host.AutoSize = False
-            host.Size = sz
-            host.Margin = Padding.Empty
-            host.Padding = Padding.Empty
-            Dim dd As New ToolStripDropDown()
-            dd.Padding = Padding.Empty
-            dd.AutoSize = True
-            dd.Items.Add(host)
-            _popup = dd
-            AddHandler dd.Closed, AddressOf OnPopupClosed
-            Dim owner As ToolStrip = item.Owner
-            If owner IsNot Nothing Then
-                Dim pt As Point
-                If TypeOf owner Is ToolStripDropDown Then
-                    pt = New Point(item.Bounds.Right, item.Bounds.Top)
-                Else
-                    pt = New Point(item.Bounds.Left, item.Bounds.Bottom)
-                End If
-                dd.Show(owner, pt)
-            Else
-                dd.Show(Cursor.Position)
-            End If
-            ctl.Focus()
+            _popup = New ControlDropDown(ctl, ctl.Size)
+            AddHandler _popup.Closed, AddressOf OnPopupClosed
+            _popup.Show(item, Cursor.Position)
         End Sub
 
-        Private Sub OnPopupClosed(sender As Object, e As ToolStripDropDownClosedEventArgs)
-            Dim dd As ToolStripDropDown = CType(sender, ToolStripDropDown)
-            RemoveHandler dd.Closed, AddressOf OnPopupClosed
-            If dd IsNot _popup Then Return
+        Private Sub OnPopupClosed(sender As Object, e As EventArgs)
+            If sender IsNot _popup Then Return
             Dim inst As ToolBase = _popupInstance
-            RestorePopupControl()
             _popup = Nothing
             _popupRoot = Nothing
             _popupInstance = Nothing
             RaiseEvent AfterToolCloseup(Me, New ToolDropdownEventArgs(inst))
-        End Sub
-
-        Private Sub RestorePopupControl()
-            Dim ctl As Control = _popupControl
-            If ctl Is Nothing Then Return
-            _popupControl = Nothing
-            Try
-                If _popup IsNot Nothing AndAlso _popup.Items.Count > 0 Then
-                    Dim host As ToolStripItem = _popup.Items(0)
-                    _popup.Items.Remove(host)
-                End If
-                If ctl.Parent IsNot Nothing AndAlso ctl.Parent IsNot _popupParent Then ctl.Parent.Controls.Remove(ctl)
-                ctl.Visible = _popupVisible
-                ctl.Dock = _popupDock
-                ctl.Location = _popupLocation
-                If _popupParent IsNot Nothing AndAlso Not _popupParent.IsDisposed Then
-                    _popupParent.Controls.Add(ctl)
-                    If _popupIndex >= 0 Then _popupParent.Controls.SetChildIndex(ctl, _popupIndex)
-                End If
-            Catch ex As Exception
-            End Try
         End Sub
 
         Friend Sub ClosePopupOf(root As PopupControlContainerTool)
@@ -934,14 +868,7 @@ Namespace Infragistics.Win.UltraWinToolbars
         End Sub
 
         Private Sub CloseOpenPopup()
-            If _popup IsNot Nothing Then
-                Dim dd As ToolStripDropDown = _popup
-                dd.Close(ToolStripDropDownCloseReason.CloseCalled)
-                If _popup Is dd Then
-                    ' Closed did not fire (not shown yet): restore by hand.
-                    OnPopupClosed(dd, Nothing)
-                End If
-            End If
+            If _popup IsNot Nothing Then _popup.Close()
         End Sub
     End Class
 

@@ -339,3 +339,82 @@ Namespace Infragistics.Win
         End Function
     End Class
 End Namespace
+
+Namespace Infragistics.Win
+    ''' <summary>
+    ''' Shows a form control in a drop-down; on close (by any route) the control goes back to its
+    ''' parent with its old visibility, dock, location and z-order, then Closed is raised.
+    ''' </summary>
+    Friend Class ControlDropDown
+        Private ReadOnly _ctl As Control
+        Private ReadOnly _parent As Control
+        Private ReadOnly _index As Integer
+        Private ReadOnly _visible As Boolean
+        Private ReadOnly _dock As DockStyle
+        Private ReadOnly _location As Point
+        Private ReadOnly _dd As New ToolStripDropDown() With {.Padding = Padding.Empty}
+        Private _open As Boolean
+        Friend Event Closed As EventHandler
+
+        Friend Sub New(ctl As Control, size As Size)
+            _ctl = ctl
+            _parent = ctl.Parent
+            _index = If(_parent IsNot Nothing, _parent.Controls.GetChildIndex(ctl), -1)
+            _visible = ctl.Visible
+            _dock = ctl.Dock
+            _location = ctl.Location
+            If size.Width < 50 Then size.Width = 200
+            If size.Height < 20 Then size.Height = 150
+            If _parent IsNot Nothing Then _parent.Controls.Remove(ctl)
+            ctl.Dock = DockStyle.None
+            ctl.Size = size
+            ctl.Visible = True
+            _dd.Items.Add(New ToolStripControlHost(ctl) With {.AutoSize = False, .Size = size, .Margin = Padding.Empty, .Padding = Padding.Empty})
+            AddHandler _dd.Closed, Sub(s, e) Restore()
+        End Sub
+
+        Friend ReadOnly Property Control As Control
+            Get
+                Return _ctl
+            End Get
+        End Property
+
+        ''' <summary>Below a toolbar item, beside a menu item, or at a screen point when item is Nothing.</summary>
+        Friend Sub Show(item As ToolStripItem, screenPoint As Point)
+            _open = True
+            Dim owner As ToolStrip = If(item IsNot Nothing, item.Owner, Nothing)
+            If owner Is Nothing Then
+                _dd.Show(screenPoint)
+            ElseIf TypeOf owner Is ToolStripDropDown Then
+                _dd.Show(owner, New Point(item.Bounds.Right, item.Bounds.Top))
+            Else
+                _dd.Show(owner, New Point(item.Bounds.Left, item.Bounds.Bottom))
+            End If
+            _ctl.Focus()
+        End Sub
+
+        Friend Sub Close()
+            If Not _open Then Return
+            _dd.Close(ToolStripDropDownCloseReason.CloseCalled)
+            Restore()
+        End Sub
+
+        Private Sub Restore()
+            If Not _open Then Return
+            _open = False
+            Try
+                If _dd.Items.Count > 0 Then _dd.Items.Remove(_dd.Items(0))
+                If _ctl.Parent IsNot Nothing AndAlso _ctl.Parent IsNot _parent Then _ctl.Parent.Controls.Remove(_ctl)
+                _ctl.Visible = _visible
+                _ctl.Dock = _dock
+                _ctl.Location = _location
+                If _parent IsNot Nothing AndAlso Not _parent.IsDisposed Then
+                    _parent.Controls.Add(_ctl)
+                    If _index >= 0 Then _parent.Controls.SetChildIndex(_ctl, _index)
+                End If
+            Catch ex As Exception
+            End Try
+            RaiseEvent Closed(Me, EventArgs.Empty)
+        End Sub
+    End Class
+End Namespace
