@@ -374,7 +374,7 @@ Public Class BudgetEntryGrid
         _Adapter.UpdateCommand.Parameters.Add("Description", DbType.String)
         _Adapter.UpdateCommand.Prepare()
 
-        _Adapter.DeleteCommand = New System.Data.SQLite.SQLiteCommand("delete from Entries where EntryId=@EntryId")
+        _Adapter.DeleteCommand = New System.Data.SQLite.SQLiteCommand("delete from Entries where EntryId=@EntryId", Budget.Connection)
         _Adapter.DeleteCommand.Parameters.Add("EntryId", DbType.String)
         _Adapter.DeleteCommand.Parameters("EntryId").SourceVersion = DataRowVersion.Original
         _Adapter.DeleteCommand.Prepare()

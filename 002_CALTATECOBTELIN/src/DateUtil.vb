@@ -137,7 +137,7 @@ Public Class DateUtil
         Dim Remainder As Integer
 
         ' Integer divide: 7 to 13 days count as one full week, giving 5 working days.
-        WorkingDays = Days \ 7 * 5       'use integer divide
+        WorkingDays = (Days \ 7) * 5       'use integer divide
         Remainder = Days Mod 7
 
         'add in the remainder days
