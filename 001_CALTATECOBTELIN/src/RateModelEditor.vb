@@ -58,10 +58,10 @@ Public Class RateModelEditor
             poolDetailPanel.Dock = DockStyle.Fill
             poolDetailPanel.BackColor = System.Drawing.Color.Transparent
             poolDetailPanel.Pool = pool
-            ' The tab is added before its panel, so selection handlers can run while the tab is
-            ' still empty. The handlers check the control count for this reason.
-            Me.tbcPools.TabPages.Add(tabPage)
+            ' The panel is put in its tab before the tab is added, because adding the first tab
+            ' selects it and the selection handler reads the tab's panel (CurrentPool).
             tabPage.Controls.Add(poolDetailPanel)
+            Me.tbcPools.TabPages.Add(tabPage)
         Next
 
         LoadAccounts()
