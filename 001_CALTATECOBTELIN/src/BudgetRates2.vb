@@ -130,7 +130,7 @@ Public Class BudgetRates2
         ' part of its pool.
         For Each C As CostPool In Budget.Model.CostPools
             If C IsNot Pool AndAlso C.PoolType = PoolTypeEnum.Regular Then
-                For Each BaseC As ValueBasedComponent In C.BaseComponents
+                For Each BaseC As CostComponent In C.BaseComponents
                     If BaseC.SourceId = Pool.id Then
                         ws.Cells(r, NameCol).Value = BaseC.Name
                         ws.Cells(r, AmountCol).Value = BaseC.GetAmount(DateRange, RateType)
@@ -198,7 +198,7 @@ Public Class BudgetRates2
         r += 1
         For Each C As CostPool In Budget.Model.CostPools
             If C IsNot Pool AndAlso C.PoolType = PoolTypeEnum.Regular Then
-                For Each BaseC As ValueBasedComponent In C.BaseComponents
+                For Each BaseC As CostComponent In C.BaseComponents
                     If BaseC.SourceId = Pool.id Then
                         ws.Cells(r, NameCol).Value = Indent(BaseC.Name, 1)
                         ws.Cells(r, AmountCol).Value = BaseC.GetAmount(DateRange, RateType)

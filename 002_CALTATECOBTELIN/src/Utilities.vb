@@ -204,7 +204,7 @@ Public Class StringUtil
     ''' </summary>
     Public Shared Function ParseCurrency(ByVal Input As String) As Decimal
         Dim Amt As Decimal = 0D
-        If Decimal.TryParse(Input.Replace("$", ""), Amt) Then
+        If Decimal.TryParse(Input.Replace("$", ""), Globalization.NumberStyles.Currency, Nothing, Amt) Then
             Return Amt
         Else
             Return 0D
