@@ -1,0 +1,169 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Data.SQLite
+Imports Infragistics.Win.UltraWinToolbars
+
+''' <summary>
+''' The budget module (issue 14, jobs I1-I25): budgets beside the company copy, created, opened,
+''' copied and deleted from LaunchBudget, edited in BudgetView's sub-views and reported on.
+''' </summary>
+Public Class BudgetTests
+    Implements IDisposable
+
+    Const Year2027Hours As Integer = 261 * 8
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        AppHost.Stop()
+    End Sub
+
+    Shared Function Ctl(Of T As Control)(Parent As Control, Name As String) As T
+        Return DirectCast(Parent.Controls.Find(Name, True)(0), T)
+    End Function
+
+    Shared Function Field(Target As Object, Name As String) As Object
+        Return Target.GetType.GetField(Name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Target)
+    End Function
+
+    Shared Function Acct(Number As String) As Account
+        Return Services.Model.Accounts.Flatten.First(Function(A) A.AccountNumber = Number)
+    End Function
+
+    ''' <summary>
+    ''' The sample company with the labor, payroll-tax and benefit accounts flagged and the pool
+    ''' bases set, saved as the setup screens leave the model; then a budget for 2027 created.
+    ''' </summary>
+    Shared Function StartWithBudget() As BudgetView
+        AppHost.Start()
+        Acct("5010").ReportingCategory = ReportingCategoryFlags.DirectLabor
+        Acct("6010").ReportingCategory = ReportingCategoryFlags.IndirectLabor
+        Acct("6030").ReportingCategory = ReportingCategoryFlags.UnallowableLabor
+        Acct("6020").ReportingCategory = ReportingCategoryFlags.PayrollTax
+        Acct("6040").ReportingCategory = ReportingCategoryFlags.GroupBenefit
+        For Each P As CostPool In Services.Model.CostPools
+            P.AddBaseComponentFrom(Acct(If(P.PoolType = PoolTypeEnum.GA, "5000", "5010")))
+        Next
+        Services.Model.Save()
+        Return Launch(Sub(D) Choose(D, "optNew", "2027"))
+    End Function
+
+    ''' <summary>
+    ''' LaunchBudget with its dialog answered by Answer; the budget window it leaves open.
+    ''' </summary>
+    Shared Function Launch(Answer As Action(Of LaunchBudgetDialog)) As BudgetView
+        AppHost.WithDialog(Of LaunchBudgetDialog)(Answer, Sub() AppHost.Run("LaunchBudget"))
+        Return AppHost.Main.MdiChildren.OfType(Of BudgetView).FirstOrDefault
+    End Function
+
+    Shared Sub Choose(D As LaunchBudgetDialog, [Option] As String, Optional Year As String = Nothing, Optional Item As String = Nothing)
+        If Item IsNot Nothing Then Ctl(Of ListView)(D, "lvBudgets").Items.Cast(Of ListViewItem).First(Function(I) I.Text = Item).Selected = True
+        Ctl(Of RadioButton)(D, [Option]).Checked = True
+        If Year IsNot Nothing Then Ctl(Of TextBox)(D, "txtBudgetYear").Text = Year
+        Ctl(Of Button)(D, "cmdOK").PerformClick()
+    End Sub
+
+    Shared Function Db() As String
+        Return AppHost.CompanyFile & ".OBTELINBudget_2027.db"
+    End Function
+
+    Shared Function Scalar(Sql As String, ParamArray Args() As Object) As Object
+        Using Cn As SQLiteConnection = DBUtil.OpenConnection(Db, True)
+            Using Cmd As New SQLiteCommand(Sql, Cn)
+                For I As Integer = 0 To Args.Length - 1
+                    Cmd.Parameters.AddWithValue("p" & I, Args(I))
+                Next
+                Return DBUtil.GetScalar(Cmd, Nothing)
+            End Using
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' Clicks a tool of a sub-view's toolbar as the mouse does.
+    ''' </summary>
+    Shared Sub ClickTool(View As Form, Key As String)
+        Dim Manager As UltraToolbarsManager = Field(View, "_ToolbarManager")
+        Manager.GetType.GetMethod("RaiseToolClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Manager, {Manager.Tools(Key)})
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>
+    ''' The form hosted in the budget window's tab with that key.
+    ''' </summary>
+    Shared Function TabForm(View As BudgetView, Key As String) As Form
+        Dim Tabs As Object = Field(View, "_tbc").Tabs
+        Return Tabs(Key).TabPage.Controls(0)
+    End Function
+
+    ''' <summary>
+    ''' Opens a report from the budget start page and returns its first worksheet's cells by row.
+    ''' </summary>
+    Shared Function Report(View As BudgetView, Name As String) As BudgetReportView
+        AppHost.Run("view:OpenReport?Name=" & Name)
+        Return TabForm(View, Name)
+    End Function
+
+    Shared Function Row(Rv As BudgetReportView, ParamArray Labels() As String) As Object()
+        Dim Ws As SpreadsheetGear.IWorksheet = Rv.Builder.Workbook.Worksheets(0)
+        Dim U As SpreadsheetGear.IRange = Ws.UsedRange
+        For R As Integer = 0 To U.Row + U.RowCount
+            Dim Cells As Object() = Enumerable.Range(0, U.Column + U.ColumnCount + 1).Select(Function(C) Ws.Cells(R, C).Value).ToArray
+            Dim Texts As String() = Cells.Select(Function(V) If(V Is Nothing, "", CStr(V).Trim)).ToArray
+            If Labels.All(Function(L) Texts.Contains(L)) Then Return Cells
+        Next
+        Throw New Xunit.Sdk.XunitException("No row " & String.Join(", ", Labels) & " in " & Rv.Builder.ReportName)
+    End Function
+
+    <Fact>
+    Public Sub CreatesABudgetWithBasePeriodPayFromTheSampleCompany()
+        Dim View As BudgetView = StartWithBudget()
+        Assert.Empty(AppHost.Errors)
+        Assert.Equal("Budget for 2027", View.Text)
+        Assert.True(File.Exists(Db))
+        ' Tom Lee: 2026 paychecks at 70.00 an hour (840.00 for 12 h direct, 10,360.00 for 148 h
+        ' indirect), scaled to the 261 working days of 2027; his title is the service item he bills.
+        Assert.Equal(70.0 * Year2027Hours, CDbl(Scalar("select BasePay from Employees where Name='Tom Lee'")))
+        Assert.Equal("Program Manager", Scalar("select Title from Employees where Name='Tom Lee'"))
+        ' His 12 h a month Jan-Nov 2026: 8 months on N00024-25-C-4101 (96 h), 3 on its Option 1.
+        Assert.Equal(96.0, CDbl(Scalar("select Quantity from Entries e join Jobs j on e.JobId=j.JobId where e.EmployeeId='80000204-1735689600' and j.Name='N00024-25-C-4101'")))
+        ' Inactive Old Timer gets no row; no employee is budgeted above the year's hours.
+        Assert.Equal(4L, Scalar("select count(*) from Employees"))
+        Assert.Equal(0L, Scalar("select count(*) from (select sum(Quantity) h from Entries where Unit=1 group by EmployeeId) where h > @p0", Year2027Hours))
+        ' Base data: 2026 rent, 11 postings of 5,200.00.
+        Assert.Equal(57200.0, CDbl(Scalar("select Value from BaseData where DataKey=@p0", Acct("6510").id)))
+    End Sub
+
+    <Fact>
+    Public Sub OpensCopiesAndDeletesBudgetsAndChecksTheYear()
+        StartWithBudget().Close()
+        Dim Enabled As New List(Of Boolean)
+        Dim View As BudgetView = Launch(Sub(D)
+                                            Ctl(Of RadioButton)(D, "optNew").Checked = True
+                                            For Each Y In {"1899", "3001", "20x7", "2028"}
+                                                Ctl(Of TextBox)(D, "txtBudgetYear").Text = Y
+                                                Enabled.Add(Ctl(Of Button)(D, "cmdOK").Enabled)
+                                            Next
+                                            Choose(D, "optCopy", Item:="Budget for 2027")
+                                        End Sub)
+        Assert.Equal({False, False, False, True}, Enabled.ToArray)
+        Dim CopyFile As String = AppHost.CompanyFile & ".OBTELINBudget_2027 - Copy.db"
+        Assert.Equal("Budget for 2027 - Copy", View.Text)
+        Assert.Equal(CopyFile, View.BudgetFile)
+        View.Close()
+        Dim Listed As New List(Of String)
+        Dim Prompts As Integer = 0
+        View = Launch(Sub(D)
+                          AppHost.WithDialog(Of Form)(Sub(M)
+                                                          If M.Text <> "Delete Budget" Then Return
+                                                          Prompts += 1
+                                                          M.DialogResult = DialogResult.Yes
+                                                      End Sub, Sub() Choose(D, "optDelete", Item:="Budget for 2027 - Copy"))
+                          Listed.AddRange(Ctl(Of ListView)(D, "lvBudgets").Items.Cast(Of ListViewItem).Select(Function(I) I.Text))
+                          Choose(D, "optExisting", Item:="Budget for 2027")
+                      End Sub)
+        Assert.Equal(1, Prompts)
+        Assert.False(File.Exists(CopyFile))
+        Assert.Equal({"Budget for 2027"}, Listed.ToArray)
+        Assert.Equal(Db, View.BudgetFile)
+        Assert.Equal("Budget for 2027", View.Budget.Name)
+        Assert.Empty(AppHost.Errors)
+    End Sub
+End Class
