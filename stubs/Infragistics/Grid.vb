@@ -338,6 +338,7 @@ Namespace Infragistics.Win.UltraWinGrid
                 If c.IsBound Then gc.DataPropertyName = c.Key
                 gc.SortMode = DataGridViewColumnSortMode.NotSortable
                 _dgv.Columns.Add(gc)
+                c.WidthDirty = True
                 ApplyColumnCore(c, gc)
             Next
             ApplyDisplayOrder()
@@ -369,7 +370,9 @@ Namespace Infragistics.Win.UltraWinGrid
                 ' The current cell's column cannot be hidden while editing.
             End Try
             If c.MinWidth > 0 Then gc.MinimumWidth = Math.Max(2, c.MinWidth)
-            If c.DeclaredWidth > 0 Then gc.Width = Math.Max(gc.MinimumWidth, c.DeclaredWidth)
+            ' Width goes to the grid only when set (or the column is new), so autosized widths stay.
+            If c.WidthDirty AndAlso c.DeclaredWidth > 0 Then gc.Width = Math.Max(gc.MinimumWidth, c.DeclaredWidth)
+            c.WidthDirty = False
             gc.ReadOnly = c.CellActivation = Activation.NoEdit OrElse c.CellActivation = Activation.Disabled OrElse c.IsButton
             gc.HeaderCell.Style.Alignment = ToAlignment(c.Header.Appearance.TextHAlign)
         End Sub
@@ -414,6 +417,7 @@ Namespace Infragistics.Win.UltraWinGrid
                 End Try
                 Dim c As UltraGridColumn = ColumnOf(gc)
                 If c IsNot Nothing AndAlso c.MaxWidth > 0 AndAlso gc.Width > c.MaxWidth Then gc.Width = c.MaxWidth
+                If c IsNot Nothing Then c.DeclaredWidth = gc.Width
             Next
         End Sub
 

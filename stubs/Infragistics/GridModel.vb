@@ -481,13 +481,18 @@ Namespace Infragistics.Win.UltraWinGrid
             End Get
             Set(value As Integer)
                 _width = value
+                WidthDirty = True
                 Changed()
             End Set
         End Property
-        Friend ReadOnly Property DeclaredWidth As Integer
+        Friend WidthDirty As Boolean
+        Friend Property DeclaredWidth As Integer
             Get
                 Return _width
             End Get
+            Set(value As Integer)
+                _width = value
+            End Set
         End Property
         Public Property MinWidth As Integer
             Get
