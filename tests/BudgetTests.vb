@@ -39,6 +39,7 @@ Public Class BudgetTests
         Acct("6030").ReportingCategory = ReportingCategoryFlags.UnallowableLabor
         Acct("6020").ReportingCategory = ReportingCategoryFlags.PayrollTax
         Acct("6040").ReportingCategory = ReportingCategoryFlags.GroupBenefit
+        Acct("5030").ReportingCategory = ReportingCategoryFlags.DirectMaterials
         For Each P As CostPool In Services.Model.CostPools
             P.AddBaseComponentFrom(Acct(If(P.PoolType = PoolTypeEnum.GA, "5000", "5010")))
         Next
@@ -164,6 +165,66 @@ Public Class BudgetTests
         Assert.Equal({"Budget for 2027"}, Listed.ToArray)
         Assert.Equal(Db, View.BudgetFile)
         Assert.Equal("Budget for 2027", View.Budget.Name)
+        Assert.Empty(AppHost.Errors)
+    End Sub
+
+    Shared Function Node(Nodes As TreeNodeCollection, Text As String) As TreeNode
+        For Each N As TreeNode In Nodes
+            If N.Text = Text Then Return N
+            N.Expand()
+            Dim Found As TreeNode = Node(N.Nodes, Text)
+            If Found IsNot Nothing Then Return Found
+        Next
+        Return Nothing
+    End Function
+
+    <Fact>
+    Public Sub SubViewEditsAreSavedAndKeptWhenTheBudgetIsReopened()
+        Dim View As BudgetView = StartWithBudget()
+        ' I9: a new hire on a salary (Personnel applies when another tab is chosen).
+        AppHost.Run("view:OpenView?Name=Personnel")
+        Dim Emp As Form = TabForm(View, "Personnel")
+        ClickTool(Emp, "add")
+        Ctl(Of TextBox)(Emp, "txtBasePay").Text = "52,000.00"
+        ' I8: federal FICA at 6.2% on the payroll-tax account.
+        AppHost.Run("view:OpenView?Name=TaxRates")
+        View.Budget.TaxRates.Add(New TaxRate With {.id = StringUtil.NewId, .AccountId = Acct("6020").id, .Authority = TaxAuthorityEnum.Federal, .Name = "FICA", .Rate = 0.062})
+        ' I12: a fee, the billing method and a materials entry for N00024-25-C-4101.
+        AppHost.Run("view:OpenView?Name=Contracts")
+        Dim Con As Form = TabForm(View, "Contracts")
+        Dim Tree As TreeView = Ctl(Of TreeView)(Con, "tv")
+        Tree.SelectedNode = Node(Tree.Nodes, "N00024-25-C-4101")
+        Ctl(Of TextBox)(Con, "txtFee").Text = "7%"
+        Ctl(Of RadioButton)(Con, "optCostPlus").Checked = True
+        Dim Tabs As Infragistics.Win.UltraWinTabControl.UltraTabControl = Field(Con, "_EntryTabs")
+        Tabs.SelectedTab = Tabs.Tabs("materials")
+        Dim Grid As BudgetEntryGrid = Field(Con, "_EntryGrid")
+        Dim Entry As DataRow = Grid.EntryTable.NewRow
+        Entry("Rate") = 1000
+        Entry("Description") = "Test kits"
+        Grid.EntryTable.Rows.Add(Entry)
+        ' I13: rent budgeted as a fixed amount; I14: a proposed contract.
+        AppHost.Run("view:OpenView?Name=Accounts")
+        Dim Accts As Form = TabForm(View, "Accounts")
+        Dim AcctTree As TreeView = Ctl(Of TreeView)(Accts, "tvAccounts")
+        AcctTree.SelectedNode = Node(AcctTree.Nodes, "6510 · Rent")
+        Ctl(Of RadioButton)(Accts, "optBMFixed").PerformClick()
+        AppHost.Run("view:OpenView?Name=Proposals")
+        ClickTool(TabForm(View, "Proposals"), "add")
+        ' I5: closing the window applies every open sub-view.
+        View.Close()
+        Assert.Empty(AppHost.Errors)
+        View = Launch(Sub(D) Choose(D, "optExisting", Item:="Budget for 2027"))
+        Assert.Equal(52000.0, CDbl(Scalar("select BasePay from Employees where Name='New Hire 1'")))
+        Assert.Equal(0.062, CDbl(Scalar("select Rate from TaxRates where Name='FICA' and AccountId=@p0", Acct("6020").id)))
+        Dim C4101 As String = Services.Model.Jobs.Flatten.First(Function(J) J.Name = "N00024-25-C-4101").id
+        Assert.Equal(0.07, CDbl(Scalar("select Fee from Jobs where JobId=@p0", C4101)), 6)
+        Assert.Equal(CLng(ContractBillingMethodEnum.CostPlus), Scalar("select BillingMethod from Jobs where JobId=@p0", C4101))
+        Assert.Equal(1000.0, CDbl(Scalar("select Quantity * Rate from Entries where JobId=@p0 and AccountId=@p1", C4101, Acct("5030").id)))
+        Assert.Equal(CLng(BudgetingMethodEnum.FixedAmount), Scalar("select BudgetingMethod from Accounts where AccountId=@p0", Acct("6510").id))
+        Assert.Equal(1L, Scalar("select count(*) from Jobs where Name='Proposal 1' and IsProvisional=1"))
+        Assert.NotNull(View)
+        Assert.Contains(View.Budget.Model.Jobs.Cast(Of Job), Function(J) J.Name = "Proposal 1")
         Assert.Empty(AppHost.Errors)
     End Sub
 End Class

@@ -755,6 +755,7 @@ Public Class BudgetEmployeeView
     Private Sub txtPrimaryJob_Validating(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txtPrimaryJob.Validating
         If String.IsNullOrEmpty(txtPrimaryJob.Text) Then
             txtPrimaryJob.Tag = ""
+            Exit Sub
         Else
             For Each job As Job In Budget.Model.Jobs.Flatten
                 ' Typed text is matched against the start of each job name, ignoring case, and the

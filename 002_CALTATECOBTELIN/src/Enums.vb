@@ -2,11 +2,11 @@ Public Enum AccountClassEnum As Integer
     Other = 0
     Expense = 1
     Income = 2
-    Summary = 3
+    Summary = Expense
     ExpenseAccount = Expense
     GeneralLedger = Expense
     NotSet = Other
-    Revenue = Income
+    Revenue = Expense
     Revenues = Income
 End Enum
 
