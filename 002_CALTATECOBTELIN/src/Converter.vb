@@ -195,7 +195,7 @@ Public Class Converter
 
         Dim Val As String = Value.Replace("$", "")
         If IsNumeric(Val) Then
-            Return Double.Parse(Val)
+            Return Double.Parse(Val, Globalization.NumberStyles.Currency)
         Else
             Return 0
         End If
