@@ -148,7 +148,7 @@ Public Class ModelWriter
         w.Element("Component")
         w.Attribute("id", Component.id)
         w.Attribute("Name", Component.Name)
-        w.Attribute("SourceType", [Enum].GetName(GetType(ComponentSourceEnum), Component.SourceType))
+        w.Attribute("SourceType", DeclaredName(GetType(ComponentSourceEnum), Component.SourceType))
         w.Attribute("SourceId", Component.SourceId)
 
         If Component.SourceType = ComponentSourceEnum.Value Then
@@ -159,6 +159,14 @@ Public Class ModelWriter
         End If
         w.EndElement()
     End Sub
+
+    ''' <summary>
+    ''' The first member declared with Value. GetName may give an alias declared after it (Component
+    ''' as "CostComponent"), and ModelReader selects components by the first name.
+    ''' </summary>
+    Private Function DeclaredName(ByVal EnumType As Type, ByVal Value As Object) As String
+        Return EnumType.GetFields(Reflection.BindingFlags.Public Or Reflection.BindingFlags.Static).First(Function(f) CInt(f.GetValue(Nothing)) = CInt(Value)).Name
+    End Function
 
     Private Sub WriteAccounts()
         w.Element("Accounts")
