@@ -13,7 +13,7 @@ Public Class SchedR
         r = FirstDataRow
         For Each Pool As CostPool In Model.CostPools
             ' Copy over the ending balance
-            Dim PoolSched = Builder.GetScheduleForPool(Pool, "B C D G")
+            Dim PoolSched = Builder.GetScheduleForPool(Pool, "SchedB SchedC SchedD SchedG")
             If PoolSched IsNot Nothing Then
                 CopySchedule(PoolSched)
             End If

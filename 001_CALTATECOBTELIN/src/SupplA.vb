@@ -76,7 +76,7 @@ Public MustInherit Class SupplA
         ws.Cells(r, 2).Font.Bold = True
 
         'Link to Schedule
-        Dim PoolSchedule = Builder.GetScheduleForPool(Pool, "B C D G")
+        Dim PoolSchedule = Builder.GetScheduleForPool(Pool, "SchedB SchedC SchedD SchedG")
 
         If PoolSchedule IsNot Nothing Then
             ' The link goes in the Reference column of the title row, and only when a schedule is

@@ -13,7 +13,7 @@ Public Class PoolSorter
     ''' <summary>
     ''' Indexed by the enum's integer value. A value past the end of the array throws.
     ''' </summary>
-    Private PoolTypeSequence() As Integer = {0, 2, 3, 1, 4, 5}
+    Private PoolTypeSequence() As Integer = {0, 2, 3, 1, 4, 5, 2, 3, 3, 1, 4, 1, 1, 4, 4, 3, 0}
     Private PoolClassSequence() As Integer = {0, 1, 3, 4, 2}
 
     Public Function Compare(ByVal x As CostPool, ByVal y As CostPool) As Integer Implements System.Collections.Generic.IComparer(Of CostPool).Compare
