@@ -1,0 +1,123 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Xml
+Imports SpreadsheetGear
+
+''' <summary>
+''' Issue 13 (H1-H5): the incurred-cost proposal and its schedule chooser and operations, the cost
+''' allocation workbook and the labor rate calculator, on the sample company.
+''' </summary>
+Public Class WorkbookTests
+    Implements IDisposable
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        AppHost.Stop()
+    End Sub
+
+    Private Shared ReadOnly FY2026 As New DateRange(#1/1/2026#, #12/31/2026#)
+
+    Private Shared Function Acct(FullName As String) As Account
+        Return Services.Model.Accounts.Flatten.First(Function(X) X.FullName = FullName)
+    End Function
+
+    Private Shared Function Pool(Type As PoolTypeEnum) As CostPool
+        Return Services.Model.CostPools.Cast(Of CostPool).First(Function(P) P.PoolType = Type)
+    End Function
+
+    Private Shared Function Field(Target As Object, Name As String) As Object
+        Return Target.GetType.GetField(Name, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(Target)
+    End Function
+
+    ''' <summary>The general ledger by hand: postings of the account (and its sub-accounts) in the range.</summary>
+    Private Shared Function GL(Account As String, Range As DateRange) As Double
+        Dim Doc As New XmlDocument
+        Doc.Load(AppHost.CompanyFile)
+        Dim Total As Double = 0
+        For Each P As XmlElement In Doc.SelectNodes("//Posting")
+            Dim D As Date = Date.Parse(P.GetAttribute("date"))
+            Dim A As String = P.GetAttribute("account")
+            If D >= Range.Start AndAlso D <= Range.End AndAlso (A = Account OrElse A.StartsWith(Account & ":")) Then Total += Double.Parse(P.GetAttribute("amount"), Globalization.CultureInfo.InvariantCulture)
+        Next
+        Return Total
+    End Function
+
+    ''' <summary>
+    ''' The cost model as the rate model editor leaves it: labor flagged, the fringe, overhead and
+    ''' G&amp;A pools typed for proposal schedules B, C and G, labor and direct-cost bases.
+    ''' </summary>
+    Private Shared Sub SetUpModel()
+        Acct("Direct Costs:Direct Labor").ReportingCategory = ReportingCategoryFlags.DirectLabor
+        Acct("Labor and Fringe:Indirect Labor").ReportingCategory = ReportingCategoryFlags.IndirectLabor
+        Dim Fringe = Pool(PoolTypeEnum.Fringe), Overhead = Pool(PoolTypeEnum.Overhead), GA = Pool(PoolTypeEnum.GA)
+        Fringe.PoolType = PoolTypeEnum.SchedB
+        Overhead.PoolType = PoolTypeEnum.SchedCS
+        GA.PoolType = PoolTypeEnum.SchedG
+        Fringe.AddBaseComponentFrom(Acct("Direct Costs:Direct Labor"))
+        Overhead.AddBaseComponentFrom(Acct("Direct Costs:Direct Labor"))
+        GA.AddBaseComponentFrom(Acct("Direct Costs"))
+    End Sub
+
+    Private Shared Function Workbook(View As Form) As IWorkbook
+        Return View.Controls.Find("wv", True).Cast(Of Windows.Forms.WorkbookView).First.ActiveWorkbook
+    End Function
+
+    Private Shared Function Sheet(Wb As IWorkbook, Name As String) As IWorksheet
+        Return Wb.Worksheets.Cast(Of IWorksheet).FirstOrDefault(Function(W) W.Name = Name)
+    End Function
+
+    ''' <summary>The row of a label in a column (Nothing when absent).</summary>
+    Private Shared Function RowOf(Ws As IWorksheet, Col As Integer, Label As String) As Integer
+        For R As Integer = 0 To Ws.UsedRange.Row + Ws.UsedRange.RowCount
+            If CStr(Ws.Cells(R, Col).Value) = Label Then Return R
+        Next
+        Return -1
+    End Function
+
+    Private Shared Function OpenProposal() As CostProposalView
+        AppHost.Run("SetView?Name=CostProposalView&Type=CostProposalView&Title=Incurred Cost Proposal")
+        Return AppHost.Main.MdiChildren.OfType(Of CostProposalView).First
+    End Function
+
+    Private Shared Sub ChangeYearEnd(View As CostProposalView, YearEnd As Date)
+        Dim Cal As Control = View.Controls.Find("calFYE", True)(0)
+        CType(Cal, Object).Value = YearEnd
+        AppHost.CallPrivate(View, "calFYE_Validated", Cal, EventArgs.Empty)
+    End Sub
+
+    Private Shared Function ProposalFor2026() As CostProposalView
+        AppHost.Start()
+        SetUpModel()
+        Dim View As CostProposalView = OpenProposal()
+        ChangeYearEnd(View, #12/31/2026#)
+        Return View
+    End Function
+
+    <Fact>
+    Public Sub H1_ProposalComputesTheSchedulesForTheFiscalYearAndRemembersTheYearEnd()
+        Dim View As CostProposalView = ProposalFor2026()
+        Dim Builder As CostProposalBuilder = Field(View, "Builder")
+        Assert.Equal(FY2026.End, Builder.DateRange.End)
+        Dim Wb As IWorkbook = Workbook(View)
+        Assert.Equal({"TOC", "Sched A", "Sched B", "Sched C", "Sched E", "Sched G", "Sched H", "Sched H-1", "Sched I", "Sched K", "Sched L", "Sched N"},
+                     Wb.Worksheets.Cast(Of IWorksheet).Select(Function(W) W.Name).ToArray)
+        Assert.Equal("Fiscal Year Ending 12/31/2026", Sheet(Wb, "TOC").Cells(6, 1).Text)
+
+        ' Schedule B: the fringe pool's G/L total; Schedule A: that pool over its Direct Labor base.
+        Dim Fringe As Double = GL("Labor and Fringe", FY2026), Labor As Double = GL("Direct Costs:Direct Labor", FY2026)
+        Assert.True(Fringe > 0 AndAlso Labor > 0)
+        Dim B As IWorksheet = Sheet(Wb, "Sched B")
+        Assert.Equal(Fringe, CDbl(B.Cells(RowOf(B, 2, "Total Labor and Fringe"), 5).Value), 2)
+        Dim A As IWorksheet = Sheet(Wb, "Sched A")
+        Dim R As Integer = RowOf(A, 1, "Labor and Fringe")
+        Assert.Equal(Fringe, CDbl(A.Cells(R + 1, 2).Value), 2)
+        Assert.Equal(Labor, CDbl(A.Cells(R + 2, 2).Value), 2)
+        Assert.Equal(Fringe / Labor, CDbl(A.Cells(R + 3, 2).Value), 6)
+        Dim G As Integer = RowOf(A, 1, "General and Administrative")
+        Assert.Equal(GL("Direct Costs", FY2026), CDbl(A.Cells(G + 2, 2).Value), 2)
+
+        ' The year end is remembered: a proposal opened again starts from it.
+        View.Close()
+        Dim Again As CostProposalView = OpenProposal()
+        Assert.Equal(FY2026.End, CType(Field(Again, "Builder"), CostProposalBuilder).DateRange.End)
+    End Sub
+End Class
