@@ -574,10 +574,8 @@ Public Class DataCache
         _Keys.Clear()
         _Values.Clear()
         _QueryKeys.Clear()
-        ' New index objects are created, so references to the previous ones obtained from the
-        ' properties keep their old contents.
-        _AccountNameIndex = New AccountNameIndex
-        _JobNameIndex = New JobNameIndex
+        ' The name indexes are kept: only the model's load (CostModel.LoadAccounts) fills them, so
+        ' emptying them here left every later query's amounts unmatched (zero).
     End Sub
 
 End Class
