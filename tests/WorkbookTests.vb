@@ -120,4 +120,70 @@ Public Class WorkbookTests
         Dim Again As CostProposalView = OpenProposal()
         Assert.Equal(FY2026.End, CType(Field(Again, "Builder"), CostProposalBuilder).DateRange.End)
     End Sub
+    Private Shared Sub Pick(Dlg As ScheduleChooserDialog, Name As String)
+        Dim Lv As ListView = Dlg.Controls.Find("lv", True)(0)
+        Lv.SelectedItems.Clear()
+        Lv.Items.Cast(Of ListViewItem).First(Function(I) CType(I.Tag, XmlElement).GetAttribute("Name") = Name).Selected = True
+        Application.DoEvents()
+    End Sub
+
+    Private Shared Function Shown(Dlg As ScheduleChooserDialog, Link As String) As Boolean
+        Return Dlg.Controls.Find(Link, True)(0).Visible
+    End Function
+
+    Private Shared Sub Click(Dlg As ScheduleChooserDialog, Link As String)
+        AppHost.CallPrivate(Dlg, Link & "_LinkClicked", Dlg.Controls.Find(Link, True)(0), Nothing)
+    End Sub
+
+    <Fact>
+    Public Sub H2_ChooserAddsAndRemovesSchedulesByTheirRules()
+        Dim View As CostProposalView = ProposalFor2026()
+        Dim Builder As CostProposalBuilder = Field(View, "Builder")
+        Dim Names = Function() Workbook(View).Worksheets.Cast(Of IWorksheet).Select(Function(W) W.Name).ToList
+        Dim Seen As New List(Of String), Failure As Exception = Nothing
+        Dim Count = AppHost.WithDialog(Of ScheduleChooserDialog)(
+            Sub(Dlg)
+              Try
+                Dim Lv As ListView = Dlg.Controls.Find("lv", True)(0)
+                ' Pool schedules and the TOC are not offered; a required schedule can be neither added nor removed.
+                Assert.DoesNotContain(Lv.Items.Cast(Of ListViewItem), Function(I) I.Text = "Schedule B" OrElse I.Text = "TOC")
+                Pick(Dlg, "SchedA")
+                Assert.False(Shown(Dlg, "lnkAdd") OrElse Shown(Dlg, "lnkRemove"))
+                ' DependsOn: Schedule F brings Schedule F-1 first.
+                Pick(Dlg, "SchedF")
+                Assert.True(Shown(Dlg, "lnkAdd") And Not Shown(Dlg, "lnkRemove"))
+                Click(Dlg, "lnkAdd")
+                Assert.Equal(1, Lv.SelectedItems(0).ImageIndex)
+                Assert.True(Builder.HasAnySchedule("SchedF1") AndAlso Builder.HasAnySchedule("SchedF"))
+                Assert.True(Not Shown(Dlg, "lnkAdd") And Shown(Dlg, "lnkRemove"))
+                ' CanAddMultiple: Schedule O twice, numbered.
+                Pick(Dlg, "SchedO")
+                Click(Dlg, "lnkAdd")
+                Assert.True(Shown(Dlg, "lnkAdd"))
+                Click(Dlg, "lnkAdd")
+                Seen.AddRange(Names())
+                ' Removing F leaves F-1 and the TOC no longer lists F.
+                Pick(Dlg, "SchedF")
+                Click(Dlg, "lnkRemove")
+                Assert.Equal(0, Lv.SelectedItems(0).ImageIndex)
+              Catch ex As Exception
+                Failure = ex
+              End Try
+              Dlg.Close()
+            End Sub, Sub() AppHost.Run("view:ChooseSchedules"))
+        Assert.Equal(1, Count)
+        Assert.Null(Failure)
+        Assert.Contains("Sched F-1", Seen)
+        Assert.Contains("Sched F", Seen)
+        Assert.True(Seen.IndexOf("Sched F") < Seen.IndexOf("Sched F-1"))
+        Assert.Contains("Sched O", Seen)
+        Assert.Contains("Sched O (2)", Seen)
+        Assert.DoesNotContain("Sched F", Names())
+        Assert.Contains("Sched F-1", Names())
+        Dim Toc As IWorksheet = Sheet(Workbook(View), "TOC")
+        Dim Listed = Enumerable.Range(9, 40).Select(Function(R) Toc.Cells(R, 1).Text).ToList
+        Assert.Contains("Schedule F-1", Listed)
+        Assert.DoesNotContain("Schedule F", Listed)
+        Assert.Contains("Schedule O (2)", Listed)
+    End Sub
 End Class
