@@ -124,7 +124,7 @@ Public Class LicenceTests
             Assert.Equal("Activation is not available: this activation service is a local stand-in and issues no licences.", Status)
             Assert.Equal(LicenseManager.StatusEnum.TrialNotAllowed, New LicenseManager().Load)
         Finally
-            Sites.Kill()
+            If Not Sites.HasExited Then Sites.Kill()
         End Try
     End Sub
 
@@ -182,5 +182,32 @@ Public Class LicenceTests
         Dim Doc As New XmlDocument
         Doc.Load(AppHost.CompanyFile)
         Assert.Equal(0, Doc.SelectNodes("//CompanyRet/DataExtRet[DataExtName='OBTELINLicense']").Count)
+    End Sub
+
+    ''' <summary>
+    ''' The expiry warnings after an OK check: a trial at most daily in its last 5 days, a licence
+    ''' every 5 days in its last 30, none for a licence that never expires.
+    ''' </summary>
+    <Fact>
+    Public Sub ExpiryWarningsFollowTheDaysLeftAndTheLastWarning()
+        AppHost.Start()
+        Dim S As Configuration.ApplicationSettingsBase = StartTests.Settings()
+        Dim Last As Date = S("LastLicenseWarning")
+        Try
+            Dim Cases = {({30, 27, 1, 2, 1}), ({30, 27, 1, 0, 0}), ({30, 10, 1, 10, 0}), ({30, 10, 0, 6, 1}), ({30, 10, 0, 2, 0}), ({0, 400, 0, 100, 0})}
+            For Each C As Integer() In Cases
+                Services.License = AppHost.MakeLicense(10, C(0), C(2) = 1, Today.AddDays(-C(1)))
+                S("LastLicenseWarning") = Today.AddDays(-C(3))
+                Dim Shown As String = Nothing
+                Dim n As Integer = AppHost.WithDialog(Of AlertDialog)(Sub(d)
+                                                                         Shown = Find(d, "Label1").Text
+                                                                         d.Close()
+                                                                     End Sub, Sub() AppHost.CallPrivate(AppHost.Main, "ProcessLicenseWarning"))
+                Assert.True(C(4) = n, String.Join(",", C))
+                If n = 1 Then Assert.Equal(String.Format(Res(If(C(2) = 1, "ActivationTrialWarning", "ActivationLicenseWarning")), Services.License.DaysLeft), Shown)
+            Next
+        Finally
+            S("LastLicenseWarning") = Last
+        End Try
     End Sub
 End Class
