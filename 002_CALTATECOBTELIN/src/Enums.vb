@@ -211,7 +211,9 @@ Public Enum PoolTypeEnum As Integer
     Indirect = Overhead
     Indirect_Fringe = Fringe
     Indirect_Overhead = Overhead
-    Rate = Overhead
+    ' Pools whose value-based base components carry amounts to other pools (the rate report's
+    ' "derived from sources not in this pool" rows).
+    Rate = AllocationCenter
     Regular = Overhead
 End Enum
 
@@ -252,7 +254,9 @@ Public Enum ReportingCategoryFlags As Integer
     DirectLabor = Direct Or Labor
     IndirectLabor = Indirect Or Labor
     UnallowableLabor = Unallowable Or Labor
-    ODC = 1
+    ' Not 1: the Account.ReportingCategory getter turns a stored 1, 2 or 4 (old encodings) into a
+    ' labor category.
+    ODC = 536870912
     CostPoolLabor = 2
     CostPoolRate = 4
     ThirdLevel = 32768
