@@ -174,26 +174,27 @@ Public Class SetupTests
         End Try
     End Sub
 
-    Private Shared Function BackupRestore(Restore As Boolean, Location As String) As String
+    Private Shared Function BackupRestore(Restore As Boolean, Location As String, Optional Suggested As List(Of String) = Nothing) As String
         Dim Result As String = Nothing
-        Dim Messages As List(Of String) = WithStockDialogs(Nothing, Sub()
+        Dim Messages As List(Of String) = WithStockDialogs(Location, Sub()
                                                                          AppHost.WithDialog(Of BackupRestoreDialog)(Sub(D)
                                                                                                                         Ctl(Of RadioButton)(D, If(Restore, "optRestore", "optBackup")).Checked = True
                                                                                                                         Click(D, "Button2")
-                                                                                                                        Ctl(Of TextBox)(D, "txtLocation").Text = Location
+                                                                                                                        If Suggested Is Nothing Then Ctl(Of TextBox)(D, "txtLocation").Text = Location Else Click(D, "cmdBrowse")
                                                                                                                         Click(D, "Button2")
                                                                                                                         Result = If(Ctl(Of Label)(D, "msgError").Visible, Ctl(Of Label)(D, "msgError").Text, Ctl(Of Label)(D, "msgFinished").Text)
                                                                                                                         Click(D, "Button3")
                                                                                                                     End Sub, Sub() AppHost.Run("BackupRestore"))
-                                                                     End Sub)
+                                                                     End Sub, Suggested:=Suggested)
         Return String.Join("|", Messages.Concat({Result}))
     End Function
 
     <Fact>
     Public Sub BackupThenRestoreBringsTheModelBack()
         AppHost.Start()
-        Dim Backup As String = TempFile("backup.xml")
-        Assert.Equal("You rate model has been successfully backed up", BackupRestore(False, Backup))
+        Dim Backup As String = TempFile("backup.xml"), Suggested As New List(Of String)
+        Assert.Equal("You rate model has been successfully backed up", BackupRestore(False, Backup, Suggested))
+        Assert.Equal({"Meridian Systems Engineering LLC_CostModelBackup_" & Today.ToString("yyyy-MM-dd") & ".xml"}, Suggested)
         Dim Written As New Xml.XmlDocument
         Written.Load(Backup)
         Assert.Equal(New ModelWriter().WriteDocument(Services.Model).DocumentElement.OuterXml, Written.DocumentElement.OuterXml)
