@@ -186,4 +186,55 @@ Public Class WorkbookTests
         Assert.DoesNotContain("Schedule F", Listed)
         Assert.Contains("Schedule O (2)", Listed)
     End Sub
+    Private Shared Function Tool(View As Form, Key As String) As Object
+        Dim Manager As Object = View.GetType.GetProperty("ToolbarManager", BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(View)
+        Return Manager.Tools(Key)
+    End Function
+
+    <Fact>
+    Public Sub H3_ProposalRefreshesHighlightsFreezesExportsAndPreviews()
+        Dim View As CostProposalView = ProposalFor2026()
+        Dim Wb As IWorkbook = Workbook(View)
+        Dim B As IWorksheet = Sheet(Wb, "Sched B"), A As IWorksheet = Sheet(Wb, "Sched A")
+        Dim Total As Integer = RowOf(B, 2, "Total Labor and Fringe"), Fringe As Double = GL("Labor and Fringe", FY2026)
+        ' An adjustment flows into the claimed total; Refresh rebuilds from the ledger.
+        B.Cells(Total - 5, 4).Value = 1000
+        Assert.Equal(Fringe + 1000, CDbl(B.Cells(Total, 5).Value), 2)
+        AppHost.Run("view:RefreshReport")
+        Assert.Equal(Fringe, CDbl(B.Cells(Total, 5).Value), 2)
+
+        ' Highlight: references and computed cells get their colours, and lose them again.
+        Dim R As Integer = RowOf(A, 1, "Labor and Fringe")
+        Tool(View, "pvHighlight").Checked = True
+        AppHost.Run("view:ToggleHighlight")
+        Assert.Equal(Drawing.Color.FromArgb(255, 235, 156), A.Cells(R + 1, 2).Interior.Color)
+        Assert.Equal(Drawing.Color.FromArgb(149, 196, 201), A.Cells(R + 3, 2).Interior.Color)
+        Tool(View, "pvHighlight").Checked = False
+        AppHost.Run("view:ToggleHighlight")
+        Assert.NotEqual(Drawing.Color.FromArgb(149, 196, 201), A.Cells(R + 3, 2).Interior.Color)
+
+        ' Freeze panes on the active schedule only.
+        Dim Wv As Windows.Forms.WorkbookView = View.Controls.Find("wv", True)(0)
+        Wv.ActiveWorksheet = A
+        Tool(View, "pvFreeze").Checked = True
+        AppHost.Run("view:ToggleFreezePanes")
+        Assert.True(A.WindowInfo.FreezePanes)
+        Assert.False(B.WindowInfo.FreezePanes)
+
+        ' Export under the suggested name; the file reopens with the same figures.
+        Dim Suggested As New List(Of String)
+        Dim Target As String = TempFile("Incurred Cost Proposal.xlsx")
+        StockDialogs.WithStockDialogs(Target, Sub() AppHost.Run("view:ExportToExcel"), Suggested:=Suggested)
+        Assert.Equal("Incurred Cost Proposal.xlsx", Path.GetFileName(Suggested.Single))
+        Dim Reopened As IWorkbook = Factory.GetWorkbookSet().Workbooks.Open(Target)
+        Assert.Equal(Fringe / GL("Direct Costs:Direct Labor", FY2026), CDbl(Sheet(Reopened, "Sched A").Cells(R + 3, 2).Value), 6)
+        Assert.Equal(Wb.Worksheets.Count, Reopened.Worksheets.Count)
+
+        ' Print preview shows the active schedule's pages.
+        Dim Previews As New List(Of String)
+        AppHost.WithDialog(Of Form)(Sub(F)
+                                        If F.Modal Then Previews.Add(F.Text) : F.Close()
+                                    End Sub, Sub() AppHost.Run("view:PrintPreview"))
+        Assert.Single(Previews)
+    End Sub
 End Class
