@@ -155,18 +155,18 @@ Public Class RateModelTests
     End Sub
 
     <Fact>
-    Public Sub AllocationCenterBaseEditorWritesBaseValuesPerTargetPool()
+    Public Sub AllocationUnitsTypedForAnAllocationCenterReachThePoolTheBaseGridAndTheFile()
         AppHost.Start()
         Dim Center As CostPool = Pool(PoolTypeEnum.Overhead)
         Center.PoolType = PoolTypeEnum.AllocationCenter
-        Center.AllocationUnits = "Square feet"
         Dim Ed As RateModelEditor = OpenEditor(Center)
         Dim Panel As PoolDetailPanel = Ctl(Of TabControl)(Ed, "tbcPools").SelectedTab.Controls(0)
-        Dim Grid As DataGridView = Ctl(Of DataGridView)(Panel, "Grid")
-        Assert.Equal("Square feet", Grid.Columns(2).HeaderText)
-        Dim Targets As List(Of String) = Grid.Rows.Cast(Of DataGridViewRow).Select(Function(R) CStr(R.Cells(1).Value)).ToList
-        Assert.DoesNotContain(Pool(PoolTypeEnum.Direct).ShortName, Targets)
-        Assert.DoesNotContain(Center.ShortName, Targets)
+        Assert.False(Ctl(Of ListView)(Panel, "lvBaseComponents").Visible)
+        Ctl(Of TextBox)(Panel, "txtAllocationUnits").Text = "Square feet"
+        Assert.Equal("Square feet", Center.AllocationUnits)
+        Assert.Equal("Square feet", Ctl(Of DataGridView)(Panel, "Grid").Columns(2).HeaderText)
+        AppHost.Run("view:FileSave")
+        Assert.Equal("Square feet", Reloaded().CostPools.Item(Center.id).AllocationUnits)
     End Sub
 
     <Fact>
