@@ -54,6 +54,8 @@ Friend Module AppHost
     Function Start(Optional FeatureLevel As Integer = 99) As MainForm
         [Stop]()
         CopyCompany()
+        ' A fresh UIConfig, as at a program start: LoadReports and LoadCharts add their menu buttons to it.
+        GetType(UIConfig).GetField("_Document", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, Nothing)
         CommandRegistry.Register(GetType(MainForm).Assembly, GetType(CommandProcessor).Assembly)
         Main = New MainForm
         ' The program's code reaches the main window as its default instance (My.Forms.MainForm).
