@@ -142,8 +142,9 @@ Public Class SetupTests
     Public Sub PreferencesAreSavedAndTheRequestTimeoutReachesTheConnection()
         AppHost.Start()
         Dim S As ApplicationSettingsBase = Settings()
-        Dim Names As String() = {"AutoLogin", "QBCompany", "DollarSign", "HideEmptyColumns", "ShowReportTime", "FontSize", "ConnectionTimeout", "MaxRequestTime", "AutoUpdateCheck", "ZeroValues"}
+        Dim Names As String() = {"AutoLogin", "QBCompany", "DollarSign", "HideEmptyColumns", "ShowReportTime", "FontSize", "ConnectionTimeout", "MaxRequestTime", "AutoUpdateCheck", "ZeroValues", "FontName"}
         Dim Saved As Object() = Names.Select(Function(N) S(N)).ToArray
+        Dim Font As String = Nothing
         Try
             AppHost.WithDialog(Of PreferencesDialog)(Sub(D)
                                                          Ctl(Of CheckBox)(D, "chkAutoLogin").Checked = True
@@ -151,6 +152,9 @@ Public Class SetupTests
                                                          Ctl(Of CheckBox)(D, "chkDollarSign").Checked = Not CBool(Saved(2))
                                                          Ctl(Of CheckBox)(D, "chkHideEmptyColumns").Checked = True
                                                          Ctl(Of NumericUpDown)(D, "udFontSize").Value = 12
+                                                         Dim Fonts As Object = Ctl(Of ComboBox)(D, "cmbFont")
+                                                         Fonts.SelectedIndex = Fonts.Items.Count - 1
+                                                         Font = Fonts.SelectedItem.DataValue
                                                          Ctl(Of TextBox)(D, "txtConnectionTimeout").Text = "soon"
                                                          Ctl(Of TextBox)(D, "txtRequestTimeout").Text = "45"
                                                          Ctl(Of RadioButton)(D, "optUpdateManual").Checked = True
@@ -159,6 +163,7 @@ Public Class SetupTests
             S.Reload()
             Assert.Equal({True, AppHost.CompanyFile, Not CBool(Saved(2)), True, 12, 20, 45000, False}, {S("AutoLogin"), S("QBCompany"), S("DollarSign"), S("HideEmptyColumns"), S("FontSize"), S("ConnectionTimeout"), S("MaxRequestTime"), S("AutoUpdateCheck")})
             Assert.Equal(45000, Services.QBConnection.MaxRequestTime)
+            Assert.Equal(Font, S("FontName"))
             Assert.Equal(If(CBool(Saved(2)), FormatStrings.NumericCurrency, FormatStrings.DollarCurrency), FormatStrings.Currency)
             ' A restart logs in to the saved company file with the saved timeout.
             Dim Company As String = AppHost.CompanyFile
