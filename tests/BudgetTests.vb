@@ -51,7 +51,10 @@ Public Class BudgetTests
     ''' LaunchBudget with its dialog answered by Answer; the budget window it leaves open.
     ''' </summary>
     Shared Function Launch(Answer As Action(Of LaunchBudgetDialog)) As BudgetView
-        AppHost.WithDialog(Of LaunchBudgetDialog)(Answer, Sub() AppHost.Run("LaunchBudget"))
+        AppHost.WithDialog(Of LaunchBudgetDialog)(Sub(D)
+                                                      Answer(D)
+                                                      If D.Visible Then D.Close()
+                                                  End Sub, Sub() AppHost.Run("LaunchBudget"))
         Return AppHost.Main.MdiChildren.OfType(Of BudgetView).FirstOrDefault
     End Function
 
@@ -102,13 +105,27 @@ Public Class BudgetTests
         Return TabForm(View, Name)
     End Function
 
+    ''' <summary>
+    ''' The first report row holding all the labels; labels before a "&gt;" find a row above it.
+    ''' </summary>
     Shared Function Row(Rv As BudgetReportView, ParamArray Labels() As String) As Object()
         Dim Ws As SpreadsheetGear.IWorksheet = Rv.Builder.Workbook.Worksheets(0)
         Dim U As SpreadsheetGear.IRange = Ws.UsedRange
+        Dim Wanted As New List(Of String)
+        Dim Rest As New Queue(Of String)(Labels)
         For R As Integer = 0 To U.Row + U.RowCount
+            If Wanted.Count = 0 Then
+                Do While Rest.Count > 0 AndAlso Rest.Peek <> ">"
+                    Wanted.Add(Rest.Dequeue)
+                Loop
+                If Rest.Count > 0 Then Rest.Dequeue()
+            End If
             Dim Cells As Object() = Enumerable.Range(0, U.Column + U.ColumnCount + 1).Select(Function(C) Ws.Cells(R, C).Value).ToArray
             Dim Texts As String() = Cells.Select(Function(V) If(V Is Nothing, "", CStr(V).Trim)).ToArray
-            If Labels.All(Function(L) Texts.Contains(L)) Then Return Cells
+            If Wanted.All(Function(L) Texts.Contains(L)) Then
+                If Rest.Count = 0 Then Return Cells
+                Wanted.Clear()
+            End If
         Next
         Throw New Xunit.Sdk.XunitException("No row " & String.Join(", ", Labels) & " in " & Rv.Builder.ReportName)
     End Function
@@ -116,7 +133,7 @@ Public Class BudgetTests
     <Fact>
     Public Sub CreatesABudgetWithBasePeriodPayFromTheSampleCompany()
         Dim View As BudgetView = StartWithBudget()
-        Assert.Empty(AppHost.Errors)
+        Assert.Equal("", String.Join(vbLf, AppHost.Errors))
         Assert.Equal("Budget for 2027", View.Text)
         Assert.True(File.Exists(Db))
         ' Tom Lee: 2026 paychecks at 70.00 an hour (840.00 for 12 h direct, 10,360.00 for 148 h
@@ -225,6 +242,56 @@ Public Class BudgetTests
         Assert.Equal(1L, Scalar("select count(*) from Jobs where Name='Proposal 1' and IsProvisional=1"))
         Assert.NotNull(View)
         Assert.Contains(View.Budget.Model.Jobs.Cast(Of Job), Function(J) J.Name = "Proposal 1")
+        Assert.Empty(AppHost.Errors)
+    End Sub
+
+    ''' <summary>
+    ''' The amount in a report row's last filled cell (or the given column).
+    ''' </summary>
+    Shared Function Amount(Cells As Object(), Optional Col As Integer = -1) As Double
+        If Col < 0 Then Return CDbl(Cells.Last(Function(V) V IsNot Nothing AndAlso TypeOf V Is Double))
+        Return CDbl(Cells(Col))
+    End Function
+
+    <Fact>
+    Public Sub BudgetReportsShowFiguresFromTheBudgetAndTheCompany()
+        Dim View As BudgetView = StartWithBudget()
+        Dim TomRate As Double = 70.0 * Year2027Hours / 2080
+        ' I16: overhead pool escalated from 2026 (rent 11 x 5,200.00, utilities, depreciation).
+        Dim Rates As BudgetReportView = Report(View, "IndirectRates")
+        Assert.Equal("Provisional Rate Calculation", Rates.Builder.ReportName)
+        Assert.Equal(57200.0, Amount(Row(Rates, "6510 · Rent")))
+        Assert.Equal(64702.0, Amount(Row(Rates, "Total 6500 · Overhead")))
+        Dim DirectLabor As Double = Row(Rates, "Total Base Components").OfType(Of Double).First
+        ' I20, I21: Tom Lee's 96 budgeted hours on N00024-25-C-4101 at his salary over 2,080 hours.
+        Assert.Equal(96 * TomRate, Amount(Row(Report(View, "LaborDistribution"), "Tom Lee", ">", "5010 · Direct Labor", "N00024-25-C-4101")), 6)
+        Assert.Equal(96 * TomRate, Amount(Row(Report(View, "BudgetEmployeeExpense"), "Tom Lee", ">", "5010 · Direct Labor", "N00024-25-C-4101")), 6)
+        ' I17: every contract's budgeted direct labor adds up to the rate base.
+        Assert.Equal(DirectLabor, Amount(Row(Report(View, "ContractCosts"), "5010 · Direct Labor")), 6)
+        ' I24: the burden rates by pool are the provisional rates.
+        Assert.Equal(Row(Rates, "Labor and Fringe Rate").OfType(Of Double).First, Row(Report(View, "HourlyCostByJobTitle"), "Job Title", "per hour").OfType(Of Double).First, 6)
+        ' I22 with its dates: 2026 actual rent from the company against the budget.
+        Dim Summary As BudgetReportView = Report(View, "BudgetAccountSummary")
+        Summary.Builder.DateRange = New DateRange(#1/1/2026#, #12/31/2026#)
+        AppHost.Run("view:RefreshReport")
+        Assert.Equal({57200.0, 57200.0}, Row(Summary, "6510 · Rent").OfType(Of Double).Take(2).ToArray)
+        ' I23 for one account; I18 and I19 for one contract.
+        Dim Detail As BudgetReportView = Report(View, "BudgetAccountDetail")
+        Detail.Builder.SelectedAccount = Acct("6500")
+        AppHost.Run("view:RefreshReport")
+        Assert.Equal(57200.0, Row(Detail, "6510 · Rent").OfType(Of Double).First)
+        Dim Navy As Job = Services.Model.Jobs.Flatten.First(Function(J) J.Name = "N00024-25-C-4101")
+        For Each Name In {"BudgetJobSummary", "BudgetJobToActual"}
+            Dim Rv As BudgetReportView = Report(View, Name)
+            Rv.Builder.SelectedJob = View.Budget.Model.Jobs.Find(Navy.id)
+            AppHost.Run("view:RefreshReport")
+            Assert.Equal("N00024-25-C-4101", CStr(Rv.Builder.Workbook.Worksheets(0).Cells(3, 1).Value))
+        Next
+        ' I25: view mode, freeze panes and refresh go to the selected report tab.
+        AppHost.Run("view:SetViewMode?Mode=Worksheet")
+        Assert.Equal(ViewModeEnum.Worksheet, CType(TabForm(View, "BudgetJobToActual"), BudgetReportView).ViewMode)
+        AppHost.Run("view:SetViewMode?Mode=Report")
+        Assert.Equal(ViewModeEnum.Report, CType(TabForm(View, "BudgetJobToActual"), BudgetReportView).ViewMode)
         Assert.Empty(AppHost.Errors)
     End Sub
 End Class
