@@ -11,10 +11,10 @@ if [ ! -f "$BIN/OBTELIN.exe" ] || [ ! -f stubs/WebSites/bin/Debug/net48/CALTATEC
   dotnet build OBTELIN.sln -nologo -v q || exit 1
 fi
 cp stubs/Updater/*/bin/Debug/net48/CALTATEC.{Updater,UpdateMonitor}.exe "$BIN/" 2>/dev/null
-mkdir -p "$RUN/updates" "$RUN/help"
+mkdir -p "$RUN/updates"
 [ -f "$RUN/QBStubCompany.xml" ] || cp stubs/QuickBooks/QBStubCompany.xml "$RUN/"
 export QBSTUB_COMPANY_FILE="$RUN/QBStubCompany.xml" QBSTUB_LENIENT_MACROS=1
-mono stubs/WebSites/bin/Debug/net48/CALTATEC.WebSites.exe "$RUN/updates" "$RUN/help" > "$RUN/websites.log" 2>&1 &
+mono stubs/WebSites/bin/Debug/net48/CALTATEC.WebSites.exe "$RUN/updates" "$PWD/stubs/WebSites/HelpPages" > "$RUN/websites.log" 2>&1 &
 SITES=$!
 trap 'kill $SITES 2>/dev/null' EXIT
 if [ -z "${DISPLAY:-}" ]; then
