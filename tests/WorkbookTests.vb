@@ -237,4 +237,51 @@ Public Class WorkbookTests
                                     End Sub, Sub() AppHost.Run("view:PrintPreview"))
         Assert.Single(Previews)
     End Sub
+    <Fact>
+    Public Sub H4_CostAllocationWorkbookAllocatesTheCentreChartsColoursAndExports()
+        AppHost.Start()
+        SetUpModel()
+        ' Overhead as an allocation centre sharing its cost 1:3 between the fringe and G&A pools.
+        Dim Overhead = Pool(PoolTypeEnum.SchedCS), Fringe = Pool(PoolTypeEnum.SchedB), GA = Pool(PoolTypeEnum.SchedG)
+        Overhead.PoolType = PoolTypeEnum.AllocationCenter
+        Overhead.AllocationUnits = "Square Feet"
+        Overhead.BaseComponents.Add(New ValueBasedComponent With {.Source = Fringe, .Value = 1000})
+        Overhead.BaseComponents.Add(New ValueBasedComponent With {.Source = GA, .Value = 3000})
+        AppHost.Run("SetView?Name=CostAllocationWorkbook&Type=CostAllocationWorkbook&Title=Cost Allocation Workbook")
+        Dim V As CostAllocationWorkbook = AppHost.Main.MdiChildren.OfType(Of CostAllocationWorkbook).First
+        Dim Range As New DateRange(#1/1/2026#, #11/30/2026#)
+        V.DateRange = Range
+        AppHost.Run("view:RefreshReport")
+        Dim Wb As IWorkbook = Workbook(V)
+        Assert.Equal({"Overhead", "Labor and Fringe", "General and Administrative", "Final Costs"}, Wb.Worksheets.Cast(Of IWorksheet).Select(Function(W) W.Name).ToArray)
+
+        ' The centre's cost by hand, a quarter of it in the fringe pool, the fringe rate over Direct Labor.
+        Dim OH As Double = GL("Overhead", Range), FringeTotal As Double = GL("Labor and Fringe", Range) + GL("Overhead", Range) / 4
+        Dim C As IWorksheet = Sheet(Wb, "Overhead"), F As IWorksheet = Sheet(Wb, "Labor and Fringe"), Final As IWorksheet = Sheet(Wb, "Final Costs")
+        Assert.Equal(OH, CDbl(C.Cells(RowOf(C, 1, "Total Pool Components"), 2).Value), 2)
+        Dim Share As Integer = RowOf(C, 1, "  Overhead allocated to Labor and Fringe")
+        Assert.Equal(OH / 4, CDbl(C.Cells(Share, 4).Value), 2)
+        Assert.Equal(FringeTotal, CDbl(F.Cells(RowOf(F, 1, "Total Pool Components"), 2).Value), 2)
+        Assert.Equal(FringeTotal / GL("Direct Costs:Direct Labor", Range), CDbl(F.Cells(RowOf(F, 1, "Rate (Pool/Base)"), 2).Value), 6)
+        Dim Direct As Double = GL("Direct Costs", Range), GATotal As Double = GL("General and Administrative", Range) + OH * 3 / 4
+        Assert.Equal(Direct + FringeTotal + GATotal, CDbl(Final.Cells(RowOf(Final, 1, "Total Contract Costs"), 3).Value), 2)
+
+        ' Pie charts (the centre's base and the final costs) and component colours toggle off.
+        Assert.Equal(1, C.Shapes.Count)
+        Assert.Equal(1, Final.Shapes.Count)
+        Assert.NotEqual(0, CInt(C.Cells(Share, 4).Interior.Color.A))
+        AppHost.Run("view:TogglePieCharts")
+        AppHost.Run("view:ToggleColors")
+        Wb = Workbook(V)
+        Assert.Equal(0, Sheet(Wb, "Overhead").Shapes.Count + Sheet(Wb, "Final Costs").Shapes.Count)
+        Assert.Equal(0, CInt(Sheet(Wb, "Overhead").Cells(Share, 4).Interior.Color.A))
+
+        ' Export under the suggested name; the file reopens with the sheets.
+        Dim Suggested As New List(Of String)
+        Dim Target As String = TempFile("Cost Allocation.xlsx")
+        StockDialogs.WithStockDialogs(Target, Sub() AppHost.Run("view:ExportToExcel"), Suggested:=Suggested)
+        Assert.Equal("Cost Allocation.xlsx", Path.GetFileName(Suggested.Single))
+        Dim Reopened As IWorkbook = Factory.GetWorkbookSet().Workbooks.Open(Target)
+        Assert.Equal(OH / 4, CDbl(Sheet(Reopened, "Overhead").Cells(Share, 4).Value), 2)
+    End Sub
 End Class
