@@ -120,6 +120,21 @@ Public Class HelpTests
         Finally
             UpdateTests.StopSite()
         End Try
+        ' A help folder beside the program wins over the site, topics nested as in the file.
+        Dim Local As String = Path.Combine(ResourceLoader.AppFolder, "help")
+        Directory.CreateDirectory(Local)
+        Try
+            File.WriteAllText(Path.Combine(Local, "toc.xml"), "<Topics StartPage='a.htm'><Topic id='a' Title='Local A' File='a.htm'><Topic id='b' Title='Local B' File='b.htm'/></Topic></Topics>")
+            AppHost.Run("SetView?Name=LocalHelp&Type=HelpView&Title=Help")
+            Dim V As HelpView = AppHost.Main.MdiChildren.OfType(Of HelpView).Single(Function(F) F.BaseURL = Local)
+            Dim Tree As TreeView = Ctl(Of TreeView)(V, "tvTOC")
+            Assert.Equal("Local A", Tree.Nodes.Cast(Of TreeNode).Single.Text)
+            Assert.Equal(1, Tree.Nodes(0).ImageIndex)
+            Assert.Equal("Local B", Tree.Nodes(0).Nodes(0).Text)
+            Assert.Equal("a.htm", V.Page)
+        Finally
+            Directory.Delete(Local, True)
+        End Try
     End Sub
 
     <Fact>
