@@ -294,4 +294,78 @@ Public Class BudgetTests
         Assert.Equal(ViewModeEnum.Report, CType(TabForm(View, "BudgetJobToActual"), BudgetReportView).ViewMode)
         Assert.Empty(AppHost.Errors)
     End Sub
+
+    Shared Sub Validate(Box As Control)
+        GetType(Control).GetMethod("OnValidating", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Box, {New ComponentModel.CancelEventArgs})
+    End Sub
+
+    <Fact>
+    Public Sub SettingsChecksCopiesBetweenEmployeesAndTheOrgChart()
+        Dim View As BudgetView = StartWithBudget()
+        ' I6: the start page's links are the budget's commands.
+        Dim Links As String() = TabForm(View, "Start").Controls.Find("FlowPanel1", True)(0).Controls.OfType(Of ImageLink).Select(Function(L) L.Command).ToArray
+        Assert.Equal({"view:OpenView?Name=Settings", "view:OpenView?Name=TaxRates", "view:OpenView?Name=Personnel", "view:OpenView?Name=Contracts", "view:OpenView?Name=Accounts", "view:OpenView?Name=Proposals"}, Links)
+        ' I7: an escalation beyond 500% and a year outside 1900-3000 are replaced, then saved.
+        AppHost.Run("view:OpenView?Name=Settings")
+        Dim Setup As Form = TabForm(View, "Settings")
+        Dim Escalation As TextBox = Ctl(Of TextBox)(Setup, "txtDefaultEscalation")
+        Escalation.Text = "600"
+        Validate(Escalation)
+        Assert.Equal("0", Escalation.Text)
+        Escalation.Text = "3"
+        Validate(Escalation)
+        Dim Year As TextBox = Ctl(Of TextBox)(Setup, "txtYear")
+        Year.Text = "1850"
+        Validate(Year)
+        Assert.Equal(CStr(Today.Year + 1), Year.Text)
+        ' I9, I10: Jane reports to Tom; her title, pay and supervisor go to Bob.
+        AppHost.Run("view:OpenView?Name=Personnel")
+        Dim Emp As Form = TabForm(View, "Personnel")
+        Assert.Equal("3", Scalar("select Value from Settings where Name='DefaultEscalation'"))
+        Dim List As ListView = Ctl(Of ListView)(Emp, "lv")
+        List.Items.Cast(Of ListViewItem).First(Function(I) I.Text = "Jane Smith").Selected = True
+        Ctl(Of ComboBox)(Emp, "cmbSupervisor").SelectedValue = "80000204-1735689600"
+        Dim OkEnabled As New List(Of Boolean)
+        AppHost.WithDialog(Of CopyEmployeeSettingsDialog)(Sub(D)
+                                                              OkEnabled.Add(Ctl(Of Button)(D, "cmdOK").Enabled)
+                                                              Ctl(Of CheckBox)(D, "chkTitle").Checked = True
+                                                              Ctl(Of CheckBox)(D, "chkPayRate").Checked = True
+                                                              Ctl(Of CheckBox)(D, "chkSupervisor").Checked = True
+                                                              OkEnabled.Add(Ctl(Of Button)(D, "cmdOK").Enabled)
+                                                              For Each I As ListViewItem In Ctl(Of ListView)(D, "lv").Items
+                                                                  I.Checked = (I.Text = "Bob Jones" OrElse I.Text = "Tom Lee")
+                                                              Next
+                                                              OkEnabled.Add(Ctl(Of Button)(D, "cmdOK").Enabled)
+                                                              Ctl(Of Button)(D, "cmdOK").PerformClick()
+                                                          End Sub, Sub() ClickTool(Emp, "copySettings"))
+        Assert.Equal({False, False, True}, OkEnabled.ToArray)
+        Assert.Equal("Senior Engineer", Scalar("select Title from Employees where Name='Bob Jones'"))
+        Assert.Equal(62.0 * Year2027Hours, CDbl(Scalar("select BasePay from Employees where Name='Bob Jones'")))
+        Assert.Equal("80000204-1735689600", Scalar("select SupervisorId from Employees where Name='Bob Jones'"))
+        ' Tom, Jane's supervisor, was unticked.
+        Assert.Equal("Program Manager", Scalar("select Title from Employees where Name='Tom Lee'"))
+        ' I11: Jane's N00024-25-C-4101 hours copied to Maria.
+        List.Items.Cast(Of ListViewItem).First(Function(I) I.Text = "Jane Smith").Selected = True
+        Dim Entries As BudgetEntryGrid = Field(Emp, "_EntryGrid")
+        Dim Source As DataRow = Entries.EntryTable.Select("JobId='80000102-1735689600'")(0)
+        Dim Hours As Double = CDbl(Source("Quantity"))
+        Using Copy As New CopyEmployeeTransactionDialog With {.Budget = View.Budget, .SourceEmployeeRow = View.Budget.EmployeeTable.Select("Name='Jane Smith'")(0), .SourceEntryRow = Source}
+            AppHost.WithDialog(Of CopyEmployeeTransactionDialog)(Sub(D)
+                                                                     Ctl(Of ListView)(D, "lv").Items.Cast(Of ListViewItem).First(Function(I) I.Text = "Maria Garcia").Checked = True
+                                                                     Ctl(Of Button)(D, "cmdOK").PerformClick()
+                                                                 End Sub, Sub() Copy.ShowDialog(Emp))
+        End Using
+        Assert.Equal(Hours, CDbl(Scalar("select Quantity from Entries where EmployeeId='80000203-1735689600' and JobId='80000102-1735689600'")))
+        ' I15: the org chart is drawn, zoomed to 50% and redrawn with page lines.
+        AppHost.Run("view:OpenView?Name=OrgChart")
+        Dim Chart As Form = TabForm(View, "OrgChart")
+        Assert.NotNull(CType(Field(Chart, "_pic"), PictureBox).Image)
+        Dim Zoom As TrackBar = Field(Chart, "_sZoom")
+        Zoom.Value = 50
+        Chart.GetType.GetMethod("sZoom_Scroll", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Chart, {Zoom, EventArgs.Empty})
+        Dim Tools As UltraToolbarsManager = Field(Chart, "_ToolbarManager")
+        Assert.Equal("50%", Tools.Tools("slider").SharedProps.Caption)
+        ClickTool(Chart, "pages")
+        Assert.Empty(AppHost.Errors)
+    End Sub
 End Class
