@@ -166,6 +166,9 @@ Public Class BudgetTests
         Assert.Equal("Budget for 2027 - Copy", View.Text)
         Assert.Equal(CopyFile, View.BudgetFile)
         View.Close()
+        View = Launch(Sub(D) Choose(D, "optCopy", Item:="Budget for 2027"))
+        Assert.Equal("Budget for 2027 - Copy (2)", View.Text)
+        View.Close()
         Dim Listed As New List(Of String)
         Dim Prompts As Integer = 0
         View = Launch(Sub(D)
@@ -173,13 +176,13 @@ Public Class BudgetTests
                                                           If M.Text <> "Delete Budget" Then Return
                                                           Prompts += 1
                                                           M.DialogResult = DialogResult.Yes
-                                                      End Sub, Sub() Choose(D, "optDelete", Item:="Budget for 2027 - Copy"))
+                                                      End Sub, Sub() Choose(D, "optDelete", Item:="Budget for 2027 - Copy (2)"))
                           Listed.AddRange(Ctl(Of ListView)(D, "lvBudgets").Items.Cast(Of ListViewItem).Select(Function(I) I.Text))
                           Choose(D, "optExisting", Item:="Budget for 2027")
                       End Sub)
         Assert.Equal(1, Prompts)
-        Assert.False(File.Exists(CopyFile))
-        Assert.Equal({"Budget for 2027"}, Listed.ToArray)
+        Assert.False(File.Exists(AppHost.CompanyFile & ".OBTELINBudget_2027 - Copy (2).db"))
+        Assert.Equal({"Budget for 2027", "Budget for 2027 - Copy"}, Listed.OrderBy(Function(N) N).ToArray)
         Assert.Equal(Db, View.BudgetFile)
         Assert.Equal("Budget for 2027", View.Budget.Name)
         Assert.Empty(AppHost.Errors)

@@ -194,7 +194,7 @@ Public Class LaunchBudgetDialog
         Dim SourceFile As String = lvBudgets.SelectedItems(0).Tag
         Dim SourceName As String = lvBudgets.SelectedItems(0).Text
         Dim CopyName As String = GetCopyName(SourceName)
-        Do While ExistingBudgets.ContainsKey(CopyName)
+        Do While ExistingBudgets.ContainsValue(CopyName)
             CopyName = GetCopyName(CopyName)
         Loop
         'Construct file name for the copy
