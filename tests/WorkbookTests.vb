@@ -284,4 +284,69 @@ Public Class WorkbookTests
         Dim Reopened As IWorkbook = Factory.GetWorkbookSet().Workbooks.Open(Target)
         Assert.Equal(OH / 4, CDbl(Sheet(Reopened, "Overhead").Cells(Share, 4).Value), 2)
     End Sub
+    Private Shared Function Ctl(Of T As Control)(Parent As Control, Name As String) As T
+        Return CType(Parent.Controls.Find(Name, True)(0), T)
+    End Function
+
+    ''' <summary>A calculation cell of the rate table, by the key the calculator gives it.</summary>
+    Private Shared Function Cell(Calc As LaborRateCalculator, Key As String) As Control
+        Return Ctl(Of TableLayoutPanel)(Calc, "pnlRates").Controls.Cast(Of Control).First(Function(C) CStr(C.Tag) = Key)
+    End Function
+
+    <Fact>
+    Public Sub H5_LaborRateCalculatorBurdensTheHourlyRateWithActualProvisionalAndTypedRates()
+        AppHost.Start()
+        SetUpModel()
+        Dim Fringe = Pool(PoolTypeEnum.SchedB), Overhead = Pool(PoolTypeEnum.SchedCS), GA = Pool(PoolTypeEnum.SchedG)
+        AppHost.Run("SetView?Name=LaborRateCalculator&Type=LaborRateCalculator&Title=Labor Rate Calculator")
+        Dim Calc As LaborRateCalculator = AppHost.Main.MdiChildren.OfType(Of LaborRateCalculator).First
+        Dim Combo As ComboBox = Ctl(Of ComboBox)(Calc, "cmbDirectAccount")
+        Assert.Equal({"Direct Costs:Direct Labor", "Labor and Fringe:Indirect Labor"}, Combo.Items.Cast(Of Account).Select(Function(A) A.FullName).ToArray)
+        Assert.Equal("Direct Costs:Direct Labor", CType(Combo.SelectedItem, Account).FullName)
+
+        ' $104,000 a year over 2,080 hours, 10% fee, actual rates of 2026 to date.
+        Ctl(Of TextBox)(Calc, "txtAnnual").Text = "104000"
+        Cell(Calc, "Fee").Text = "10%"
+        Dim Range As New DateRange(#1/1/2026#, #11/30/2026#)
+        Dim Tool As DateRangeTool = Ctl(Of DateRangeTool)(Calc, "drActual")
+        Tool.DateRange = Range
+        AppHost.CallPrivate(Calc, "drActual_CloseClicked", Tool, EventArgs.Empty)
+        Dim Labor As Double = GL("Direct Costs:Direct Labor", Range)
+        Dim Rates As Decimal() = {GL("Labor and Fringe", Range) / Labor, GL("Overhead", Range) / Labor, GL("General and Administrative", Range) / GL("Direct Costs", Range)}
+        Dim Expected = Function(R As Decimal()) (50D + R.Sum(Function(X) 50D * Math.Round(X, 4))) * 1.1D
+        Assert.Equal("50.00", Ctl(Of Label)(Calc, "lblHourlyBase").Text)
+        Assert.Equal(Math.Round(Rates(0), 4), Math.Round(CDec(Cell(Calc, "RATE:" & Fringe.id).Text.TrimEnd("%"c, " "c)) / 100, 4))
+        Assert.Equal(Expected(Rates).ToString("n2"), Cell(Calc, "GrandTotal").Text)
+
+        ' Provisional rates from the pools.
+        Fringe.ProvisionalRate = 0.35 : Overhead.ProvisionalRate = 0.25 : GA.ProvisionalRate = 0.12
+        Ctl(Of RadioButton)(Calc, "optProvisional").Checked = True
+        Assert.Equal(Expected({0.35D, 0.25D, 0.12D}).ToString("n2"), Cell(Calc, "GrandTotal").Text)
+        Assert.Equal((50D * 0.35D).ToString("n2"), Cell(Calc, "ALLOC:" & Fringe.id).Text)
+
+        ' Other: the typed rates.
+        Cell(Calc, "RATE:" & Fringe.id).Text = "40%" : Cell(Calc, "RATE:" & Overhead.id).Text = "20%" : Cell(Calc, "RATE:" & GA.id).Text = "10%"
+        Ctl(Of RadioButton)(Calc, "optOther").Checked = True
+        Assert.Equal(Expected({0.4D, 0.2D, 0.1D}).ToString("n2"), Cell(Calc, "GrandTotal").Text)
+    End Sub
+
+    <Fact>
+    Public Sub H5_LaborRateCalculatorAlertsWithoutALaborAccountAndRetriesOnDropDown()
+        AppHost.Start()
+        Dim Alerts As New List(Of String)
+        AppHost.WithDialog(Of AlertDialog)(Sub(D)
+                                               Alerts.Add(String.Join(" ", StockDialogs.AllControls(D).OfType(Of Label).Select(Function(L) L.Text)))
+                                               D.Close()
+                                           End Sub, Sub() AppHost.Run("SetView?Name=LaborRateCalculator&Type=LaborRateCalculator&Title=Labor Rate Calculator"))
+        Dim Text As String = New Resources.ResourceManager("CALTATEC.OBTELIN.Resources", GetType(MainForm).Assembly).GetString("MissingDirectLabor")
+        Assert.Contains(Text, Alerts.Single)
+        Dim Calc As LaborRateCalculator = AppHost.Main.MdiChildren.OfType(Of LaborRateCalculator).First
+        Dim Combo As ComboBox = Ctl(Of ComboBox)(Calc, "cmbDirectAccount")
+        Assert.Empty(Combo.Items)
+        ' Once an account is flagged, dropping the list down finds it.
+        Acct("Direct Costs:Direct Labor").ReportingCategory = ReportingCategoryFlags.DirectLabor
+        AppHost.CallPrivate(Calc, "cmbDirectAccount_DropDown", Combo, EventArgs.Empty)
+        Assert.Equal({"Direct Costs:Direct Labor"}, Combo.Items.Cast(Of Account).Select(Function(A) A.FullName).ToArray)
+    End Sub
+
 End Class

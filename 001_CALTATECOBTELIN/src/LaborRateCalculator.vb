@@ -214,7 +214,7 @@ Public Class LaborRateCalculator
     Private Sub LoadLaborAccounts()
 
         ' Add direct labor accounts to combo
-        For Each a In Services.Model.Accounts.FindAllFlag(ReportingCategoryFlags.DirectLabor Or ReportingCategoryFlags.Salary Or ReportingCategoryFlags.IndirectLabor)
+        For Each a In Services.Model.Accounts.FindAllFlag(ReportingCategoryFlags.DirectLabor).Union(Services.Model.Accounts.FindAllFlag(ReportingCategoryFlags.Salary)).Union(Services.Model.Accounts.FindAllFlag(ReportingCategoryFlags.IndirectLabor))
             cmbDirectAccount.Items.Add(a)
         Next
 
@@ -231,7 +231,7 @@ Public Class LaborRateCalculator
         ' can appear.
         If cmbDirectAccount.Items.Count = 0 Then
             ' Retry so that user has a change to fix account assignments if necessary
-            For Each a In Services.Model.Accounts.FindAllFlag(ReportingCategoryFlags.DirectLabor Or ReportingCategoryFlags.Salary Or ReportingCategoryFlags.IndirectLabor)
+            For Each a In Services.Model.Accounts.FindAllFlag(ReportingCategoryFlags.DirectLabor).Union(Services.Model.Accounts.FindAllFlag(ReportingCategoryFlags.Salary)).Union(Services.Model.Accounts.FindAllFlag(ReportingCategoryFlags.IndirectLabor))
                 cmbDirectAccount.Items.Add(a)
             Next
         End If
