@@ -248,6 +248,9 @@ Namespace SpreadsheetGear
                         SetFormula(s)
                     ElseIf s.StartsWith("'") Then
                         SetCells(CType(s.Substring(1), XLCellValue))
+                    ElseIf s.Length = 0 Then
+                        ' An empty string leaves the cell empty, as SpreadsheetGear and Excel do.
+                        SetCells(Blank.Value)
                     Else
                         SetCells(CType(s, XLCellValue))
                     End If
