@@ -242,4 +242,149 @@ Public Class ReportTests
         ' 50.00 an hour plus the fringe and overhead allocated to direct labor, no fee.
         Assert.Equal(50 * (1 + FringeRate + OverheadRate), Beside(Ws, "Hourly Billing Rate", 3), 2)
     End Sub
+
+    <Fact>
+    Public Sub FeatureLevelDecidesWhichReportsAreOffered()
+        AppHost.Start(10)
+        Dim Names As List(Of String) = CType(Services.GetService("ReportManager"), ReportManager).ReportList.Select(Function(A) A.Name).ToList
+        Assert.Contains("ContractCosts", Names)
+        Assert.DoesNotContain("LaborRateWorksheet", Names)
+        Assert.Null(Open("LaborRateWorksheet"))
+        AppHost.Start(0)
+        Names = CType(Services.GetService("ReportManager"), ReportManager).ReportList.Select(Function(A) A.Name).ToList
+        Assert.Equal({"IndirectRateSummary", "RateCalc"}, Names.ToArray)
+        Assert.Null(Open("ContractCosts"))
+    End Sub
+
+    <Fact>
+    Public Sub F13_RateTypeDatesJobsAndEmployeeDetailRebuildTheReport()
+        Dim V As ReportView = Open("ContractCosts")
+        Dim Ws As IWorksheet = V.Builder.Worksheet
+        AppHost.Run("view:SetRateType?Value=Provisional")
+        Assert.Equal(RateTypeEnum.Provisional, V.Builder.RateType)
+        Assert.Equal(50600 * 0.9, Fig(Ws, "Labor and Fringe", "N00024-25-F-0207", Find(Ws, "Indirect Costs")(0)), 2)
+        V.Builder.DateRange = New DateRange(#10/1/2026#, #10/31/2026#)
+        Assert.Equal(4600.0, Fig(Ws, "5010 · Direct Labor", "N00024-25-F-0207"), 2)
+        V.Builder.SelectedJobs = New List(Of Job) From {Job("Navy:N00024-25-F-0207")}
+        Assert.Throws(Of Xunit.Sdk.XunitException)(Function() Find(Ws, "W912DY-25-F-0012"))
+
+        Dim S As ReportView = OpenForJob("ContractStatusLabor", "Navy:N00024-25-F-0207", New DateRange(#10/1/2026#, #10/31/2026#))
+        Assert.Throws(Of Xunit.Sdk.XunitException)(Function() Find(S.Builder.Worksheet, "Bob Jones"))
+        AppHost.Run("view:ToggleEmployeeDetail")
+        Assert.Equal(100.0, Beside(S.Builder.Worksheet, "Bob Jones", 4), 2)
+    End Sub
+
+    <Fact>
+    Public Sub F13_BudgetYearToolTakesOnlyYearsFrom1981To2049()
+        Dim V As ReportView = Open("ContractBacklog")
+        Dim Tool As Infragistics.Win.UltraWinToolbars.TextBoxTool = AppHost.CallPrivate(V, "GetTool", "rvBudgetYear")
+        For Each Entry As String In {"2026", "1980", "2050", "next"}
+            Tool.Text = Entry
+            AppHost.CallPrivate(V, "ToolbarManager_AfterToolExitEditMode", Nothing, New Infragistics.Win.UltraWinToolbars.AfterToolExitEditModeEventArgs(Tool))
+        Next
+        Assert.Equal("2026", V.Builder.BudgetYear)
+    End Sub
+
+    <Fact>
+    Public Sub F14_ViewModeWorksheetOptionsAndFreezePanes()
+        Dim V As ReportView = Open("ContractPL")
+        Dim Ws As IWorksheet = V.Builder.Worksheet
+        AppHost.Run("view:SetViewMode?Mode=Worksheet")
+        Assert.Equal(ViewModeEnum.Worksheet, V.ViewMode)
+        Assert.True(Ws.WindowInfo.DisplayGridlines AndAlso Ws.WindowInfo.DisplayHeadings)
+        AppHost.Run("view:SetWorksheetOptions?ZeroValues=False&Headers=False")
+        Assert.False(Ws.WindowInfo.DisplayZeros)
+        Assert.False(Ws.WindowInfo.DisplayHeadings)
+        AppHost.Run("view:SetViewMode?Mode=Report")
+        Assert.False(Ws.WindowInfo.DisplayGridlines)
+        AppHost.Run("view:ToggleFreezePanes")
+        Assert.True(Ws.WindowInfo.FreezePanes)
+        AppHost.Run("view:ToggleFreezePanes")
+        Assert.False(Ws.WindowInfo.FreezePanes)
+    End Sub
+
+    <Fact>
+    Public Sub F15_RefreshReportQueriesQuickBooksAgain()
+        Dim V As ReportView = Open("ContractCosts")
+        Dim Doc As New XmlDocument
+        Doc.Load(AppHost.CompanyFile)
+        Dim P As XmlElement = Doc.DocumentElement.AppendChild(Doc.CreateElement("Posting"))
+        For Each KV In {({"date", "2026-03-15"}), ({"type", "Bill"}), ({"name", "FedEx"}), ({"account", "Direct Costs:Other Direct Costs"}), ({"job", "Navy:N00024-25-F-0207"}), ({"amount", "1000.00"})}
+            P.SetAttribute(KV(0), KV(1))
+        Next
+        Doc.Save(AppHost.CompanyFile)
+        AppHost.Run("view:RefreshReport")
+        Assert.Equal(1565.0, Fig(V.Builder.Worksheet, "5050 · Other Direct Costs", "N00024-25-F-0207"), 2)
+    End Sub
+
+    <Fact>
+    Public Sub F16_ExportSavesXlsxXlsCsvAndTxt()
+        Dim V As ReportView = Open("ContractCosts")
+        Dim Suggested As New List(Of String)
+        Dim Mode As ViewModeEnum = V.ViewMode
+        Dim Xlsx As String = StockDialogs.TempFile("costs.xlsx")
+        StockDialogs.WithStockDialogs(Xlsx, Sub() AppHost.Run("view:ExportToExcel"), Suggested:=Suggested)
+        Assert.Equal("Contract Costs.xlsx", Suggested.Single)
+        Dim Back As IWorksheet = Factory.GetWorkbookSet().Workbooks.Open(Xlsx).Worksheets(0)
+        Assert.Equal(50600.0, Fig(Back, "5010 · Direct Labor", "N00024-25-F-0207"), 2)
+        Assert.Equal(Mode, V.ViewMode)
+        For Each Ext As String In {"xls", "csv", "txt"}
+            V.ExportToExcelFile(StockDialogs.TempFile("costs." & Ext))
+        Next
+        Assert.Equal("D0CF11E0", BitConverter.ToString(File.ReadAllBytes(StockDialogs.TempFile("costs.xls")), 0, 4).Replace("-", ""))
+        Assert.Matches("5010 · Direct Labor,[^\r\n]*50,600", File.ReadAllText(StockDialogs.TempFile("costs.csv")))
+        Assert.Contains(vbTab, File.ReadAllText(StockDialogs.TempFile("costs.txt")))
+    End Sub
+
+    <Fact>
+    Public Sub F16_SingleJobReportExportsOneSheetPerChosenJob()
+        Dim V As ReportView = OpenForJob("ContractStatusTM", "Navy:N00024-25-F-0207", New DateRange(#10/1/2026#, #10/31/2026#))
+        Dim Xls As String = StockDialogs.TempFile("status.xls")
+        AppHost.WithDialog(Of JobListDialog)(Sub(D)
+                                                 D.SelectedJobIds = New List(Of String) From {Job("Navy:N00024-25-F-0207").id, Job("Army Corps of Engineers:W912DY-25-F-0012").id}
+                                                 D.DialogResult = DialogResult.OK
+                                             End Sub, Sub() StockDialogs.WithStockDialogs(Xls, Sub() AppHost.Run("view:FileSave")))
+        ' Saved as Excel 97-2003 whatever the name; the sheet names stand in the file as text.
+        Dim Bytes As String = Text.Encoding.ASCII.GetString(File.ReadAllBytes(Xls))
+        Assert.StartsWith("D0CF11E0", BitConverter.ToString(File.ReadAllBytes(Xls), 0, 4).Replace("-", ""))
+        Assert.True(Bytes.IndexOf("N0002425F0207") >= 0 AndAlso Bytes.IndexOf("W912DY25F0012") > Bytes.IndexOf("N0002425F0207"))
+    End Sub
+
+    <Fact>
+    Public Sub F17_PrintPreviewAndPageSetupOpenTheirDialogs()
+        Open("ContractCosts")
+        Dim Shown As New List(Of String)
+        Dim CloseModal As Action(Of Form) = Sub(F)
+                                                If F IsNot AppHost.Main AndAlso Not F.IsMdiChild Then
+                                                    Shown.Add(F.GetType.Name)
+                                                    F.Close()
+                                                End If
+                                            End Sub
+        AppHost.WithDialog(Of Form)(CloseModal, Sub() AppHost.Run("view:PrintPreview"))
+        AppHost.WithDialog(Of Form)(CloseModal, Sub() AppHost.Run("view:PageSetup"))
+        Assert.Equal(2, Shown.Count)
+        Assert.Equal({"No printer is installed."}, StockDialogs.WithStockDialogs("", Sub() AppHost.Run("view:Print")).ToArray)
+        Assert.Empty(AppHost.Errors)
+    End Sub
+
+    <Fact>
+    Public Sub F18_DumpReportWritesTheFileWithTheSameFigures()
+        Dim Target As String = StockDialogs.TempFile("pl.xlsx")
+        AppHost.Run("DumpReport?ReportName=ContractPL&FileName=" & Target)
+        Dim Back As IWorksheet = Factory.GetWorkbookSet().Workbooks.Open(Target).Worksheets(0)
+        Assert.Equal(720670 - 631209.96, Fig(Back, "Contract Profit/Loss", "Total"), 2)
+        AppHost.Run("DumpReport?ReportName=ContractPL&FileName=")
+        AppHost.Start(10)
+        AppHost.Run("DumpReport?ReportName=LaborRateWorksheet&FileName=" & StockDialogs.TempFile("lrw.xlsx"))
+        Assert.False(File.Exists(StockDialogs.TempFile("lrw.xlsx")))
+    End Sub
+
+    <Fact>
+    Public Sub ContractReportsAskForCustomersAndLaborReportsForLaborAccounts()
+        Acct("6010").ReportingCategory = ReportingCategoryFlags.IndirectLabor
+        Assert.Contains(Alerts(Sub() Open("LaborDistMultipleJob")), Function(M) M.Contains("No labor accounts are set up"))
+        Assert.Empty(Alerts(Sub() Open("LaborDistribution")))
+        Services.Model.Jobs.Clear()
+        Assert.Contains(Alerts(Sub() Open("ContractCosts")), Function(M) M.Contains("You will need to create a Customer in QuickBooks for each of your Contracts"))
+    End Sub
 End Class

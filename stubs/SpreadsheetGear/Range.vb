@@ -251,6 +251,10 @@ Namespace SpreadsheetGear
                     ElseIf s.Length = 0 Then
                         ' An empty string leaves the cell empty, as SpreadsheetGear and Excel do.
                         SetCells(Blank.Value)
+                    ElseIf Regex.IsMatch(s, "^-?[0-9]+(\.[0-9]+)?$") Then
+                        ' A plain number entered as text is stored as a number, as SpreadsheetGear
+                        ' enters it (QuickBooks report amounts reach the sheet as "7440.00").
+                        SetCells(CType(Double.Parse(s, CultureInfo.InvariantCulture), XLCellValue))
                     Else
                         SetCells(CType(s, XLCellValue))
                     End If
