@@ -29,24 +29,30 @@ Public Class WorkbookTests
     End Function
 
     ''' <summary>The general ledger by hand: postings of the account (and its sub-accounts) in the range.</summary>
-    Private Shared Function GL(Account As String, Range As DateRange) As Double
+    Private Shared Function GL(Account As String, Range As DateRange, Optional Job As String = Nothing) As Double
         Dim Doc As New XmlDocument
         Doc.Load(AppHost.CompanyFile)
         Dim Total As Double = 0
         For Each P As XmlElement In Doc.SelectNodes("//Posting")
             Dim D As Date = Date.Parse(P.GetAttribute("date"))
             Dim A As String = P.GetAttribute("account")
+            If Job IsNot Nothing AndAlso P.GetAttribute("job") <> Job Then Continue For
             If D >= Range.Start AndAlso D <= Range.End AndAlso (A = Account OrElse A.StartsWith(Account & ":")) Then Total += Double.Parse(P.GetAttribute("amount"), Globalization.CultureInfo.InvariantCulture)
         Next
         Return Total
     End Function
 
     ''' <summary>
-    ''' The cost model as the rate model editor leaves it: labor flagged, the fringe, overhead and
-    ''' G&amp;A pools typed for proposal schedules B, C and G, labor and direct-cost bases.
+    ''' The cost model as the Setup screens leave it: direct and labor accounts flagged, the
+    ''' fringe, overhead and G&amp;A pools typed for proposal schedules B, C and G with labor and
+    ''' direct-cost bases, and the contract types of three contracts.
     ''' </summary>
     Private Shared Sub SetUpModel()
         Acct("Direct Costs:Direct Labor").ReportingCategory = ReportingCategoryFlags.DirectLabor
+        Acct("Direct Costs:Subcontractors").ReportingCategory = ReportingCategoryFlags.DirectSubcontractors
+        Acct("Direct Costs:Materials").ReportingCategory = ReportingCategoryFlags.DirectMaterials
+        Acct("Direct Costs:Travel").ReportingCategory = ReportingCategoryFlags.DirectTravel
+        Acct("Direct Costs:Other Direct Costs").ReportingCategory = ReportingCategoryFlags.Direct
         Acct("Labor and Fringe:Indirect Labor").ReportingCategory = ReportingCategoryFlags.IndirectLabor
         Dim Fringe = Pool(PoolTypeEnum.Fringe), Overhead = Pool(PoolTypeEnum.Overhead), GA = Pool(PoolTypeEnum.GA)
         Fringe.PoolType = PoolTypeEnum.SchedB
@@ -55,6 +61,10 @@ Public Class WorkbookTests
         Fringe.AddBaseComponentFrom(Acct("Direct Costs:Direct Labor"))
         Overhead.AddBaseComponentFrom(Acct("Direct Costs:Direct Labor"))
         GA.AddBaseComponentFrom(Acct("Direct Costs"))
+        Dim Jobs = Services.Model.Jobs.Flatten
+        Jobs.First(Function(J) J.FullName = "Navy:N00024-25-C-4101").ContractType = ContractTypeEnum.CostType
+        Jobs.First(Function(J) J.FullName = "Navy:N00024-25-F-0207").ContractType = ContractTypeEnum.TimeAndMaterials
+        Jobs.First(Function(J) J.FullName = "Army Corps of Engineers:W912DY-25-F-0012").ContractType = ContractTypeEnum.FirmFixedPrice
     End Sub
 
     Private Shared Function Workbook(View As Form) As IWorkbook
@@ -114,6 +124,16 @@ Public Class WorkbookTests
         Assert.Equal(Fringe / Labor, CDbl(A.Cells(R + 3, 2).Value), 6)
         Dim G As Integer = RowOf(A, 1, "General and Administrative")
         Assert.Equal(GL("Direct Costs", FY2026), CDbl(A.Cells(G + 2, 2).Value), 2)
+
+        ' Schedule H: the contracts' direct costs add up to the ledger's, and the G&A column is the
+        ' claimed G&A; Schedule H-1: the cost-type contract's share of the fringe base is its labor.
+        Dim H As IWorksheet = Sheet(Wb, "Sched H")
+        Dim T As Integer = RowOf(H, 1, "Total Contracts")
+        Dim Cols As List(Of String) = Enumerable.Range(0, 30).Select(Function(C) H.Cells(8, C).Text).ToList
+        Assert.Equal(GL("Direct Costs", FY2026), CDbl(H.Cells(T, Cols.IndexOf("Total Direct Costs")).Value), 2)
+        Assert.Equal(GL("General and Administrative", FY2026), CDbl(H.Cells(T, Cols.IndexOf("General and Administrative")).Value), 2)
+        Dim H1 As IWorksheet = Sheet(Wb, "Sched H-1")
+        Assert.Equal(GL("Direct Costs:Direct Labor", FY2026, "Navy:N00024-25-C-4101"), CDbl(H1.Cells(RowOf(H1, 1, "Cost Type"), 2).Value), 2)
 
         ' The year end is remembered: a proposal opened again starts from it.
         View.Close()

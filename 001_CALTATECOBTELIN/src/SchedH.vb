@@ -213,7 +213,7 @@ Public Class SchedH
 
         ' Indirect (not G&A) cost columns (Overhead, Fringe, USF)
         For Each Pool As CostPool In Model.CostPools
-            If Pool.PoolType = PoolTypeEnum.Indirect_Fringe OrElse Pool.PoolType = PoolTypeEnum.Indirect_Overhead Then
+            If Pool.PoolType = PoolTypeEnum.Indirect_Fringe OrElse Pool.PoolType = PoolTypeEnum.Indirect_Overhead OrElse Pool.PoolType = PoolTypeEnum.SchedB OrElse Pool.PoolType = PoolTypeEnum.SchedCS OrElse Pool.PoolType = PoolTypeEnum.SchedCF Then
                 TotalGrouping.Add(CreateIndirectPoolColumns(Pool))
             End If
         Next
@@ -227,7 +227,7 @@ Public Class SchedH
         TotalGrouping = New List(Of ColInfo)
         TotalGrouping.Add(TotalPreGA)
         For Each Pool As CostPool In Model.CostPools
-            If Pool.PoolType = PoolTypeEnum.GandA Then
+            If Pool.PoolType = PoolTypeEnum.GandA OrElse Pool.PoolType = PoolTypeEnum.SchedG Then
                 TotalGrouping.Add(CreateIndirectPoolColumns(Pool))
             End If
         Next

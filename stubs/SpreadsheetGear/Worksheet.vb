@@ -226,9 +226,13 @@ Namespace SpreadsheetGear
             _name = name
         End Sub
 
+        ''' <summary>A sheet-level name is given with its sheet, as 'Sched A'!Rate (quoted when the sheet name needs it), as Excel does.</summary>
         Public ReadOnly Property Name As String
             Get
-                Return _name
+                If _owner.Sheet Is Nothing Then Return _name
+                Dim sheet As String = _owner.Sheet.Name
+                If Not sheet.All(Function(ch) Char.IsLetterOrDigit(ch) OrElse ch = "_"c OrElse ch = "."c) Then sheet = "'" & sheet.Replace("'", "''") & "'"
+                Return sheet & "!" & _name
             End Get
         End Property
 
@@ -260,6 +264,12 @@ Namespace SpreadsheetGear
             _wb = wb
             _sheet = sheet
         End Sub
+
+        Friend ReadOnly Property Sheet As IWorksheet
+            Get
+                Return _sheet
+            End Get
+        End Property
 
         Private ReadOnly Property Store As IXLDefinedNames
             Get
