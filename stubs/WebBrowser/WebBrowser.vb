@@ -113,7 +113,7 @@ Namespace Mono.WebKit
             Try
                 Dim U As Uri = Nothing
                 If Uri.TryCreate(Address, UriKind.Absolute, U) AndAlso (U.Scheme = Uri.UriSchemeHttp OrElse U.Scheme = Uri.UriSchemeHttps) Then
-                    Using W As New WebClient
+                    Using W As New TimedWebClient
                         W.Encoding = Encoding.UTF8
                         Text = W.DownloadString(U)
                         Kind = If(W.ResponseHeaders?("Content-Type"), "")
@@ -142,6 +142,17 @@ Namespace Mono.WebKit
             End If
             Return Text
         End Function
+
+        ''' <summary>A WebClient that gives up after 15 seconds (pages are fetched on the window's thread).</summary>
+        Private Class TimedWebClient
+            Inherits WebClient
+
+            Protected Overrides Function GetWebRequest(address As Uri) As WebRequest
+                Dim R = MyBase.GetWebRequest(address)
+                R.Timeout = 15000
+                Return R
+            End Function
+        End Class
 
         Friend Sub Go(Address As String, Replace As Boolean)
             Address = If(Address, "").Trim
