@@ -123,13 +123,20 @@ Friend Module AppHost
     Function WithDialog(Of TForm As Form)(Answer As Action(Of TForm), Body As Action) As Integer
         Dim Count As Integer = 0
         Dim Seen As New HashSet(Of Form)
+        Dim Failure As Exception = Nothing
         Dim T As New Timer With {.Interval = 100}
         AddHandler T.Tick, Sub()
                                For Each F As Form In Application.OpenForms.Cast(Of Form).ToList
                                    If TypeOf F Is TForm AndAlso F.Visible AndAlso Not Seen.Contains(F) Then
                                        Seen.Add(F)
                                        Count += 1
-                                       Answer(DirectCast(F, TForm))
+                                       Try
+                                           Answer(DirectCast(F, TForm))
+                                       Catch ex As Exception
+                                           ' A failed answer must not leave the modal dialog open.
+                                           Failure = ex
+                                           F.Close()
+                                       End Try
                                    End If
                                Next
                            End Sub
@@ -140,6 +147,7 @@ Friend Module AppHost
             T.Stop()
             T.Dispose()
         End Try
+        If Failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(Failure).Throw()
         Return Count
     End Function
 

@@ -5,13 +5,15 @@
 set -u
 cd "$(dirname "$0")/.."
 export LC_ALL=C.UTF-8 MONO_IOMAP=all
+# Mono has no browser engine here: webkit makes Mono.WebBrowser load the stand-in mono-webkit.dll beside the program (stubs/WebBrowser).
+export MONO_BROWSER_ENGINE=webkit
 dotnet build OBTELIN.sln -c Debug -nologo -v q || { echo "0 passed, 1 failed"; exit 1; }
 PKGS="${NUGET_PACKAGES:-$(dotnet nuget locals global-packages --list | sed -n 's/^global-packages: *//p')}"
 XUNIT="${PKGS%/}/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 mkdir -p TestResults
 RUN=(mono "$XUNIT" tests/bin/Debug/net48/CALTATEC.OBTELIN.Tests.dll -nologo -noColor -noshadow -noappdomain -parallel none -xml TestResults/xunit.xml "$@")
 RUN=(xvfb-run -a -s "-screen 0 1280x1024x24" "${RUN[@]}")
-"${RUN[@]}"
+timeout 2400 "${RUN[@]}"
 rc=$?
 if [ -f TestResults/xunit.xml ]; then
   grep -o '<assembly [^>]*>' TestResults/xunit.xml |
