@@ -351,20 +351,22 @@ Public Class ReportTests
     End Sub
 
     <Fact>
-    Public Sub F17_PrintPreviewAndPageSetupOpenTheirDialogs()
-        Open("ContractCosts")
+    Public Sub F17_PrintPreviewPrintAndPageSetupOnAMachineWithoutPrinters()
+        Dim Ws As IWorksheet = Open("ContractCosts").Builder.Worksheet
         Dim Shown As New List(Of String)
-        Dim CloseModal As Action(Of Form) = Sub(F)
-                                                If F IsNot AppHost.Main AndAlso Not F.IsMdiChild Then
-                                                    Shown.Add(F.GetType.Name)
-                                                    F.Close()
-                                                End If
-                                            End Sub
-        AppHost.WithDialog(Of Form)(CloseModal, Sub() AppHost.Run("view:PrintPreview"))
-        AppHost.WithDialog(Of Form)(CloseModal, Sub() AppHost.Run("view:PageSetup"))
-        Assert.Equal(2, Shown.Count)
+        Dim CloseDialog As Action(Of Form) = Sub(F)
+                                                 If F IsNot AppHost.Main AndAlso Not F.IsMdiChild AndAlso Not TypeOf F Is ErrorDialog Then
+                                                     Shown.Add(F.GetType.Name)
+                                                     F.Close()
+                                                 End If
+                                             End Sub
+        AppHost.WithDialog(Of Form)(CloseDialog, Sub() AppHost.Run("view:PrintPreview"))
+        Assert.Equal({"PagePreviewForm"}, Shown.ToArray)
         Assert.Equal({"No printer is installed."}, StockDialogs.WithStockDialogs("", Sub() AppHost.Run("view:Print")).ToArray)
-        Assert.Empty(AppHost.Errors)
+        ' The page setup dialog needs a printer: the user is told, and the sheet keeps its setup.
+        AppHost.WithDialog(Of Form)(CloseDialog, Sub() AppHost.Run("view:PageSetup"))
+        Assert.StartsWith("No printers are installed", AppHost.Errors.Single)
+        Assert.Equal(PageOrientation.Landscape, Ws.PageSetup.Orientation)
     End Sub
 
     <Fact>
