@@ -47,6 +47,10 @@ Namespace Mono.WebKit
             Doc = New Document(Me, "about:blank", "")
             Host = Control.FromHandle(handle)
             If Host IsNot Nothing Then
+                ' The WinForms control's finalizer would call Shutdown through the remoting proxy (EngineProxy.vb) on
+                ' the finalizer thread, which Mono cannot do at process exit (BadImageFormatException, the run
+                ' aborts); a control that is disposed calls it on its own thread as usual.
+                GC.SuppressFinalize(Host)
                 View = New TextBox With {
                     .Multiline = True, .ReadOnly = True, .ScrollBars = ScrollBars.Both, .WordWrap = True,
                     .BackColor = Drawing.Color.White, .Dock = DockStyle.Fill, .TabStop = False}
