@@ -155,7 +155,6 @@ Public Class ReportTests
         ' Twelve monthly invoices of 12,500.00 from December 2025 to November 2026.
         Assert.Equal(150000.0, Fig(Ws, "Cumulative Amount Billed", "N00024-25-F-0207"), 2)
         Assert.Equal(250000.0, Fig(Ws, "Total Backlog", "N00024-25-F-0207"), 2)
-        ' The CPFF contract: 30,520 + 11 x 22,460 + credit memo and option invoices as posted.
         Assert.Equal(1.0, Fig(Ws, "Funded Backlog Utilized", "N00024-25-F-0207"), 4)
     End Sub
 
