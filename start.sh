@@ -5,6 +5,8 @@
 set -u
 cd "$(dirname "$0")"
 export LC_ALL=C.UTF-8 MONO_IOMAP=all
+# Mono has no browser engine here: webkit makes Mono.WebBrowser load the stand-in mono-webkit.dll beside the program (stubs/WebBrowser).
+export MONO_BROWSER_ENGINE=webkit
 RUN="${OBTELIN_RUN:-$PWD/run}"
 BIN=001_CALTATECOBTELIN/src/bin/Debug/net48
 if [ ! -f "$BIN/OBTELIN.exe" ] || [ ! -f stubs/WebSites/bin/Debug/net48/CALTATEC.WebSites.exe ]; then
