@@ -1,6 +1,8 @@
-' Stand-in browser engine for Mono's WebBrowser (Mono has none here). Mono.WebBrowser's Manager creates
-' Mono.WebKit.WebBrowser from the assembly "mono-webkit" when MONO_BROWSER_ENGINE=webkit; System.Windows.Forms'
-' WebBrowser, HtmlDocument and HtmlElement then work on the small DOM of this project.
+' Stand-in browser engine for Mono's WebBrowser (Mono has none here): Engine, the engine behind
+' Mono.WebKit.WebBrowser (EngineProxy.vb), which Mono.WebBrowser's Manager creates from the assembly
+' "mono-webkit" (Assembly.LoadWithPartialName, which finds mono-webkit.dll in the program's folder) when
+' MONO_BROWSER_ENGINE=webkit; System.Windows.Forms' WebBrowser, HtmlDocument and HtmlElement then work on the
+' small DOM of this project.
 '
 ' What it does: Navigate (about:blank, file paths and file: URLs, http(s) URLs fetched with WebClient) with a
 ' back/forward history; LoadStarted, LoadCommited, ProgressChanged, StatusChanged and LoadFinished are raised
