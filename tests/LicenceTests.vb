@@ -90,10 +90,13 @@ Public Class LicenceTests
         Assert.Equal(LicenseManager.StatusEnum.WrongCompany, lm.Load)
         Assert.Equal(String.Format(Res("ActivationWrongCompany"), "Another Company Inc", Company), StartText)
 
-        ' The licence belongs to the company file: another machine's system key still reads OK.
+        ' A licence activated on another computer (another system key) is not this one's.
         Store(10, 365, SystemKey:="ZZZ-ZZZZ")
+        Assert.Equal(LicenseManager.StatusEnum.TrialNotAllowed, lm.Load)
+        Assert.Equal(Res("ActivationTrialNotAllowed"), StartText)
+
+        Store(10, 365)
         Assert.Equal(LicenseManager.StatusEnum.OK, lm.Load)
-        Assert.Equal("ZZZ-ZZZZ", lm.License.SystemKey)
         Assert.Equal(Res("ActivationAlreadyActivated"), StartText)
     End Sub
 

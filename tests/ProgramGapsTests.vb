@@ -97,7 +97,7 @@ Public Class ProgramGapsTests
     <Fact>
     Public Sub UnreadableLicenceDataIsLicenseCheckFailed()
         Dim Doc As New XmlDocument
-        Doc.LoadXml("<License id=""test"" FeatureLevel=""10"" ProductName=""OBTELIN"" Version=""2"" IsTrial=""False"" MaxDays=""365"" Issued=""" &
+        Doc.LoadXml("<License id=""test"" FeatureLevel=""10"" ProductName=""OBTELIN"" SystemKey=""" & SystemKeyGenerator.CreateKey & """ Version=""2"" IsTrial=""False"" MaxDays=""365"" Issued=""" &
                     Today.ToString("yyyy-MM-dd") & """ CompanyName=""" & Services.Model.Company.Name & """/>")
         Dim lm As New LicenseManager
         lm.Load()

@@ -169,6 +169,9 @@ Public Class LicenseManager
         If _License Is Nothing Then
             Status = StatusEnum.TrialNotAllowed
             If String.IsNullOrEmpty(_ResponseMessage) Then _ResponseMessage = "This company file holds no OBTELIN activation."
+        ElseIf String.Compare(_License.ProductName, "OBTELIN", True) <> 0 OrElse Not SystemKeyGenerator.Matches(_License.SystemKey) Then
+            Status = StatusEnum.TrialNotAllowed
+            If String.IsNullOrEmpty(_ResponseMessage) Then _ResponseMessage = "The OBTELIN activation in this company file is for another product or computer."
         ElseIf Now > _License.ExpirationDate Then
             Status = StatusEnum.TrialExpired
             If String.IsNullOrEmpty(_ResponseMessage) Then _ResponseMessage = "The OBTELIN license has expired."
