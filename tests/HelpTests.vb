@@ -210,4 +210,33 @@ Public Class HelpTests
                                     End Sub, Sub() ToolItem(Q, "Fetch").PerformClick())
         Assert.Contains(Said, Function(T) T.StartsWith("Error in request xml: "))
     End Sub
+
+    <Fact>
+    Public Sub SystemCheckSavesTheStandInResultsAndTheMissingChecks()
+        AppHost.Start()
+        ' The model file the check reads and writes back, saved as the program saves it.
+        AppHost.Run("model:Save")
+        Dim Company As New XmlDocument
+        Company.Load(AppHost.CompanyFile)
+        Dim Saved As String = Path.Combine(Path.GetDirectoryName(AppHost.CompanyFile), "OBTELIN Diagnostic Report.htm")
+        Assert.Equal(1, AppHost.WithDialog(Of SystemCheckDialog)(Sub(D)
+                                                                     Ctl(Of Button)(D, "cmdStart").PerformClick()
+                                                                     Assert.True(AppHost.WaitFor(Function() Ctl(Of Button)(D, "cmdSave").Visible))
+                                                                     AppHost.WithDialog(Of Form)(Sub(F) If F.Modal AndAlso F IsNot D Then SaveAs(F, Saved), Sub() Ctl(Of Button)(D, "cmdSave").PerformClick())
+                                                                     Ctl(Of Button)(D, "cmdClose").PerformClick()
+                                                                 End Sub, Sub() AppHost.Run("SystemCheck")))
+        Dim Report As String = Net.WebUtility.HtmlDecode(File.ReadAllText(Saved))
+        For Each Line As String In {"Query for company name returned: " & Company.SelectSingleNode("//CompanyRet/CompanyName").InnerText,
+                                    "Checking Cost Model File", AppHost.CompanyFile & ".CostModel.xml", "Tests completed with errors",
+                                    "Unable to verify that UAC is enabled.  If OBTELIN cannot connect to QuickBooks, please make sure UAC is enabled",
+                                    "Unable to determine supported TLS version, direct activation may be unavailable"}
+            Assert.Contains(Line, Report)
+        Next
+        ' The company query and the model file's read and write pass (green); no red line among them.
+        Dim QB As String = Report.Substring(Report.IndexOf("Testing QuickBooks Query"))
+        QB = QB.Substring(0, QB.IndexOf("Checking TLS Support"))
+        Assert.DoesNotContain("#990000", QB)
+        Assert.Equal(2, QB.Split({">OK<"}, StringSplitOptions.None).Length - 1)
+        Assert.Empty(AppHost.Errors)
+    End Sub
 End Class
