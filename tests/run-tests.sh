@@ -10,7 +10,7 @@ export MONO_BROWSER_ENGINE=webkit
 dotnet build OBTELIN.sln -c Debug -nologo -v q || { echo "0 passed, 1 failed"; exit 1; }
 PKGS="${NUGET_PACKAGES:-$(dotnet nuget locals global-packages --list | sed -n 's/^global-packages: *//p')}"
 XUNIT="${PKGS%/}/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
-mkdir -p TestResults
+mkdir -p TestResults; rm -f TestResults/xunit.xml
 RUN=(mono "$XUNIT" tests/bin/Debug/net48/CALTATEC.OBTELIN.Tests.dll -nologo -noColor -noshadow -noappdomain -parallel none -xml TestResults/xunit.xml "$@")
 RUN=(xvfb-run -a -s "-screen 0 1280x1024x24" "${RUN[@]}")
 timeout 2400 "${RUN[@]}"

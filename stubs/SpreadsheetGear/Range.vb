@@ -239,7 +239,12 @@ Namespace SpreadsheetGear
         ''' <summary>The top-left cell's value: Double, String, Boolean, Nothing, or an error text such as #DIV/0!.</summary>
         Public Property Value As Object
             Get
-                Return ToObject(TopLeft.Value)
+                Try
+                    Return ToObject(TopLeft.Value)
+                Catch ex As InvalidOperationException When ex.Message.Contains("cycle")
+                    ' A circular reference reads as 0, as in SpreadsheetGear and Excel.
+                    Return 0.0
+                End Try
             End Get
             Set(v As Object)
                 Dim s As String = TryCast(v, String)
