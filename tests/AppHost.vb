@@ -123,12 +123,18 @@ Friend Module AppHost
     Function WithDialog(Of TForm As Form)(Answer As Action(Of TForm), Body As Action) As Integer
         Dim Count As Integer = 0
         Dim Seen As New HashSet(Of Form)
+        Dim FirstSeen As New Dictionary(Of Form, Date)
+        Dim Answered As New Dictionary(Of Form, Date)
         Dim Failure As Exception = Nothing
         Dim T As New Timer With {.Interval = 100}
         AddHandler T.Tick, Sub()
                                For Each F As Form In Application.OpenForms.Cast(Of Form).ToList
                                    If TypeOf F Is TForm AndAlso F.Visible AndAlso Not Seen.Contains(F) Then
+                                       ' Answer once the dialog has had time to lay out its pages.
+                                       If Not FirstSeen.ContainsKey(F) Then FirstSeen(F) = Now
+                                       If Now.Subtract(FirstSeen(F)).TotalMilliseconds < 500 Then Continue For
                                        Seen.Add(F)
+                                       Answered(F) = Now
                                        Count += 1
                                        Try
                                            Answer(DirectCast(F, TForm))
@@ -137,6 +143,10 @@ Friend Module AppHost
                                            Failure = ex
                                            F.Close()
                                        End Try
+                                   ElseIf Answered.ContainsKey(F) AndAlso F.Visible AndAlso Now.Subtract(Answered(F)).TotalSeconds > 20 Then
+                                       Answered.Remove(F)
+                                       Failure = New Exception(F.GetType.Name & " was still open 20 s after its answer")
+                                       F.Close()
                                    End If
                                Next
                            End Sub
