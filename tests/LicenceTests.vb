@@ -128,6 +128,7 @@ Public Class LicenceTests
             Assert.Equal(LicenseManager.StatusEnum.TrialNotAllowed, New LicenseManager().Load)
         Finally
             If Not Sites.HasExited Then Sites.Kill()
+            Sites.WaitForExit(5000)
         End Try
     End Sub
 

@@ -36,16 +36,25 @@ Public Class UpdateTests
         Dim Exe As String = Path.Combine(Root, "stubs", "WebSites", "bin", "Debug", "net48", "CALTATEC.WebSites.exe")
         If HelpFolder Is Nothing Then HelpFolder = Path.Combine(Root, "stubs", "WebSites", "HelpPages")
         Dim Args As String = String.Format("""{0}"" ""{1}"" ""{2}"" ", Exe, UpdateFolder, HelpFolder) & String.Join(" ", Options)
-        Site = Process.Start(New ProcessStartInfo("mono", Args) With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
-        Site.BeginOutputReadLine()
-        Site.BeginErrorReadLine()
-        Assert.True(AppHost.WaitFor(Function()
-                                        Try
-                                            Return New WebClient().DownloadString("http://localhost:18732/SiteCheck.txt").StartsWith("OK")
-                                        Catch ex As WebException
-                                            Return False
-                                        End Try
-                                    End Function), "the site stand-in did not start")
+        ' A port still held by a site stopped a moment ago makes the new one exit at once: retry.
+        Dim Until As Date = Now.AddSeconds(30)
+        Do
+            Site = Process.Start(New ProcessStartInfo("mono", Args) With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
+            Site.BeginOutputReadLine()
+            Site.BeginErrorReadLine()
+            Dim Ready As Boolean = AppHost.WaitFor(Function()
+                                                       If Site.HasExited Then Return True
+                                                       Try
+                                                           Return New WebClient().DownloadString("http://localhost:18732/SiteCheck.txt").StartsWith("OK")
+                                                       Catch ex As WebException
+                                                           Return False
+                                                       End Try
+                                                   End Function)
+            If Ready AndAlso Not Site.HasExited Then Return
+            StopSite()
+            Threading.Thread.Sleep(500)
+        Loop While Now < Until
+        Assert.True(False, "the site stand-in did not start")
     End Sub
 
     Friend Shared Sub StopSite()
