@@ -13,8 +13,11 @@ XUNIT="${PKGS%/}/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 mkdir -p TestResults; rm -f TestResults/xunit.xml
 RUN=(mono "$XUNIT" tests/bin/Debug/net48/CALTATEC.OBTELIN.Tests.dll -nologo -noColor -noshadow -noappdomain -parallel none -xml TestResults/xunit.xml "$@")
 RUN=(xvfb-run -a -s "-screen 0 1280x1024x24" "${RUN[@]}")
-timeout 2400 "${RUN[@]}"
+timeout 1200 "${RUN[@]}"
 rc=$?
+# Mono's libgdiplus can abort the process while freeing fonts; a run that crashed (no result
+# file) is run once more.
+if [ ! -f TestResults/xunit.xml ]; then timeout 1200 "${RUN[@]}"; rc=$?; fi
 if [ -f TestResults/xunit.xml ]; then
   grep -o '<assembly [^>]*>' TestResults/xunit.xml |
   awk '{ for (i=1;i<=NF;i++) { split($i,kv,"="); gsub(/"/,"",kv[2]); v[kv[1]]+=kv[2] } }
