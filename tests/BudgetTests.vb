@@ -204,6 +204,10 @@ Public Class BudgetTests
         ' I9: a new hire on a salary (Personnel applies when another tab is chosen).
         AppHost.Run("view:OpenView?Name=Personnel")
         Dim Emp As Form = TabForm(View, "Personnel")
+        ' Tom Lee's total hours count his direct labor from the rows the entry grid shows.
+        Ctl(Of ListView)(Emp, "lv").Items.Cast(Of ListViewItem).First(Function(I) I.Text = "Tom Lee").Selected = True
+        Application.DoEvents()
+        Assert.Equal(CDbl(Scalar("select sum(Quantity) from Entries where EmployeeId='80000204-1735689600' and Unit=1")), CDbl(Ctl(Of Label)(Emp, "lblTotalHours").Text))
         ClickTool(Emp, "add")
         Ctl(Of TextBox)(Emp, "txtBasePay").Text = "52,000.00"
         ' I8: federal FICA at 6.2% on the payroll-tax account.

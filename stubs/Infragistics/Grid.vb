@@ -558,11 +558,24 @@ Namespace Infragistics.Win.UltraWinGrid
             UnhookList()
             _hookedList = bl
             If bl IsNot Nothing Then AddHandler bl.ListChanged, AddressOf List_ListChanged
+            ' A data view drops the grid's reset when the currency manager throws on it (Mono moves
+            ' the current cell to the new position before the grid has the new rows), so the
+            ' table's own events start the row count check.
+            _hookedTable = If(TypeOf bl Is DataView, DirectCast(bl, DataView).Table, Nothing)
+            If _hookedTable IsNot Nothing Then AddHandler _hookedTable.RowChanged, AddressOf Table_RowChanged
+        End Sub
+
+        Private _hookedTable As DataTable
+
+        Private Sub Table_RowChanged(sender As Object, e As DataRowChangeEventArgs)
+            If e.Action = DataRowAction.Add Then CheckRowCountLater()
         End Sub
 
         Private Sub UnhookList()
             If _hookedList IsNot Nothing Then RemoveHandler _hookedList.ListChanged, AddressOf List_ListChanged
             _hookedList = Nothing
+            If _hookedTable IsNot Nothing Then RemoveHandler _hookedTable.RowChanged, AddressOf Table_RowChanged
+            _hookedTable = Nothing
         End Sub
 
         Private Sub Dgv_DataBindingComplete(sender As Object, e As DataGridViewBindingCompleteEventArgs)
@@ -1315,7 +1328,14 @@ Namespace Infragistics.Win.UltraWinGrid
                                                       cm.Refresh()
                                                   Catch ex As Exception
                                                   End Try
-                                                  AfterBinding()
+                                                  If _dgv.Rows.Count <> cm.Count + If(_dgv.AllowUserToAddRows, 1, 0) Then
+                                                      ' The failed reset also left a new row begun by the grid.
+                                                      Dim drv As DataRowView = TryCast(cm.Current, DataRowView)
+                                                      If drv IsNot Nothing AndAlso drv.IsNew Then cm.CancelCurrentEdit()
+                                                      Bind()
+                                                  Else
+                                                      AfterBinding()
+                                                  End If
                                               End If
                                           End Sub))
         End Sub
