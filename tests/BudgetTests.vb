@@ -275,8 +275,12 @@ Public Class BudgetTests
         Assert.Equal(96 * TomRate, Amount(Row(Report(View, "BudgetEmployeeExpense"), "Tom Lee", ">", "5010 · Direct Labor", "N00024-25-C-4101")), 6)
         ' I17: every contract's budgeted direct labor adds up to the rate base.
         Assert.Equal(DirectLabor, Amount(Row(Report(View, "ContractCosts"), "5010 · Direct Labor")), 6)
-        ' I24: the burden rates by pool are the provisional rates.
-        Assert.Equal(Row(Rates, "Labor and Fringe Rate").OfType(Of Double).First, Row(Report(View, "HourlyCostByJobTitle"), "Job Title", "per hour").OfType(Of Double).First, 6)
+        ' I24: the burden rates by pool are the provisional rates; with the direct pool of the
+        ' budget's model typed Labor, as the rate model editor sets it, each job title gets its base rate.
+        View.Budget.Model.CostPools.Cast(Of CostPool).First(Function(P) P.PoolType = PoolTypeEnum.Direct).PoolType = PoolTypeEnum.Labor
+        Dim Titles As BudgetReportView = Report(View, "HourlyCostByJobTitle")
+        Assert.Equal(Row(Rates, "Labor and Fringe Rate").OfType(Of Double).First, Row(Titles, "Job Title", "per hour").OfType(Of Double).First, 6)
+        Assert.Equal(TomRate, Row(Titles, "Program Manager").OfType(Of Double).First, 6)
         ' I22 with its dates: 2026 actual rent from the company against the budget.
         Dim Summary As BudgetReportView = Report(View, "BudgetAccountSummary")
         Summary.Builder.DateRange = New DateRange(#1/1/2026#, #12/31/2026#)
