@@ -26,8 +26,10 @@ Public Class IntegerRange
         End Get
     End Property
 
+    ''' <summary>An empty list is not contiguous: it has no First or Last to sum between.</summary>
     Public ReadOnly Property IsContiguous As Boolean
         Get
+            If Count = 0 Then Return False
             For i As Integer = 1 To Count - 1
                 If Me(i) <> Me(i - 1) + 1 Then Return False
             Next
