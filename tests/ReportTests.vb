@@ -160,13 +160,18 @@ Public Class ReportTests
 
     <Fact>
     Public Sub F6_LaborDistributionListsPayrollForTheChosenMonth()
-        ' A range chosen once is kept for the rest of the run: an earlier build on October makes
-        ' the window open on October.
+        ' A range chosen once is kept for the rest of the run: an earlier build on January 2025,
+        ' a month without payroll, makes the window open on it with empty sections; October is
+        ' then chosen and the report rebuilt.
         Dim Earlier As New LaborDistributionReport
         Earlier.InitParameters()
-        Earlier.DateRange = New DateRange(#10/1/2026#, #10/31/2026#)
+        Earlier.DateRange = New DateRange(#1/1/2025#, #1/31/2025#)
         Assert.True(Earlier.Build())
-        Dim Ws As IWorksheet = Open("LaborDistribution").Builder.Worksheet
+        Dim V As ReportView = Open("LaborDistribution")
+        Assert.Equal(0.0, Beside(V.Builder.Worksheet, "Total Gross Payroll", 6))
+        V.Builder.DateRange = New DateRange(#10/1/2026#, #10/31/2026#)
+        AppHost.Run("view:RefreshReport")
+        Dim Ws As IWorksheet = V.Builder.Worksheet
         Assert.Equal("October 1 to October 31, 2026", Ws.Cells(Find(Ws, "Labor Distribution")(0) + 2, 1).Value)
         ' October 2026: direct 19,400 (7,440 + 840 + 4,600 + 1,840 + 2,160 + 2,520), indirect
         ' 14,160, unallowable 184; hours 402 + 226 + 4.

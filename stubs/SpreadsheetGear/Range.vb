@@ -4,6 +4,7 @@
 ' negative offsets included.
 
 Imports System.Globalization
+Imports System.Reflection
 Imports System.Text.RegularExpressions
 Imports ClosedXML.Excel
 
@@ -242,7 +243,13 @@ Namespace SpreadsheetGear
                 Try
                     Return ToObject(TopLeft.Value)
                 Catch ex As InvalidOperationException When ex.Message.Contains("cycle")
-                    ' A circular reference reads as 0, as in SpreadsheetGear and Excel.
+                    ' A circular reference reads as 0, as in SpreadsheetGear and Excel. ClosedXML
+                    ' leaves its calculation chain standing at the cycle, and the next
+                    ' recalculation fails once that cell is cleared: the chain is reset.
+                    Dim wb As Object = TopLeft.Worksheet.Workbook
+                    Dim engine As Object = wb.GetType().GetProperty("CalcEngine", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(wb)
+                    Dim chain As Object = engine.GetType().GetField("_chain", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(engine)
+                    chain.GetType().GetMethod("Reset", BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(chain, Nothing)
                     Return 0.0
                 End Try
             End Get
