@@ -447,7 +447,17 @@ Namespace Infragistics.Win.UltraWinTabControl
             LayoutPages()
             If page IsNot Nothing Then
                 For Each c As Control In _shared
-                    If c.Parent IsNot page AndAlso Not c.IsDisposed Then page.Controls.Add(c)
+                    If c.Parent IsNot page AndAlso Not c.IsDisposed Then
+                        ' A control anchored to the bottom or right keeps its distance from that
+                        ' edge of the page it comes from (the shared page has the designer's size).
+                        Dim from As Control = c.Parent
+                        Dim toBottom As Integer = If(from Is Nothing, 0, from.ClientSize.Height - c.Bottom)
+                        Dim toRight As Integer = If(from Is Nothing, 0, from.ClientSize.Width - c.Right)
+                        page.Controls.Add(c)
+                        If from IsNot Nothing AndAlso (c.Anchor And AnchorStyles.Bottom) <> 0 Then c.Top = page.ClientSize.Height - toBottom - c.Height
+                        If from IsNot Nothing AndAlso (c.Anchor And AnchorStyles.Right) <> 0 Then c.Left = page.ClientSize.Width - toRight - c.Width
+                        c.BringToFront()
+                    End If
                 Next
                 page.BringToFront()
             End If

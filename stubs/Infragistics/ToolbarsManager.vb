@@ -663,6 +663,18 @@ Namespace Infragistics.Win.UltraWinToolbars
                 End If
                 Return New ToolStripLabel()
             End If
+            Dim container As ControlContainerTool = TryCast(inst, ControlContainerTool)
+            If container IsNot Nothing AndAlso Not inMenu AndAlso container.Control IsNot Nothing Then
+                ' The tool's control stands in the toolbar after its caption, inside a panel of its
+                ' own: disposing a torn-down toolbar disposes that panel, and the rebuilt toolbar's
+                ' panel already holds the control.
+                r.Caption = New ToolStripLabel()
+                Dim holder As New Panel With {.Size = container.Control.Size}
+                container.Control.Location = Point.Empty
+                holder.Controls.Add(container.Control)
+                container.Control.Visible = True
+                Return New ToolStripControlHost(holder)
+            End If
             Dim item As ToolStripItem
             If inMenu Then
                 item = New ToolStripMenuItem()
