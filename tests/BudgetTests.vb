@@ -298,7 +298,10 @@ Public Class BudgetTests
             AppHost.Run("view:RefreshReport")
             Assert.Equal("N00024-25-C-4101", CStr(Rv.Builder.Workbook.Worksheets(0).Cells(3, 1).Value))
         Next
-        ' I25: view mode, freeze panes and refresh go to the selected report tab.
+        ' I25: export, view mode, freeze panes and refresh go to the selected report tab.
+        Dim Xlsx As String = StockDialogs.TempFile("job.xlsx")
+        StockDialogs.WithStockDialogs(Xlsx, Sub() AppHost.Run("view:ExportToExcel"))
+        Assert.Equal("N00024-25-C-4101", CStr(SpreadsheetGear.Factory.GetWorkbookSet().Workbooks.Open(Xlsx).Worksheets(0).Cells(3, 1).Value))
         AppHost.Run("view:SetViewMode?Mode=Worksheet")
         Assert.Equal(ViewModeEnum.Worksheet, CType(TabForm(View, "BudgetJobToActual"), BudgetReportView).ViewMode)
         AppHost.Run("view:SetViewMode?Mode=Report")
