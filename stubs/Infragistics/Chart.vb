@@ -549,7 +549,8 @@ Namespace Infragistics.Win.UltraWinChart
                     AddHit(hp, v, data.Labels(c), data.SeriesNames(s))
                     If showText AndAlso v <> 0 Then
                         Dim txt As String = FormatValue(v, valueFmt)
-                        Using sf As New StringFormat() With {.Alignment = StringAlignment.Center, .LineAlignment = StringAlignment.Far}
+                        ' The whole value shows even where it is wider than the space above its column.
+                        Using sf As New StringFormat(StringFormatFlags.NoClip Or StringFormatFlags.NoWrap) With {.Alignment = StringAlignment.Center, .LineAlignment = StringAlignment.Far}
                             g.DrawString(txt, Me.Font, Brushes.Black, New RectangleF(rc.X - 20, rc.Y - Me.Font.Height - 2, rc.Width + 40, Me.Font.Height + 2), sf)
                         End Using
                     End If
