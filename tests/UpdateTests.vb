@@ -44,8 +44,13 @@ Public Class UpdateTests
             Site.BeginErrorReadLine()
             Dim Ready As Boolean = AppHost.WaitFor(Function()
                                                        If Site.HasExited Then Return True
+                                                       ' A request the new site leaves unanswered is given up after two seconds and asked again.
+                                                       Dim Rq As HttpWebRequest = WebRequest.Create("http://localhost:18732/SiteCheck.txt")
+                                                       Rq.Timeout = 2000
                                                        Try
-                                                           Return New WebClient().DownloadString("http://localhost:18732/SiteCheck.txt").StartsWith("OK")
+                                                           Using Rs As WebResponse = Rq.GetResponse(), Rd As New StreamReader(Rs.GetResponseStream())
+                                                               Return Rd.ReadToEnd.StartsWith("OK")
+                                                           End Using
                                                        Catch ex As WebException
                                                            Return False
                                                        End Try
