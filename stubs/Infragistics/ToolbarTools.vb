@@ -567,25 +567,15 @@ Namespace Infragistics.Win.UltraWinToolbars
 
     Public Class PopupGalleryTool
         Inherits PopupToolBase
-        Private ReadOnly _items As New GalleryToolItemCollection()
-        Private ReadOnly _filters As New GalleryToolItemGroupFilterCollection()
         Public Sub New(key As String)
             MyBase.New(key)
         End Sub
         Public Property MinDropDownColumns As Integer
         Public Property MaxPreviewColumns As Integer
         Public Property ShowPreviewInRibbon As Boolean
-        Public ReadOnly Property Groups As New GalleryToolItemGroupCollection()
-        Public ReadOnly Property Items As GalleryToolItemCollection
-            Get
-                Return _items
-            End Get
-        End Property
-        Public ReadOnly Property GroupFilters As GalleryToolItemGroupFilterCollection
-            Get
-                Return _filters
-            End Get
-        End Property
+        Public ReadOnly Property Groups As New Collections.ObjectModel.Collection(Of GalleryToolItemGroup)()
+        Public ReadOnly Property Items As New Collections.ObjectModel.Collection(Of GalleryToolItem)()
+        Public ReadOnly Property GroupFilters As New Collections.ObjectModel.Collection(Of GalleryToolItemGroupFilter)()
     End Class
 
     ''' <summary>A tool whose drop-down hosts a form control (see the manager for the behaviour).</summary>
@@ -680,30 +670,6 @@ Namespace Infragistics.Win.UltraWinToolbars
         Public ReadOnly Property Key As String
         Public Property Text As String
         Public ReadOnly Property GroupKeys As String()
-    End Class
-
-    Public Class GalleryToolItemCollection
-        Inherits Collections.ObjectModel.Collection(Of GalleryToolItem)
-        Public Shadows Function Add(item As GalleryToolItem) As GalleryToolItem
-            MyBase.Add(item)
-            Return item
-        End Function
-    End Class
-
-    Public Class GalleryToolItemGroupCollection
-        Inherits Collections.ObjectModel.Collection(Of GalleryToolItemGroup)
-        Public Shadows Function Add(item As GalleryToolItemGroup) As GalleryToolItemGroup
-            MyBase.Add(item)
-            Return item
-        End Function
-    End Class
-
-    Public Class GalleryToolItemGroupFilterCollection
-        Inherits Collections.ObjectModel.Collection(Of GalleryToolItemGroupFilter)
-        Public Shadows Function Add(item As GalleryToolItemGroupFilter) As GalleryToolItemGroupFilter
-            MyBase.Add(item)
-            Return item
-        End Function
     End Class
 
     ' ---------------------------------------------------------------- collections

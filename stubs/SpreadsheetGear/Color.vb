@@ -92,31 +92,8 @@ Namespace SpreadsheetGear.Drawing
                 Return FromArgb(255, red, green, blue)
             End Function
             Public Shared Function FromArgb(alpha As Integer, red As Integer, green As Integer, blue As Integer) As Color
-                Return New Color(((alpha And 255) << 24) Or ((red And 255) << 16) Or ((green And 255) << 8) Or (blue And 255))
+                Return New Color(SpreadsheetGear.Color.FromArgb(alpha, red, green, blue).ToArgb())
             End Function
-            Public Shared Function FromArgb(argb As Integer) As Color
-                Return New Color(argb)
-            End Function
-            Public ReadOnly Property A As Byte
-                Get
-                    Return CByte((_argb >> 24) And 255)
-                End Get
-            End Property
-            Public ReadOnly Property R As Byte
-                Get
-                    Return CByte((_argb >> 16) And 255)
-                End Get
-            End Property
-            Public ReadOnly Property G As Byte
-                Get
-                    Return CByte((_argb >> 8) And 255)
-                End Get
-            End Property
-            Public ReadOnly Property B As Byte
-                Get
-                    Return CByte(_argb And 255)
-                End Get
-            End Property
             Public Function ToArgb() As Integer
                 Return _argb
             End Function
