@@ -157,16 +157,31 @@ Public Class RateModelTests
     <Fact>
     Public Sub AllocationUnitsTypedForAnAllocationCenterReachThePoolTheBaseGridAndTheFile()
         AppHost.Start()
-        Dim Center As CostPool = Pool(PoolTypeEnum.Overhead)
+        Dim Center As CostPool = Pool(PoolTypeEnum.Overhead), Fringe As CostPool = Pool(PoolTypeEnum.Fringe), GA As CostPool = Pool(PoolTypeEnum.GA)
         Center.PoolType = PoolTypeEnum.AllocationCenter
+        Fringe.PoolType = PoolTypeEnum.AllocationCenter
         Dim Ed As RateModelEditor = OpenEditor(Center)
         Dim Panel As PoolDetailPanel = Ctl(Of TabControl)(Ed, "tbcPools").SelectedTab.Controls(0)
         Assert.False(Ctl(Of ListView)(Panel, "lvBaseComponents").Visible)
         Ctl(Of TextBox)(Panel, "txtAllocationUnits").Text = "Square feet"
         Assert.Equal("Square feet", Center.AllocationUnits)
-        Assert.Equal("Square feet", Ctl(Of DataGridView)(Panel, "Grid").Columns(2).HeaderText)
+        Dim Grid As DataGridView = Ctl(Of DataGridView)(Panel, "Grid")
+        Assert.Equal("Square feet", Grid.Columns(2).HeaderText)
+        ' The base lists the indirect pools and other allocation centers, not the direct pool or itself; a value typed there is a base component.
+        Assert.Equal({Fringe.ShortName, GA.ShortName}, Grid.Rows.Cast(Of DataGridViewRow).Select(Function(R) CStr(R.Cells(1).Value)))
+        Grid.CurrentCell = Grid.Rows(1).Cells(2)
+        Grid.BeginEdit(True)
+        Grid.EditingControl.Text = "40"
+        Grid.EndEdit()
         AppHost.Run("view:FileSave")
-        Assert.Equal("Square feet", Reloaded().CostPools.Item(Center.id).AllocationUnits)
+        Dim Saved As CostPool = Reloaded().CostPools.Item(Center.id)
+        Assert.Equal("Square feet", Saved.AllocationUnits)
+        Dim Base As ValueBasedComponent = Saved.BaseComponents.Cast(Of ValueBasedComponent).Single
+        Assert.Equal({GA.id, "40"}, {Base.SourceId, CStr(Base.Value)})
+        ' An allocation center that already draws on this one is left out.
+        Fringe.BaseComponents.Add(New ValueBasedComponent With {.Source = Center, .Value = 1})
+        AllControls(Panel).OfType(Of AllocationCenterBaseEditor).Single.Pool = Center
+        Assert.Equal({GA.ShortName}, Grid.Rows.Cast(Of DataGridViewRow).Select(Function(R) CStr(R.Cells(1).Value)))
     End Sub
 
     <Fact>

@@ -82,7 +82,7 @@ Public Class AllocationCenterBaseEditor
         If OtherPool Is Pool Then Return False 'can't allocate to self
         If OtherPool.PoolClass = PoolClassEnum.Direct Then Return False 'no point in inflating direct pools
         If OtherPool.PoolClass = PoolClassEnum.Lump Then Return False 'Lump pools aren't allocated into.
-        If OtherPool.PoolClass = PoolClassEnum.Revenue Then Return True 'Revenue pools can accept allocations from all pools.
+        If OtherPool.PoolClass = PoolClassEnum.Indirect Then Return True 'Revenue pools can accept allocations from all pools.
         If OtherPool.PoolClass = PoolClassEnum.Base Then
             For Each bc As ValueBasedComponent In OtherPool.BaseComponents
                 ' Excluding a Base pool that already draws on this pool keeps two pools from each

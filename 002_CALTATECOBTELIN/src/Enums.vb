@@ -177,8 +177,8 @@ Public Enum PoolClassEnum As Integer
     Monetary = 6
     Hybrid = 7
     Revenue = 8
-    Lump = 9
-    Base = 10
+    Lump = Unallowable
+    Base = AllocationCenter
     Labor = 11
     Equipment = 12
     Expense = 13
