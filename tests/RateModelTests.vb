@@ -155,7 +155,7 @@ Public Class RateModelTests
     End Sub
 
     <Fact>
-    Public Sub AllocationUnitsTypedForAnAllocationCenterReachThePoolTheBaseGridAndTheFile()
+    Public Sub AllocationCenterUnitsAndBaseValuesReachTheFileWhenTheEditorIsLeft()
         AppHost.Start()
         Dim Center As CostPool = Pool(PoolTypeEnum.Overhead), Fringe As CostPool = Pool(PoolTypeEnum.Fringe), GA As CostPool = Pool(PoolTypeEnum.GA)
         Center.PoolType = PoolTypeEnum.AllocationCenter
@@ -173,7 +173,9 @@ Public Class RateModelTests
         Grid.BeginEdit(True)
         Grid.EditingControl.Text = "40"
         Grid.EndEdit()
-        AppHost.Run("view:FileSave")
+        ' Leaving the editor for another window saves the model.
+        AppHost.Run("EditContracts")
+        Application.DoEvents()
         Dim Saved As CostPool = Reloaded().CostPools.Item(Center.id)
         Assert.Equal("Square feet", Saved.AllocationUnits)
         Dim Base As ValueBasedComponent = Saved.BaseComponents.Cast(Of ValueBasedComponent).Single
