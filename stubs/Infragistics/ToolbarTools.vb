@@ -891,16 +891,10 @@ Namespace Infragistics.Win.UltraWinToolbars
     End Class
 
     Public Class ToolDropdownEventArgs
-        Inherits EventArgs
-        Private ReadOnly _tool As ToolBase
+        Inherits ToolEventArgs
         Public Sub New(tool As ToolBase)
-            _tool = tool
+            MyBase.New(tool)
         End Sub
-        Public ReadOnly Property Tool As ToolBase
-            Get
-                Return _tool
-            End Get
-        End Property
     End Class
 
     Public Class BeforeToolDropdownEventArgs
@@ -917,16 +911,10 @@ Namespace Infragistics.Win.UltraWinToolbars
     End Class
 
     Public Class AfterToolExitEditModeEventArgs
-        Inherits EventArgs
-        Private ReadOnly _tool As ToolBase
+        Inherits ToolEventArgs
         Public Sub New(tool As ToolBase)
-            _tool = tool
+            MyBase.New(tool)
         End Sub
-        Public ReadOnly Property Tool As ToolBase
-            Get
-                Return _tool
-            End Get
-        End Property
     End Class
 
 End Namespace
