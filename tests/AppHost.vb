@@ -143,7 +143,7 @@ Friend Module AppHost
                                            Failure = ex
                                            F.Close()
                                        End Try
-                                   ElseIf Answered.ContainsKey(F) AndAlso F.Visible AndAlso Now.Subtract(Answered(F)).TotalSeconds > 20 Then
+                                   ElseIf Answered.ContainsKey(F) AndAlso F.Modal AndAlso F.Visible AndAlso Now.Subtract(Answered(F)).TotalSeconds > 20 Then
                                        Answered.Remove(F)
                                        Failure = New Exception(F.GetType.Name & " was still open 20 s after its answer")
                                        F.Close()
