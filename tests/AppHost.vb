@@ -96,6 +96,8 @@ Friend Module AppHost
     End Sub
 
     Sub [Stop]()
+        ' Work the test queued (a page load, a render) runs now, not in the next test's wait.
+        Application.DoEvents()
         If Main IsNot Nothing Then
             For Each F As Form In Main.MdiChildren
                 F.Close()

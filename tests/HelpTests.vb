@@ -160,13 +160,13 @@ Public Class HelpTests
         Dim D As CommandDebugger = Application.OpenForms.OfType(Of CommandDebugger).Single
         Try
             Dim Box As TextBox = Ctl(Of TextBox)(D, "txtCommand"), History As ListBox = Ctl(Of ListBox)(D, "lstCommands")
-            For Each C As String In {"SetView?Name=BrowserView&Type=BrowserView&Title=Web&URL=http://localhost:18733/", "GoHome", "SetView?Name=BrowserView&Type=BrowserView&Title=Web&URL=http://localhost:18733/", ""}
+            For Each C As String In {"SetView?Name=BrowserView&Type=BrowserView&Title=Web&URL=about:blank", "GoHome", "SetView?Name=BrowserView&Type=BrowserView&Title=Web&URL=about:blank", ""}
                 Box.Text = C
                 Ctl(Of Button)(D, "cmdGo").PerformClick()
             Next
             Assert.Contains(AppHost.Main.MdiChildren, Function(F) TypeOf F Is BrowserView)
             Assert.Contains(AppHost.Main.MdiChildren, Function(F) TypeOf F Is HomeView)
-            Assert.Equal({"GoHome", "SetView?Name=BrowserView&Type=BrowserView&Title=Web&URL=http://localhost:18733/"}, History.Items.Cast(Of String).ToArray)
+            Assert.Equal({"GoHome", "SetView?Name=BrowserView&Type=BrowserView&Title=Web&URL=about:blank"}, History.Items.Cast(Of String).ToArray)
             History.SelectedIndex = 1
             AppHost.CallPrivate(D, "lstCommands_DoubleClick", History, EventArgs.Empty)
             Assert.Equal(History.Items(1), Box.Text)

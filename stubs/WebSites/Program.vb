@@ -87,6 +87,9 @@ Module Program
 
     Public Sub Reply(ctx As HttpListenerContext, status As Integer, contentType As String, body As Byte())
         ctx.Response.StatusCode = status
+        ' Each connection closes after its reply: a client keeps no idle connection to a site that is
+        ' stopped and started again (Mono can hang on one until the request times out).
+        ctx.Response.KeepAlive = False
         ctx.Response.ContentType = contentType
         ctx.Response.ContentLength64 = body.Length
         If ctx.Request.HttpMethod <> "HEAD" Then ctx.Response.OutputStream.Write(body, 0, body.Length)
