@@ -228,10 +228,11 @@ Public Class HelpTests
         Dim Report As String = Net.WebUtility.HtmlDecode(File.ReadAllText(Saved))
         For Each Line As String In {"Query for company name returned: " & Company.SelectSingleNode("//CompanyRet/CompanyName").InnerText,
                                     "Checking Cost Model File", AppHost.CompanyFile & ".CostModel.xml", "Tests completed with errors",
-                                    "Unable to verify that UAC is enabled.  If OBTELIN cannot connect to QuickBooks, please make sure UAC is enabled",
-                                    "Unable to determine supported TLS version, direct activation may be unavailable"}
+                                    "Unable to verify that UAC is enabled.  If OBTELIN cannot connect to QuickBooks, please make sure UAC is enabled"}
             Assert.Contains(Line, Report)
         Next
+        ' The TLS check asks an outside address: without a network it cannot tell.
+        Assert.True(Report.Contains("Unable to determine supported TLS version, direct activation may be unavailable") OrElse Report.Contains("TLS Version 1."))
         ' The company query and the model file's read and write pass (green); no red line among them.
         Dim QB As String = Report.Substring(Report.IndexOf("Testing QuickBooks Query"))
         QB = QB.Substring(0, QB.IndexOf("Checking TLS Support"))
