@@ -4,7 +4,7 @@
 # runs the program (inside xvfb-run when there is no display). Extra arguments go to the program.
 set -u
 cd "$(dirname "$0")"
-export LC_ALL=C.UTF-8 MONO_IOMAP=all
+export LC_ALL=en_US.UTF-8 MONO_IOMAP=all
 # Mono has no browser engine here: webkit makes Mono.WebBrowser load the stand-in mono-webkit.dll beside the program (stubs/WebBrowser).
 export MONO_BROWSER_ENGINE=webkit
 RUN="${OBTELIN_RUN:-$PWD/run}"
