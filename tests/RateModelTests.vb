@@ -1,5 +1,6 @@
 Imports System.IO
 Imports System.Reflection
+Imports System.Xml.Linq
 
 ''' <summary>
 ''' Answers the stock dialogs the jobs open (Mono's file dialogs and message boxes are forms).
@@ -184,6 +185,41 @@ Public Class RateModelTests
         Fringe.BaseComponents.Add(New ValueBasedComponent With {.Source = Center, .Value = 1})
         AllControls(Panel).OfType(Of AllocationCenterBaseEditor).Single.Pool = Center
         Assert.Equal({GA.ShortName}, Grid.Rows.Cast(Of DataGridViewRow).Select(Function(R) CStr(R.Cells(1).Value)))
+    End Sub
+
+    <Fact>
+    Public Sub AllocationCenterBaseEditKeepsItsCostsInItsPoolsAfterARestart()
+        AppHost.Start()
+        SetupTests.NewCompany()
+        Assert.Equal("Company setup completed successfully", SetupTests.RunWizard("Standard", Facilities:=True))
+        ' March 2026: 8,000 of facilities costs and 10,000 of direct labor.
+        Dim Company As XDocument = XDocument.Load(AppHost.CompanyFile)
+        Company.Root.Add(XElement.Parse("<Posting date=""2026-03-31"" type=""Bill"" name=""Landlord"" account=""Facilities"" amount=""8000.00""/>"),
+                         XElement.Parse("<Posting date=""2026-03-31"" type=""Paycheck"" name=""Jane Smith"" account=""Direct Costs:Direct Labor"" amount=""10000.00""/>"))
+        Company.Save(AppHost.CompanyFile)
+        File.SetLastWriteTimeUtc(AppHost.CompanyFile, Date.UtcNow.AddMinutes(2))
+        Services.Data.ClearAll()
+        Dim Overhead As CostPool = Pool(PoolTypeEnum.Overhead)
+        Dim Panel As PoolDetailPanel = Ctl(Of TabControl)(OpenEditor(Pool(PoolTypeEnum.AllocationCenter)), "tbcPools").SelectedTab.Controls(0)
+        ' Overhead's 4,000 square feet become 3,000; G&A keeps its 1,000.
+        Dim Grid As DataGridView = Ctl(Of DataGridView)(Panel, "Grid")
+        Grid.CurrentCell = Grid.Rows.Cast(Of DataGridViewRow).Single(Function(R) CStr(R.Cells(0).Value) = Overhead.id).Cells(2)
+        Grid.BeginEdit(True)
+        Grid.EditingControl.Text = "3000"
+        Grid.EndEdit()
+        AppHost.Run("EditContracts")
+        Dim Components As Func(Of CostModel, String()) = Function(M) M.CostPools.Cast(Of CostPool).SelectMany(Function(P) P.PoolComponents.Cast(Of CostComponent).Select(Function(C) P.id & ":" & C.id)).ToArray
+        Dim Before As String() = Components(Services.Model)
+        ' A restart reads the model from its file; every pool keeps its components.
+        Services.Model = Reloaded()
+        Services.Data.ClearAll()
+        Assert.Equal(Before, Components(Services.Model))
+        Services.Main.LastReportDate = New DateRange(#1/1/2026#, #11/30/2026#)
+        Dim Ws As SpreadsheetGear.IWorksheet = ReportTests.Open("IndirectRateSummary").Builder.Worksheet
+        Dim OH As Integer = ReportTests.Find(Ws, "Overhead")(0), GA As Integer = ReportTests.Find(Ws, "General and Administrative")(0)
+        Assert.Equal(6000.0, ReportTests.Beside(Ws, "Pool", 1, OH), 2)
+        Assert.Equal(0.6, ReportTests.Beside(Ws, "Rate", 1, OH), 6)
+        Assert.Equal(2000.0, ReportTests.Beside(Ws, "Pool", 1, GA), 2)
     End Sub
 
     <Fact>

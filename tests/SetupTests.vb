@@ -13,7 +13,7 @@ Public Class SetupTests
     ''' Turns the open company into a new QuickBooks company holding only its default payroll
     ''' accounts (the wizard's starting point), and reloads the model from it.
     ''' </summary>
-    Private Shared Sub NewCompany()
+    Friend Shared Sub NewCompany()
         File.WriteAllText(AppHost.CompanyFile, "<QBStubCompany>
   <CompanyRet><CompanyName>New Contractor LLC</CompanyName><FirstMonthFiscalYear>January</FirstMonthFiscalYear></CompanyRet>
   <PreferencesRet><AccountingPreferences><IsUsingAccountNumbers>true</IsUsingAccountNumbers></AccountingPreferences></PreferencesRet>
@@ -45,7 +45,7 @@ Public Class SetupTests
     ''' Runs DoCompanySetupWizard: picks Model (and Facilities), then for CUSTOM names Template, lets
     ''' Edit change the account tree, imports, and returns the last page's message.
     ''' </summary>
-    Private Shared Function RunWizard(Model As String, Optional Template As String = Nothing, Optional Edit As Action(Of CompanySetupWizard) = Nothing, Optional Facilities As Boolean = False) As String
+    Friend Shared Function RunWizard(Model As String, Optional Template As String = Nothing, Optional Edit As Action(Of CompanySetupWizard) = Nothing, Optional Facilities As Boolean = False) As String
         Dim Result As String = Nothing
         AppHost.WithDialog(Of CompanySetupWizard)(
             Sub(W)
