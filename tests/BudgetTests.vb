@@ -30,9 +30,9 @@ Public Class BudgetTests
 
     ''' <summary>
     ''' The sample company with the labor, payroll-tax and benefit accounts flagged and the pool
-    ''' bases set, saved as the setup screens leave the model; then a budget for 2027 created.
+    ''' bases set, saved as the setup screens leave the model; then a budget for the year created.
     ''' </summary>
-    Shared Function StartWithBudget() As BudgetView
+    Shared Function StartWithBudget(Optional Year As String = "2027") As BudgetView
         AppHost.Start()
         Acct("5010").ReportingCategory = ReportingCategoryFlags.DirectLabor
         Acct("6010").ReportingCategory = ReportingCategoryFlags.IndirectLabor
@@ -44,7 +44,7 @@ Public Class BudgetTests
             P.AddBaseComponentFrom(Acct(If(P.PoolType = PoolTypeEnum.GA, "5000", "5010")))
         Next
         Services.Model.Save()
-        Return Launch(Sub(D) Choose(D, "optNew", "2027"))
+        Return Launch(Sub(D) Choose(D, "optNew", Year))
     End Function
 
     ''' <summary>
@@ -270,17 +270,19 @@ Public Class BudgetTests
         Assert.Equal(57200.0, Amount(Row(Rates, "6510 · Rent")))
         Assert.Equal(64702.0, Amount(Row(Rates, "Total 6500 · Overhead")))
         Dim DirectLabor As Double = Row(Rates, "Total Base Components").OfType(Of Double).First
+        Dim FringeRate As Double = Row(Rates, "Labor and Fringe Rate").OfType(Of Double).First
         ' I20, I21: Tom Lee's 96 budgeted hours on N00024-25-C-4101 at his salary over 2,080 hours.
         Assert.Equal(96 * TomRate, Amount(Row(Report(View, "LaborDistribution"), "Tom Lee", ">", "5010 · Direct Labor", "N00024-25-C-4101")), 6)
         Assert.Equal(96 * TomRate, Amount(Row(Report(View, "BudgetEmployeeExpense"), "Tom Lee", ">", "5010 · Direct Labor", "N00024-25-C-4101")), 6)
         ' I17: every contract's budgeted direct labor adds up to the rate base.
         Assert.Equal(DirectLabor, Amount(Row(Report(View, "ContractCosts"), "5010 · Direct Labor")), 6)
-        ' I24: the burden rates by pool are the provisional rates; with the direct pool of the
-        ' budget's model typed Labor, as the rate model editor sets it, each job title gets its base rate.
-        View.Budget.Model.CostPools.Cast(Of CostPool).First(Function(P) P.PoolType = PoolTypeEnum.Direct).PoolType = PoolTypeEnum.Labor
+        ' I24: the burden rates by pool are the provisional rates; each job title of the direct
+        ' labor account gets its base rate and the burden of each pool on it.
         Dim Titles As BudgetReportView = Report(View, "HourlyCostByJobTitle")
-        Assert.Equal(Row(Rates, "Labor and Fringe Rate").OfType(Of Double).First, Row(Titles, "Job Title", "per hour").OfType(Of Double).First, 6)
-        Assert.Equal(TomRate, Row(Titles, "Program Manager").OfType(Of Double).First, 6)
+        Assert.Equal(FringeRate, Row(Titles, "Job Title", "per hour").OfType(Of Double).First, 6)
+        Dim Manager As Double() = Row(Titles, "Program Manager").OfType(Of Double).ToArray
+        Assert.Equal(TomRate, Manager(0), 6)
+        Assert.Equal(TomRate * FringeRate, Manager(1), 6)
         ' I22 with its dates: 2026 actual rent from the company against the budget.
         Dim Summary As BudgetReportView = Report(View, "BudgetAccountSummary")
         Summary.Builder.DateRange = New DateRange(#1/1/2026#, #12/31/2026#)
@@ -298,6 +300,11 @@ Public Class BudgetTests
             AppHost.Run("view:RefreshReport")
             Assert.Equal("N00024-25-C-4101", CStr(Rv.Builder.Workbook.Worksheets(0).Cells(3, 1).Value))
         Next
+        ' I18: each indirect pool at the rate the budget computes, on the job's budgeted labor.
+        Dim JobSummary As BudgetReportView = TabForm(View, "BudgetJobSummary")
+        Dim JobFringe As Double() = Row(JobSummary, "Labor and Fringe").OfType(Of Double).ToArray
+        Assert.Equal(FringeRate, JobFringe(0), 6)
+        Assert.Equal(FringeRate * Amount(Row(JobSummary, "Total Direct Labor")), JobFringe(1), 2)
         ' I25: export, view mode, freeze panes and refresh go to the selected report tab.
         Dim Xlsx As String = StockDialogs.TempFile("job.xlsx")
         StockDialogs.WithStockDialogs(Xlsx, Sub() AppHost.Run("view:ExportToExcel"))
@@ -306,6 +313,20 @@ Public Class BudgetTests
         Assert.Equal(ViewModeEnum.Worksheet, CType(TabForm(View, "BudgetJobToActual"), BudgetReportView).ViewMode)
         AppHost.Run("view:SetViewMode?Mode=Report")
         Assert.Equal(ViewModeEnum.Report, CType(TabForm(View, "BudgetJobToActual"), BudgetReportView).ViewMode)
+        Assert.Empty(AppHost.Errors)
+    End Sub
+
+    <Fact>
+    Public Sub BudgetVersusActualListsTheCompanysLaborHoursForTheJob()
+        ' I19 on a 2026 budget to 06/30/2026: the paychecks' hours on N00024-25-C-4101 beside the budget.
+        Dim View As BudgetView = StartWithBudget("2026")
+        Dim Rv As BudgetReportView = Report(View, "BudgetJobToActual")
+        Rv.Builder.SelectedJob = View.Budget.Model.Jobs.Flatten.First(Function(J) J.Name = "N00024-25-C-4101")
+        Rv.Builder.EndDate = #6/30/2026#
+        AppHost.Run("view:RefreshReport")
+        ' Actual hours: Jane Smith 120 h a month, Tom Lee 12 h, January to June.
+        Assert.Equal(720.0, Amount(Row(Rv, "Jane Smith"), 6))
+        Assert.Equal(72.0, Amount(Row(Rv, "Tom Lee"), 6))
         Assert.Empty(AppHost.Errors)
     End Sub
 

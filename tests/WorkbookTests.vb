@@ -134,6 +134,10 @@ Public Class WorkbookTests
         Assert.Equal(GL("General and Administrative", FY2026), CDbl(H.Cells(T, Cols.IndexOf("General and Administrative")).Value), 2)
         Dim H1 As IWorksheet = Sheet(Wb, "Sched H-1")
         Assert.Equal(GL("Direct Costs:Direct Labor", FY2026, "Navy:N00024-25-C-4101"), CDbl(H1.Cells(RowOf(H1, 1, "Cost Type"), 2).Value), 2)
+        ' Only accounts flagged B&P or R&D count as IR&D / B&P (the sample has none): the fringe pool
+        ' is claimed once, and the IR&D / B&P line of Schedule H-1 takes none of its base.
+        Assert.Equal(GL("Labor and Fringe", FY2026), CDbl(H.Cells(RowOf(H, 1, "Total Costs"), Cols.IndexOf("Labor and Fringe")).Value), 2)
+        Assert.Equal(0.0, CDbl(H1.Cells(RowOf(H1, 1, "IR&D / B&P"), 2).Value))
 
         ' The year end is remembered: a proposal opened again starts from it.
         View.Close()

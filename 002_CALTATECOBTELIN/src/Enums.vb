@@ -202,10 +202,10 @@ Public Enum PoolTypeEnum As Integer
     Corporate = 13
     Pass_Through_Final = 14
     UnitRate = 15
-    Labor = 16
     Allocation = AllocationCenter
     AllocationPool = AllocationCenter
     DirectCostPool = Direct
+    Labor = Direct
     GandA = GA
     General = GA
     Indirect = Overhead
@@ -223,7 +223,6 @@ Public Enum RateTypeEnum As Integer
     Budget = 2
     Budget_LE = 3
     Budget_Std = 4
-    Billing = 5
     Forcast = 6
     FullyBurdened = 7
     None = -1
@@ -231,6 +230,7 @@ Public Enum RateTypeEnum As Integer
     Generic = Actual
     QuoteRate = Actual
     Disbursement = Actual
+    Billing = Actual
 End Enum
 
 <Flags()>
@@ -266,7 +266,7 @@ Public Enum ReportingCategoryFlags As Integer
     NOTCAPI2 = 524288
     IRDLaborPlace = 1048576
     IRDLaborFringe = 2097152
-    IsEnabled = 4194304
+    IsEnabled = None
     NeedsRate = 8388608
     SalesTaxes = PayrollTax
     Equipment = 33554432
@@ -281,8 +281,8 @@ Public Enum ReportingCategoryFlags As Integer
     RD = ResearchAndDevelopment
     IRD = Indirect Or ResearchAndDevelopment
     DirectCost = Direct
-    DirectBP = Direct Or BidAndPropsal
-    DirectRD = Direct Or ResearchAndDevelopment
+    DirectBP = BidAndPropsal
+    DirectRD = ResearchAndDevelopment
     DirectMaterials = Direct Or Materials
     DirectSubcontractors = Direct Or SubcontractorExpenses
     DirectTravel = Direct Or Travel
