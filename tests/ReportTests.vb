@@ -161,7 +161,7 @@ Public Class ReportTests
     <Fact>
     Public Sub F6_LaborDistributionListsPayrollForTheChosenMonth()
         ' A range chosen once is kept for the rest of the run: an earlier build on January 2025,
-        ' a month without payroll, makes the window open on it with empty sections; October is
+        ' a month without payroll, makes the window open on it with empty sections; March is
         ' then chosen and the report rebuilt.
         Dim Earlier As New LaborDistributionReport
         Earlier.InitParameters()
@@ -169,15 +169,17 @@ Public Class ReportTests
         Assert.True(Earlier.Build())
         Dim V As ReportView = Open("LaborDistribution")
         Assert.Equal(0.0, Beside(V.Builder.Worksheet, "Total Gross Payroll", 6))
-        V.Builder.DateRange = New DateRange(#10/1/2026#, #10/31/2026#)
+        V.Builder.DateRange = New DateRange(#3/1/2026#, #3/31/2026#)
         AppHost.Run("view:RefreshReport")
         Dim Ws As IWorksheet = V.Builder.Worksheet
-        Assert.Equal("October 1 to October 31, 2026", Ws.Cells(Find(Ws, "Labor Distribution")(0) + 2, 1).Value)
-        ' October 2026: direct 19,400 (7,440 + 840 + 4,600 + 1,840 + 2,160 + 2,520), indirect
-        ' 14,160, unallowable 184; hours 402 + 226 + 4.
+        Assert.Equal("March 1 to March 31, 2026", Ws.Cells(Find(Ws, "Labor Distribution")(0) + 2, 1).Value)
+        ' March 2026: direct 19,400 (7,440 + 840 + 4,600 + 1,840 + 2,160 + 2,520), indirect
+        ' 14,840, no unallowable labor (its total refers to its own cell and reads 0); hours 402 + 238.
         Assert.Equal(19400.0, Beside(Ws, "Total Direct Labor", 6), 2)
-        Assert.Equal(632.0, Beside(Ws, "Total Gross Payroll", 5), 2)
-        Assert.Equal(33744.0, Beside(Ws, "Total Gross Payroll", 6), 2)
+        Assert.Equal(640.0, Beside(Ws, "Total Gross Payroll", 5), 2)
+        Assert.Equal(34240.0, Beside(Ws, "Total Gross Payroll", 6), 2)
+        Dim Total As Integer() = Find(Ws, "Total Gross Payroll")
+        Assert.Equal("34,240.00", Ws.Cells(Total(0), Total(1) + 6).Text.Trim)
     End Sub
 
     <Fact>

@@ -240,18 +240,7 @@ Namespace SpreadsheetGear
         ''' <summary>The top-left cell's value: Double, String, Boolean, Nothing, or an error text such as #DIV/0!.</summary>
         Public Property Value As Object
             Get
-                Try
-                    Return ToObject(TopLeft.Value)
-                Catch ex As InvalidOperationException When ex.Message.Contains("cycle")
-                    ' A circular reference reads as 0, as in SpreadsheetGear and Excel. ClosedXML
-                    ' leaves its calculation chain standing at the cycle, and the next
-                    ' recalculation fails once that cell is cleared: the chain is reset.
-                    Dim wb As Object = TopLeft.Worksheet.Workbook
-                    Dim engine As Object = wb.GetType().GetProperty("CalcEngine", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(wb)
-                    Dim chain As Object = engine.GetType().GetField("_chain", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(engine)
-                    chain.GetType().GetMethod("Reset", BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(chain, Nothing)
-                    Return 0.0
-                End Try
+                Return ToObject(Computed(TopLeft))
             End Get
             Set(v As Object)
                 Dim s As String = TryCast(v, String)
@@ -275,6 +264,29 @@ Namespace SpreadsheetGear
                 End If
             End Set
         End Property
+
+        ''' <summary>The cell's computed value. A cell in a circular reference reads 0, as in SpreadsheetGear
+        ''' and Excel, and the formulas that refer to it are computed with that 0.</summary>
+        Friend Shared Function Computed(c As IXLCell) As XLCellValue
+            Try
+                Return c.Value
+            Catch ex As InvalidOperationException When ex.Message.Contains("cycle")
+                ' ClosedXML stops at the cell of the cycle its message names: that cell takes 0 and
+                ' counts as calculated; its chain, left standing at the cycle and still marked as in
+                ' one (the next recalculation would fail at once), is reset, and the calculation goes on.
+                Dim m As Match = Regex.Match(ex.Message, "'\$(.*)'!\$([A-Z]+[0-9]+) is part of a cycle")
+                Dim cell As Object = c.Worksheet.Workbook.Worksheet(m.Groups(1).Value).Cell(m.Groups(2).Value)
+                cell.GetType().GetMethod("SetOnlyValue", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(cell, {CType(0.0, XLCellValue)})
+                Dim formula As Object = cell.GetType().GetProperty("Formula", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(cell)
+                formula.GetType().GetProperty("IsDirty", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(formula, False)
+                Dim wb As Object = c.Worksheet.Workbook
+                Dim engine As Object = wb.GetType().GetProperty("CalcEngine", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(wb)
+                Dim chain As Object = engine.GetType().GetField("_chain", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(engine)
+                chain.GetType().GetMethod("Reset", BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(chain, Nothing)
+                chain.GetType().GetProperty("IsCurrentInCycle", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(chain, False)
+                Return Computed(c)
+            End Try
+        End Function
 
         Friend Shared Function ToObject(v As XLCellValue) As Object
             Select Case v.Type
@@ -377,7 +389,7 @@ Namespace SpreadsheetGear
 
         Friend Shared Function CellText(c As IXLCell) As String
             Try
-                Dim v = c.Value
+                Dim v = Computed(c)
                 If v.IsError Then Return ErrorText(v.GetError())
                 Return c.GetFormattedString()
             Catch ex As Exception

@@ -93,7 +93,7 @@ Namespace SpreadsheetGear.Windows.Forms
                     cells(i, j) = c
                     Dim v As XLCellValue
                     Try
-                        v = c.Value
+                        v = IRange.Computed(c)
                     Catch
                         v = XLError.IncompatibleValue
                     End Try
