@@ -252,6 +252,33 @@ Public Class BudgetTests
         Assert.Empty(AppHost.Errors)
     End Sub
 
+    <Fact>
+    Public Sub HoursInANewPersonnelRowAreBudgetedAsHours()
+        Dim View As BudgetView = StartWithBudget()
+        ' I9: a new row in Bob Jones's direct labor grid, 400 hours on N00024-25-C-4101; the
+        ' budget closed and opened again.
+        AppHost.Run("view:OpenView?Name=Personnel")
+        Dim Emp As Form = TabForm(View, "Personnel")
+        Ctl(Of ListView)(Emp, "lv").Items.Cast(Of ListViewItem).First(Function(I) I.Text = "Bob Jones").Selected = True
+        Application.DoEvents()
+        Dim Grid As BudgetEntryGrid = Field(Emp, "_EntryGrid")
+        Dim Entry As DataRow = Grid.EntryTable.NewRow
+        Entry("JobId") = Services.Model.Jobs.Flatten.First(Function(J) J.Name = "N00024-25-C-4101").id
+        Entry("Quantity") = 400
+        Grid.EntryTable.Rows.Add(Entry)
+        View.Close()
+        View = Launch(Sub(D) Choose(D, "optExisting", Item:="Budget for 2027"))
+        ' I20 counts hours entries only; I21 shows the same hours and amount. Bob Jones's 2026
+        ' rate of 46.00 an hour, scaled to 2027, over 2,080 hours.
+        Dim BobRate As Double = 46.0 * Year2027Hours / 2080
+        For Each Name In {"LaborDistribution", "BudgetEmployeeExpense"}
+            Dim Cells As Object() = Row(Report(View, Name), "Bob Jones", ">", "5010 · Direct Labor", "N00024-25-C-4101")
+            Assert.Equal(400.0, Cells.OfType(Of Double).First)
+            Assert.Equal(400 * BobRate, Amount(Cells), 6)
+        Next
+        Assert.Empty(AppHost.Errors)
+    End Sub
+
     ''' <summary>
     ''' The amount in a report row's last filled cell (or the given column).
     ''' </summary>

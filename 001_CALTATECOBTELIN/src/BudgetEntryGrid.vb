@@ -582,7 +582,7 @@ Public Class BudgetEntryGrid
         e.Row("JobId") = Me.JobId
         e.Row("EmployeeId") = Me.EmployeeId
         e.Row("Excluded") = 0
-        e.Row("Unit") = 0
+        e.Row("Unit") = Me.Unit
         e.Row("Quantity") = Me.Quantity
         e.Row("Rate") = Me.Rate
         e.Row("Description") = Me.Description
