@@ -83,6 +83,42 @@ Public Class SetupTests
     End Sub
 
     <Fact>
+    Public Sub BuiltInTemplateTakesContractEstimatesIntoTheCostSummary()
+        AppHost.Start()
+        ' The sample company already has accounts of three of the template's names: they are renamed.
+        Assert.Equal("Company setup completed successfully", RunWizard("Standard", Edit:=Sub(W)
+                                                                                              For Each Name As String In {"Direct Costs", "Overhead", "General and Administrative"}
+                                                                                                  Ctl(Of TreeView)(W, "tvAccounts").SelectedNode = Node(W, Name)
+                                                                                                  Ctl(Of TextBox)(W, "txtAccountName").Text = "Contract " & Name
+                                                                                              Next
+                                                                                          End Sub))
+        ' Direct labor is marked for the labor rate worksheet (F12).
+        Assert.Empty(ReportTests.Alerts(Sub() ReportTests.Open("LaborRateWorksheet")))
+        Dim Job As Job = Services.Model.FindJobByFullName("Navy:N00024-25-C-4101")
+        Dim Labor As Account = Services.Model.Accounts.Flatten.Single(Function(A) A.FullName = "Contract Direct Costs:Direct Labor")
+        AppHost.Run("EditContracts")
+        Dim V As ContractView = AppHost.Main.GetMDIChild("ContractView")
+        Dim Lv As ListView = Ctl(Of ListView)(V, "lv")
+        Lv.Items(0).Selected = False
+        Lv.Items.Cast(Of ListViewItem).First(Function(I) I.Tag Is Job).Selected = True
+        Ctl(Of RadioButton)(V, "RadioButton1").PerformClick()
+        AllControls(Ctl(Of Panel)(V, "pnlDirectCosts")).OfType(Of TextBox).Single(Function(T) CStr(T.Tag) = Labor.id).Text = "120,000"
+        V.ValidateChildren()
+        AppHost.Run("view:FileSave")
+
+        ' After a restart the cost summary (F10) reads the estimate back as the Budget amount.
+        Services.Data.ClearAll()
+        Services.Model = New CostModel
+        Services.Model.Load()
+        Dim R As ReportView = ReportTests.Open("ContractStatusCPFF")
+        R.Builder.SelectedJob = Services.Model.FindJobByFullName("Navy:N00024-25-C-4101")
+        Dim Ws = R.Builder.Worksheet, From As Integer = ReportTests.Find(Ws, "5000 · Contract Direct Costs")(0)
+        Assert.Equal(120000.0, CDbl(Ws.Cells(ReportTests.Find(Ws, "5010 · Direct Labor", From)(0), ReportTests.Find(Ws, "Budget")(1) + 1).Value))
+        Assert.Equal(120000.0 - ReportTests.Fig(Ws, "5010 · Direct Labor", "ITD", From), ReportTests.Fig(Ws, "5010 · Direct Labor", "Balance", From))
+        Assert.Empty(AppHost.Errors)
+    End Sub
+
+    <Fact>
     Public Sub SavedCompanyTemplateSetsUpANewCompany()
         AppHost.Start()
         Dim Template As String = TempFile("CompanyTemplate.xml"), Suggested As New List(Of String)
