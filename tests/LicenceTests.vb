@@ -164,6 +164,19 @@ Public Class LicenceTests
     End Sub
 
     <Fact>
+    Public Sub EachLoadGivesItsOwnReason()
+        AppHost.Start()
+        Dim lm As New LicenseManager
+        Assert.Equal(LicenseManager.StatusEnum.TrialNotAllowed, lm.Load)
+        Assert.Equal("This company file holds no OBTELIN activation.", lm.LastErrorMessage)
+        ' A licence file the service refused has that refusal alone, not the reason left from before.
+        Dim Refused As String = Path.Combine(Path.GetDirectoryName(AppHost.CompanyFile), "refused.xml")
+        File.WriteAllText(Refused, "<Error Message=""Key not recognised"" />")
+        Assert.Equal(LicenseManager.StatusEnum.LicenseCheckFailed, lm.LoadFile(Refused))
+        Assert.Equal({"Key not recognised", ""}, {lm.ResponseMessage, lm.LastErrorMessage})
+    End Sub
+
+    <Fact>
     Public Sub ClearingRemovesTheStoredLicenceData()
         AppHost.Start()
         Store(10, 365, Company:="Another Company Inc")

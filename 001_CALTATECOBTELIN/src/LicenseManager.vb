@@ -118,6 +118,7 @@ Public Class LicenseManager
     Public Function LoadDocument(ByVal Doc As XmlDocument) As StatusEnum
         _ResponseStatus = ""
         _ResponseMessage = ""
+        _LastErrorMessage = ""
         If Doc Is Nothing OrElse Doc.DocumentElement Is Nothing Then
             _LastErrorMessage = "The activation reply is empty."
             Return StatusEnum.LicenseCheckFailed
@@ -162,24 +163,26 @@ Public Class LicenseManager
 
     ''' <summary>
     ''' No licence, an expired one (MaxDays of zero or less never expires) and a company licence
-    ''' for another company are not OK. A message is set when the reply gave none.
+    ''' for another company are not OK. LastErrorMessage gives the reason, and so does the message
+    ''' when the reply gave none.
     ''' </summary>
     Private Function CheckLicense() As StatusEnum
         Dim Status As StatusEnum = StatusEnum.OK
         If _License Is Nothing Then
             Status = StatusEnum.TrialNotAllowed
-            If String.IsNullOrEmpty(_ResponseMessage) Then _ResponseMessage = "This company file holds no OBTELIN activation."
+            _LastErrorMessage = "This company file holds no OBTELIN activation."
         ElseIf String.Compare(_License.ProductName, "OBTELIN", True) <> 0 OrElse Not SystemKeyGenerator.Matches(_License.SystemKey) Then
             Status = StatusEnum.TrialNotAllowed
-            If String.IsNullOrEmpty(_ResponseMessage) Then _ResponseMessage = "The OBTELIN activation in this company file is for another product or computer."
+            _LastErrorMessage = "The OBTELIN activation in this company file is for another product or computer."
         ElseIf Now > _License.ExpirationDate Then
             Status = StatusEnum.TrialExpired
-            If String.IsNullOrEmpty(_ResponseMessage) Then _ResponseMessage = "The OBTELIN license has expired."
+            _LastErrorMessage = "The OBTELIN license has expired."
         ElseIf _License.IsPerCompany AndAlso
                String.Compare(_License.CompanyName, Services.Model.Company.Name, True) <> 0 Then
             Status = StatusEnum.WrongCompany
-            If String.IsNullOrEmpty(_ResponseMessage) Then _ResponseMessage = "The OBTELIN license is for another company."
+            _LastErrorMessage = "The OBTELIN license is for another company."
         End If
+        If Status <> StatusEnum.OK AndAlso String.IsNullOrEmpty(_ResponseMessage) Then _ResponseMessage = _LastErrorMessage
         Return Status
     End Function
 
