@@ -154,6 +154,23 @@ Public Class HelpTests
     End Sub
 
     <Fact>
+    Public Sub BrowserViewTakesThePageTitleAndShowsAPageThatFailed()
+        UpdateTests.StartSite(Path.GetTempPath, Nothing)
+        Try
+            AppHost.Start()
+            AppHost.Run("SetView?Name=Browser&Type=BrowserView&URL=http://localhost:18733/help/rates.htm")
+            Dim V As BrowserView = AppHost.Main.MdiChildren.OfType(Of BrowserView).Single
+            Assert.True(AppHost.WaitFor(Function() V.Text = "Indirect Rates"))
+            AppHost.Run("SetView?Name=Browser&URL=http://localhost:18733/help/missing.htm")
+            Assert.True(AppHost.WaitFor(Function() V.Text = "Cannot display the page"))
+            Assert.Contains("(404) Not Found", Ctl(Of WebBrowser)(V, "wb").Controls.OfType(Of TextBox).Single.Text)
+            Assert.Empty(AppHost.Errors)
+        Finally
+            UpdateTests.StopSite()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub CommandDebuggerRunsTypedCommandsAndKeepsAHistory()
         AppHost.Start()
         AppHost.Run("CommandDebugger")

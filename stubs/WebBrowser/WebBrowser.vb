@@ -105,6 +105,14 @@ Namespace Mono.WebKit
             If Started.Cancel Then Return
             RaiseEvent ProgressChanged(Me, New ProgressChangedEventArgs(0, 100))
             Doc = New Document(Me, Address, Fetch(Address))
+            ' Mono's WebBrowser reads DocumentTitle from the document it makes once the page is ready, which it
+            ' marks only at LoadFinished, so its Navigated handlers saw no title; a real engine has the page's
+            ' title when it commits the page, so the committed page is marked ready for it here.
+            Dim Browser = TryCast(Host, Global.System.Windows.Forms.WebBrowser)
+            If Browser IsNot Nothing Then
+                GetType(WebBrowserBase).GetField("documentReady", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(Browser, True)
+                Browser.Document.GetType()
+            End If
             RaiseEvent LoadCommited(Me, New LoadCommitedEventArgs(Address))
             RaiseEvent ProgressChanged(Me, New ProgressChangedEventArgs(100, 100))
             RenderNow()
@@ -128,7 +136,7 @@ Namespace Mono.WebKit
                     Dim FilePath = If(U IsNot Nothing AndAlso U.IsFile, U.LocalPath, Address)
                     Text = File.ReadAllText(FilePath)
                 End If
-            Catch ex As Exception
+            Catch ex As Global.System.Exception
                 Return "<html><head><title>Cannot display the page</title></head><body><h1>Cannot display the page</h1><p>" &
                     WebUtility.HtmlEncode(Address) & "</p><p>" & WebUtility.HtmlEncode(ex.Message) & "</p></body></html>"
             End Try
