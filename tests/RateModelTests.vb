@@ -192,9 +192,11 @@ Public Class RateModelTests
         AppHost.Start()
         SetupTests.NewCompany()
         Assert.Equal("Company setup completed successfully", SetupTests.RunWizard("Standard", Facilities:=True))
-        ' March 2026: 8,000 of facilities costs and 10,000 of direct labor.
+        ' March 2026: 8,000 of facilities costs, 1,000 of utilities (a subaccount of Overhead's account,
+        ' counted once) and 10,000 of direct labor.
         Dim Company As XDocument = XDocument.Load(AppHost.CompanyFile)
         Company.Root.Add(XElement.Parse("<Posting date=""2026-03-31"" type=""Bill"" name=""Landlord"" account=""Facilities"" amount=""8000.00""/>"),
+                         XElement.Parse("<Posting date=""2026-03-31"" type=""Bill"" name=""Power Co"" account=""Overhead:Utilities"" amount=""1000.00""/>"),
                          XElement.Parse("<Posting date=""2026-03-31"" type=""Paycheck"" name=""Jane Smith"" account=""Direct Costs:Direct Labor"" amount=""10000.00""/>"))
         Company.Save(AppHost.CompanyFile)
         File.SetLastWriteTimeUtc(AppHost.CompanyFile, Date.UtcNow.AddMinutes(2))
@@ -217,8 +219,8 @@ Public Class RateModelTests
         Services.Main.LastReportDate = New DateRange(#1/1/2026#, #11/30/2026#)
         Dim Ws As SpreadsheetGear.IWorksheet = ReportTests.Open("IndirectRateSummary").Builder.Worksheet
         Dim OH As Integer = ReportTests.Find(Ws, "Overhead")(0), GA As Integer = ReportTests.Find(Ws, "General and Administrative")(0)
-        Assert.Equal(6000.0, ReportTests.Beside(Ws, "Pool", 1, OH), 2)
-        Assert.Equal(0.6, ReportTests.Beside(Ws, "Rate", 1, OH), 6)
+        Assert.Equal(7000.0, ReportTests.Beside(Ws, "Pool", 1, OH), 2)
+        Assert.Equal(0.7, ReportTests.Beside(Ws, "Rate", 1, OH), 6)
         Assert.Equal(2000.0, ReportTests.Beside(Ws, "Pool", 1, GA), 2)
     End Sub
 

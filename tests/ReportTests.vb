@@ -32,13 +32,12 @@ Public Class ReportTests
     End Function
 
     ''' <summary>
-    ''' The setup the reports rest on, as the Setup screens leave it: labor accounts flagged
-    ''' (direct labor also on contract status and the labor rate worksheet), pool bases, two
-    ''' contracts' data; January to November 2026 as the report dates.
+    ''' The setup the reports rest on, as the Setup screens leave it: labor accounts flagged, pool
+    ''' bases, two contracts' data; January to November 2026 as the report dates.
     ''' </summary>
     Friend Shared Sub SetUpModel()
-        Acct("5010").ReportingCategory = ReportingCategoryFlags.DirectLabor Or ReportingCategoryFlags.ODC Or ReportingCategoryFlags.ProposedDirectLabor
-        Acct("5040").ReportingCategory = ReportingCategoryFlags.DirectTravel Or ReportingCategoryFlags.ODC
+        Acct("5010").ReportingCategory = ReportingCategoryFlags.DirectLabor
+        Acct("5040").ReportingCategory = ReportingCategoryFlags.DirectTravel
         Acct("6010").ReportingCategory = ReportingCategoryFlags.IndirectLabor Or ReportingCategoryFlags.IRDLaborPlace
         Acct("6030").ReportingCategory = ReportingCategoryFlags.UnallowableLabor
         For Each P As CostPool In Services.Model.CostPools

@@ -260,7 +260,6 @@ Public Enum ReportingCategoryFlags As Integer
     CostPoolLabor = 2
     CostPoolRate = 4
     ThirdLevel = 32768
-    ProposedDirectLabor = 65536
     Salary = 131072
     NOTCAPI = 262144
     NOTCAPI2 = 524288
@@ -292,7 +291,8 @@ Public Enum ReportingCategoryFlags As Integer
     Subcontract = SubcontractorExpenses
     Subcontractor = SubcontractorExpenses
     Subcontracts = SubcontractorExpenses
-    OtherDirectCosts = ODC
+    OtherDirectCosts = Direct
+    ProposedDirectLabor = Direct
     IsLabor = Labor
     LaborCategories = Labor
     LaborMask = Labor
