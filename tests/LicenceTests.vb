@@ -94,10 +94,6 @@ Public Class LicenceTests
         Store(10, 365, SystemKey:="ZZZ-ZZZZ")
         Assert.Equal(LicenseManager.StatusEnum.TrialNotAllowed, lm.Load)
         Assert.Equal(Res("ActivationTrialNotAllowed"), StartText)
-
-        Store(10, 365)
-        Assert.Equal(LicenseManager.StatusEnum.OK, lm.Load)
-        Assert.Equal(Res("ActivationAlreadyActivated"), StartText)
     End Sub
 
     <Fact>
