@@ -92,7 +92,7 @@ Public Class SetupTests
                                                                                                   Ctl(Of TextBox)(W, "txtAccountName").Text = "Contract " & Name
                                                                                               Next
                                                                                           End Sub))
-        ' Direct labor is marked for the labor rate worksheet (F12).
+        ' The labor rate worksheet (F12) finds the template's direct labor.
         Assert.Empty(ReportTests.Alerts(Sub() ReportTests.Open("LaborRateWorksheet")))
         Dim Job As Job = Services.Model.FindJobByFullName("Navy:N00024-25-C-4101")
         Dim Labor As Account = Services.Model.Accounts.Flatten.Single(Function(A) A.FullName = "Contract Direct Costs:Direct Labor")
@@ -102,8 +102,11 @@ Public Class SetupTests
         Lv.Items(0).Selected = False
         Lv.Items.Cast(Of ListViewItem).First(Function(I) I.Tag Is Job).Selected = True
         Ctl(Of RadioButton)(V, "RadioButton1").PerformClick()
-        AllControls(Ctl(Of Panel)(V, "pnlDirectCosts")).OfType(Of TextBox).Single(Function(T) CStr(T.Tag) = Labor.id).Text = "120,000"
+        Dim Estimate As TextBox = AllControls(Ctl(Of Panel)(V, "pnlDirectCosts")).OfType(Of TextBox).Single(Function(T) CStr(T.Tag) = Labor.id)
+        Estimate.Text = "120,000"
         V.ValidateChildren()
+        ' In the users' culture (en-US, as start.sh runs it).
+        Assert.Equal("$120,000.00", Estimate.Text)
         AppHost.Run("view:FileSave")
 
         ' After a restart the cost summary (F10) reads the estimate back as the Budget amount.

@@ -56,7 +56,7 @@ Namespace Mono.WebKit
                 Return New ReturnMessage(Result, Nothing, 0, CallMsg.LogicalCallContext, CallMsg)
             Catch ex As TargetInvocationException
                 Return New ReturnMessage(ex.InnerException, CallMsg)
-            Catch ex As Exception
+            Catch ex As Global.System.Exception
                 Return New ReturnMessage(ex, CallMsg)
             End Try
         End Function

@@ -58,7 +58,7 @@ Namespace Mono.WebKit
                     .BackColor = Drawing.Color.White, .Dock = DockStyle.Fill, .TabStop = False}
                 Try
                     Host.Controls.Add(View)
-                Catch ex As Exception
+                Catch ex As Global.System.Exception
                     View = Nothing
                 End Try
             End If
@@ -147,7 +147,7 @@ Namespace Mono.WebKit
             If Not IsHtml AndAlso (Kind.Contains("xml") OrElse Lower.EndsWith(".xml") OrElse Head.StartsWith("<?xml")) Then
                 Try
                     Text = Xml.Linq.XDocument.Parse(Text).ToString
-                Catch ex As Exception
+                Catch ex As Global.System.Exception
                 End Try
                 Return "<html><head><title>" & WebUtility.HtmlEncode(Path.GetFileName(Address)) & "</title></head><body><pre>" & WebUtility.HtmlEncode(Text) & "</pre></body></html>"
             End If
