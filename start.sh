@@ -4,7 +4,9 @@
 # runs the program (inside xvfb-run when there is no display). Extra arguments go to the program.
 set -u
 cd "$(dirname "$0")"
-export LC_ALL=en_US.UTF-8 MONO_IOMAP=all
+# US English, the culture of the program's users: Mono has it without a system locale, of which
+# bash warns when there is none.
+export LC_ALL=en_US.UTF-8 MONO_IOMAP=all 2>/dev/null
 # Mono has no browser engine here: webkit makes Mono.WebBrowser load the stand-in mono-webkit.dll beside the program (stubs/WebBrowser).
 export MONO_BROWSER_ENGINE=webkit
 RUN="${OBTELIN_RUN:-$PWD/run}"
