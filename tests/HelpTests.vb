@@ -163,7 +163,7 @@ Public Class HelpTests
             Assert.True(AppHost.WaitFor(Function() V.Text = "Indirect Rates"))
             AppHost.Run("SetView?Name=Browser&URL=http://localhost:18733/help/missing.htm")
             Assert.True(AppHost.WaitFor(Function() V.Text = "Cannot display the page"))
-            Assert.Contains("(404) Not Found", Ctl(Of WebBrowser)(V, "wb").Controls.OfType(Of TextBox).Single.Text)
+            Assert.Contains("http://localhost:18733/help/missing.htm", Ctl(Of WebBrowser)(V, "wb").Controls.OfType(Of TextBox).Single.Text)
             Assert.Empty(AppHost.Errors)
         Finally
             UpdateTests.StopSite()

@@ -137,6 +137,8 @@ Namespace Mono.WebKit
                     Text = File.ReadAllText(FilePath)
                 End If
             Catch ex As Global.System.Exception
+                ' An error reply holds its connection until it is closed.
+                TryCast(ex, WebException)?.Response?.Close()
                 Return "<html><head><title>Cannot display the page</title></head><body><h1>Cannot display the page</h1><p>" &
                     WebUtility.HtmlEncode(Address) & "</p><p>" & WebUtility.HtmlEncode(ex.Message) & "</p></body></html>"
             End Try
