@@ -94,6 +94,7 @@ Public Class LicenceTests
         Store(10, 365, SystemKey:="ZZZ-ZZZZ")
         Assert.Equal(LicenseManager.StatusEnum.TrialNotAllowed, lm.Load)
         Assert.Equal(Res("ActivationTrialNotAllowed"), StartText)
+        Assert.Equal("The OBTELIN activation in this company file is for another product or computer.", lm.LastErrorMessage)
     End Sub
 
     <Fact>
