@@ -96,12 +96,7 @@ Public Class SetupTests
         Assert.Empty(ReportTests.Alerts(Sub() ReportTests.Open("LaborRateWorksheet")))
         Dim Job As Job = Services.Model.FindJobByFullName("Navy:N00024-25-C-4101")
         Dim Labor As Account = Services.Model.Accounts.Flatten.Single(Function(A) A.FullName = "Contract Direct Costs:Direct Labor")
-        AppHost.Run("EditContracts")
-        Dim V As ContractView = AppHost.Main.GetMDIChild("ContractView")
-        Dim Lv As ListView = Ctl(Of ListView)(V, "lv")
-        Lv.Items(0).Selected = False
-        Lv.Items.Cast(Of ListViewItem).First(Function(I) I.Tag Is Job).Selected = True
-        Ctl(Of RadioButton)(V, "RadioButton1").PerformClick()
+        Dim V As ContractView = OpenContract(Job)
         Dim Estimate As TextBox = AllControls(Ctl(Of Panel)(V, "pnlDirectCosts")).OfType(Of TextBox).Single(Function(T) CStr(T.Tag) = Labor.id)
         Estimate.Text = "120,000"
         V.ValidateChildren()
@@ -268,6 +263,19 @@ Public Class SetupTests
         Return Lv.Items.Cast(Of ListViewItem).Select(Function(I) I.Text.Trim).ToList
     End Function
 
+    ''' <summary>
+    ''' Contract Information with the job selected and typed cost type, as a user picks them.
+    ''' </summary>
+    Private Shared Function OpenContract(Job As Job) As ContractView
+        AppHost.Run("EditContracts")
+        Dim V As ContractView = AppHost.Main.GetMDIChild("ContractView")
+        Dim Lv As ListView = Ctl(Of ListView)(V, "lv")
+        Lv.Items(0).Selected = False
+        Lv.Items.Cast(Of ListViewItem).First(Function(I) I.Tag Is Job).Selected = True
+        Ctl(Of RadioButton)(V, "RadioButton1").PerformClick()
+        Return V
+    End Function
+
     <Fact>
     Public Sub ContractViewEditsAJobsContractFiltersSearchesAndSaves()
         AppHost.Start()
@@ -275,12 +283,8 @@ Public Class SetupTests
         Dim Travel As Account = RateModelTests.Acct("Direct Costs:Travel")
         RateModelTests.Acct("Direct Costs").ReportingCategory = ReportingCategoryFlags.Direct
         Travel.ReportingCategory = ReportingCategoryFlags.Direct Or ReportingCategoryFlags.Travel
-        AppHost.Run("EditContracts")
-        Dim V As ContractView = AppHost.Main.GetMDIChild("ContractView")
+        Dim V As ContractView = OpenContract(Job)
         Dim Lv As ListView = Ctl(Of ListView)(V, "lv")
-        Lv.Items(0).Selected = False
-        Lv.Items.Cast(Of ListViewItem).First(Function(I) I.Tag Is Job).Selected = True
-        Ctl(Of RadioButton)(V, "RadioButton1").PerformClick()
         For Each Field As String() In {({"txtContractNumber", "N00024-25-C-4101"}), ({"txtJobNumber", "J-7"}), ({"txtFunded", "$1,250,000.50"}), ({"txtCeiling", "2000000"}), ({"txtInceptionDate", "01/15/2026"}), ({"txtExpirationDate", "someday"})}
             Ctl(Of TextBox)(V, Field(0)).Text = Field(1)
         Next

@@ -107,7 +107,8 @@ Namespace Mono.WebKit
             Doc = New Document(Me, Address, Fetch(Address))
             ' Mono's WebBrowser reads DocumentTitle from the document it makes once the page is ready, which it
             ' marks only at LoadFinished, so its Navigated handlers saw no title; a real engine has the page's
-            ' title when it commits the page, so the committed page is marked ready for it here.
+            ' title when it commits the page, so the committed page is marked ready for it here and its document
+            ' made (Document's getter makes it).
             Dim Browser = TryCast(Host, Global.System.Windows.Forms.WebBrowser)
             If Browser IsNot Nothing Then
                 GetType(WebBrowserBase).GetField("documentReady", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(Browser, True)
