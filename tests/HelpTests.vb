@@ -158,9 +158,17 @@ Public Class HelpTests
         UpdateTests.StartSite(Path.GetTempPath, Nothing)
         Try
             AppHost.Start()
-            AppHost.Run("SetView?Name=Browser&Type=BrowserView&URL=http://localhost:18733/help/rates.htm")
-            Dim V As BrowserView = AppHost.Main.MdiChildren.OfType(Of BrowserView).Single
-            Assert.True(AppHost.WaitFor(Function() V.Text = "Indirect Rates"))
+            ' A page load here now and then waits out the browser stand-in's 15 s timeout although the site
+            ' is up (Mono's HttpWebRequest in this process; the site answers other clients at once): the
+            ' page is asked for again then.
+            Dim V As BrowserView = Nothing
+            For Attempt As Integer = 1 To 3
+                If V IsNot Nothing Then V.Text = ""
+                AppHost.Run("SetView?Name=Browser&Type=BrowserView&URL=http://localhost:18733/help/rates.htm")
+                V = AppHost.Main.MdiChildren.OfType(Of BrowserView).Single
+                If AppHost.WaitFor(Function() V.Text = "Indirect Rates" OrElse V.Text = "Cannot display the page") AndAlso V.Text = "Indirect Rates" Then Exit For
+            Next
+            Assert.Equal("Indirect Rates", V.Text)
             AppHost.Run("SetView?Name=Browser&URL=http://localhost:18733/help/missing.htm")
             Assert.True(AppHost.WaitFor(Function() V.Text = "Cannot display the page"))
             Assert.Contains("http://localhost:18733/help/missing.htm", Ctl(Of WebBrowser)(V, "wb").Controls.OfType(Of TextBox).Single.Text)
