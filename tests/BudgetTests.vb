@@ -252,20 +252,52 @@ Public Class BudgetTests
         Assert.Empty(AppHost.Errors)
     End Sub
 
+    ''' <summary>
+    ''' Clicks a cell of a grid as the mouse does, the grid scrolled back to its first column when
+    ''' that cell is out of sight.
+    ''' </summary>
+    Shared Sub ClickCell(Dgv As DataGridView, Col As String, RowIndex As Integer)
+        Dim Index As Integer = Dgv.Columns(Col).Index
+        If Dgv.GetCellDisplayRectangle(Index, RowIndex, False).Width = 0 Then
+            Dim Bar As HScrollBar = Dgv.Controls.OfType(Of HScrollBar).First
+            Bar.Value = 0
+            GetType(DataGridView).GetMethod("OnHScrollBarScroll", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Dgv, {Bar, New ScrollEventArgs(ScrollEventType.ThumbPosition, 0)})
+        End If
+        Dim Rect As Rectangle = Dgv.GetCellDisplayRectangle(Index, RowIndex, False)
+        Dim Click As New MouseEventArgs(MouseButtons.Left, 1, Rect.X + Rect.Width \ 2, Rect.Y + Rect.Height \ 2, 0)
+        For Each Name In {"OnMouseDown", "OnMouseUp"}
+            GetType(DataGridView).GetMethod(Name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Dgv, {Click})
+        Next
+        Application.DoEvents()
+    End Sub
+
     <Fact>
     Public Sub HoursInANewPersonnelRowAreBudgetedAsHours()
         Dim View As BudgetView = StartWithBudget()
-        ' I9: a new row in Bob Jones's direct labor grid, 400 hours on N00024-25-C-4101; the
-        ' budget closed and opened again.
+        ' I9: Bob Jones's direct labor grid. A click into its blank last row and away adds nothing;
+        ' 400 hours, then the contract N00024-25-C-4101, then a description typed into that row make
+        ' one entry. The budget is closed and opened again.
         AppHost.Run("view:OpenView?Name=Personnel")
         Dim Emp As Form = TabForm(View, "Personnel")
         Ctl(Of ListView)(Emp, "lv").Items.Cast(Of ListViewItem).First(Function(I) I.Text = "Bob Jones").Selected = True
         Application.DoEvents()
         Dim Grid As BudgetEntryGrid = Field(Emp, "_EntryGrid")
-        Dim Entry As DataRow = Grid.EntryTable.NewRow
-        Entry("JobId") = Services.Model.Jobs.Flatten.First(Function(J) J.Name = "N00024-25-C-4101").id
-        Entry("Quantity") = 400
-        Grid.EntryTable.Rows.Add(Entry)
+        Dim Dgv As DataGridView = DirectCast(Field(Grid, "_Grid"), Control).Controls.OfType(Of DataGridView).First
+        Dim Blank As Integer = Dgv.Rows.Count - 1
+        ClickCell(Dgv, "Description", Blank)
+        ClickCell(Dgv, "Quantity", 0)
+        Assert.Equal(Blank + 1, Dgv.Rows.Count)
+        ClickCell(Dgv, "Quantity", Blank)
+        Dgv.EditingControl.Text = "400"
+        ClickCell(Dgv, "JobId", Blank)
+        Dim Combo As ComboBox = Dgv.Controls.OfType(Of ComboBox).First
+        Combo.SelectedItem = Combo.Items.Cast(Of Infragistics.Win.ValueListItem).First(Function(I) I.DisplayText = "N00024-25-C-4101")
+        GetType(ComboBox).GetMethod("OnSelectionChangeCommitted", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Combo, {EventArgs.Empty})
+        Application.DoEvents()
+        ClickCell(Dgv, "Description", Blank)
+        Dgv.EditingControl.Text = "Design"
+        ClickCell(Dgv, "Quantity", 0)
+        Assert.Equal("Design", Assert.Single(Grid.EntryTable.Select("", "", DataViewRowState.Added))("Description"))
         View.Close()
         View = Launch(Sub(D) Choose(D, "optExisting", Item:="Budget for 2027"))
         ' I20 counts hours entries only; I21 shows the same hours and amount. Bob Jones's 2026

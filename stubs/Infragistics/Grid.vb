@@ -10,7 +10,7 @@ Namespace Infragistics.Win.UltraWinGrid
     ''' <summary>
     ''' Grid over a DataGridView. Events mapped: CellBeginEdit -> BeforeEnterEditMode;
     ''' CellValidating (while editing) -> BeforeExitEditMode, BeforeCellUpdate; CellValueChanged -> AfterCellUpdate;
-    ''' RowValidated of a changed row -> AfterRowUpdate; UserAddedRow / Band.AddNew -> AfterRowInsert;
+    ''' RowValidated of a changed row -> AfterRowUpdate; entering the template row / Band.AddNew -> AfterRowInsert;
     ''' current row change -> AfterRowActivate; SelectionChanged -> AfterSelectChange; button cell click ->
     ''' ClickCellButton; binding / list add / list item change -> InitializeRow (not re-entrant per row).
     ''' </summary>
@@ -54,8 +54,23 @@ Namespace Infragistics.Win.UltraWinGrid
 
         Friend Class GridView
             Inherits DataGridView
-            Public Sub New()
+            Private ReadOnly _owner As UltraGrid
+            Public Sub New(owner As UltraGrid)
+                _owner = owner
                 Me.DoubleBuffered = True
+            End Sub
+            ''' <summary>
+            ''' The current cell entered the template row. Mono's own handling adds the list's item and,
+            ''' when that add moves the position, adds a second one and commits the first empty; the grid
+            ''' adds the one item itself. A move made while the rows lag behind a list reset is no user's.
+            ''' </summary>
+            Protected Overrides Sub OnUserAddedRow(e As DataGridViewRowEventArgs)
+                Dim cm As CurrencyManager = _owner.GetCurrencyManager()
+                If cm Is Nothing Then
+                    MyBase.OnUserAddedRow(e)
+                ElseIf Rows.Count - 1 = cm.Count Then
+                    _owner.AddFromTemplate(CurrentCellAddress.X)
+                End If
             End Sub
             Protected Overrides Sub OnPaint(e As PaintEventArgs)
                 ' Header alignment follows Header.Appearance, which logic may change at any time.
@@ -73,7 +88,7 @@ Namespace Infragistics.Win.UltraWinGrid
             _layout = New UltraGridLayout(Me)
             _rows = New RowsCollection(Me)
             _selected = New Selected(Me)
-            _dgv = New GridView()
+            _dgv = New GridView(Me)
             _dgv.Dock = DockStyle.Fill
             _dgv.AutoGenerateColumns = False
             _dgv.AllowUserToAddRows = False
@@ -93,7 +108,6 @@ Namespace Infragistics.Win.UltraWinGrid
             AddHandler _dgv.CellEndEdit, AddressOf Dgv_CellEndEdit
             AddHandler _dgv.CellValueChanged, AddressOf Dgv_CellValueChanged
             AddHandler _dgv.RowValidated, AddressOf Dgv_RowValidated
-            AddHandler _dgv.UserAddedRow, AddressOf Dgv_UserAddedRow
             AddHandler _dgv.CurrentCellChanged, AddressOf Dgv_CurrentCellChanged
             AddHandler _dgv.SelectionChanged, AddressOf Dgv_SelectionChanged
             AddHandler _dgv.CellContentClick, AddressOf Dgv_CellContentClick
@@ -1340,22 +1354,39 @@ Namespace Infragistics.Win.UltraWinGrid
                                           End Sub))
         End Sub
 
-        Private Sub Dgv_UserAddedRow(sender As Object, e As DataGridViewRowEventArgs)
-            If _suppressEvents > 0 Then Return
-            ' The row the user started is the one before the new template row.
-            Dim idx As Integer = e.Row.Index - 1
-            If idx < 0 OrElse idx >= _dgv.Rows.Count Then Return
-            Dim r As DataGridViewRow = _dgv.Rows(idx)
-            _dirtyRow = r
-            Dim w As UltraGridRow = Wrap(r)
-            ApplyDefaults(w)
-            RaiseEvent AfterRowInsert(Me, New RowEventArgs(w))
+        Private _templateRow As DataGridViewRow
+        Private _templateValues As Object()
+
+        ''' <summary>
+        ''' Adds the row the user starts in the template row, in the column entered. Like the original
+        ''' template, a row the user leaves as it was added is taken back.
+        ''' </summary>
+        Friend Sub AddFromTemplate(colIndex As Integer)
+            Dim w As UltraGridRow = AddNewRow()
+            If w Is Nothing Then Return
+            If colIndex >= 0 Then _dgv.CurrentCell = w.GridRow.Cells(colIndex)
+            _templateRow = w.GridRow
+            _templateValues = ItemValues(w.GridRow)
         End Sub
+
+        Private Function ItemValues(r As DataGridViewRow) As Object()
+            Dim item As Object = r.DataBoundItem
+            If item Is Nothing OrElse _props Is Nothing Then Return New Object() {}
+            Return _props.Cast(Of PropertyDescriptor).Select(Function(pd) pd.GetValue(item)).ToArray
+        End Function
 
         Private Sub Dgv_CurrentCellChanged(sender As Object, e As EventArgs)
             If _suppressEvents > 0 OrElse _applyingFilters Then Return
             CloseCombo(True)
             Dim r As DataGridViewRow = _dgv.CurrentRow
+            If _templateRow IsNot Nothing AndAlso _templateRow IsNot r Then
+                ' Taken back once the move that left it is done.
+                Dim added As DataGridViewRow = _templateRow, values As Object() = _templateValues
+                _templateRow = Nothing
+                If IsHandleCreated Then BeginInvoke(New MethodInvoker(Sub()
+                                                  If added.DataGridView Is _dgv AndAlso ItemValues(added).SequenceEqual(values) Then DeleteRow(Wrap(added))
+                                              End Sub))
+            End If
             If r IsNot _lastActiveRow Then
                 _lastActiveRow = r
                 ' Leaving a changed row commits it (Mono raises no RowValidated for moves made in code).
