@@ -1383,9 +1383,11 @@ Namespace Infragistics.Win.UltraWinGrid
                 ' Taken back once the move that left it is done.
                 Dim added As DataGridViewRow = _templateRow, values As Object() = _templateValues
                 _templateRow = Nothing
-                If IsHandleCreated Then BeginInvoke(New MethodInvoker(Sub()
-                                                  If added.DataGridView Is _dgv AndAlso ItemValues(added).SequenceEqual(values) Then DeleteRow(Wrap(added))
-                                              End Sub))
+                If IsHandleCreated Then
+                    BeginInvoke(New MethodInvoker(Sub()
+                                                      If added.DataGridView Is _dgv AndAlso ItemValues(added).SequenceEqual(values) Then DeleteRow(Wrap(added))
+                                                  End Sub))
+                End If
             End If
             If r IsNot _lastActiveRow Then
                 _lastActiveRow = r
