@@ -171,6 +171,12 @@ Public Class LicenceTests
         File.WriteAllText(Refused, "<Error Message=""Key not recognised"" />")
         Assert.Equal(LicenseManager.StatusEnum.LicenseCheckFailed, lm.LoadFile(Refused))
         Assert.Equal({"Key not recognised", ""}, {lm.ResponseMessage, lm.LastErrorMessage})
+        ' A file that is not XML, loaded next, has its own reason and no refusal left from before.
+        Dim Broken As String = Path.Combine(Path.GetDirectoryName(AppHost.CompanyFile), "broken.xml")
+        File.WriteAllText(Broken, "not xml")
+        Assert.Equal(LicenseManager.StatusEnum.LicenseCheckFailed, lm.LoadFile(Broken))
+        Assert.Equal({"", ""}, {lm.ResponseStatus, lm.ResponseMessage})
+        Assert.NotEqual("", lm.LastErrorMessage)
     End Sub
 
     <Fact>

@@ -104,6 +104,8 @@ Public Class LicenseManager
         Try
             doc.Load(Filename)
         Catch ex As Exception
+            _ResponseStatus = ""
+            _ResponseMessage = ""
             _LastErrorMessage = ex.Message
             Return StatusEnum.LicenseCheckFailed
         End Try
