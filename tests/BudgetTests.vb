@@ -223,10 +223,15 @@ Public Class BudgetTests
         Dim Tabs As Infragistics.Win.UltraWinTabControl.UltraTabControl = Field(Con, "_EntryTabs")
         Tabs.SelectedTab = Tabs.Tabs("materials")
         Dim Grid As BudgetEntryGrid = Field(Con, "_EntryGrid")
-        Dim Entry As DataRow = Grid.EntryTable.NewRow
-        Entry("Rate") = 1000
-        Entry("Description") = "Test kits"
-        Grid.EntryTable.Rows.Add(Entry)
+        Dim Dgv As DataGridView = DirectCast(Field(Grid, "_Grid"), Control).Controls.OfType(Of DataGridView).First
+        ' The empty grid's blank row entered and left for the blank row below it goes, and the user
+        ' is in the new one.
+        ClickCell(Dgv, "Description", 0)
+        ClickCell(Dgv, "Rate", 1)
+        Assert.Equal({2, 0}, {Dgv.Rows.Count, Dgv.CurrentCellAddress.Y})
+        Dgv.EditingControl.Text = "1000"
+        ClickCell(Dgv, "Description", 0)
+        Dgv.EditingControl.Text = "Test kits"
         ' I13: rent budgeted as a fixed amount; I14: a proposed contract.
         AppHost.Run("view:OpenView?Name=Accounts")
         Dim Accts As Form = TabForm(View, "Accounts")
@@ -275,29 +280,36 @@ Public Class BudgetTests
     Public Sub HoursInANewPersonnelRowAreBudgetedAsHours()
         Dim View As BudgetView = StartWithBudget()
         ' I9: Bob Jones's direct labor grid. A click into its blank last row and away adds nothing;
-        ' 400 hours, then the contract N00024-25-C-4101, then a description typed into that row make
-        ' one entry. The budget is closed and opened again.
+        ' hours, then a contract, then a description typed into that row make one entry, and a second
+        ' row typed straight after makes another. The budget is closed and opened again.
         AppHost.Run("view:OpenView?Name=Personnel")
         Dim Emp As Form = TabForm(View, "Personnel")
         Ctl(Of ListView)(Emp, "lv").Items.Cast(Of ListViewItem).First(Function(I) I.Text = "Bob Jones").Selected = True
         Application.DoEvents()
         Dim Grid As BudgetEntryGrid = Field(Emp, "_EntryGrid")
         Dim Dgv As DataGridView = DirectCast(Field(Grid, "_Grid"), Control).Controls.OfType(Of DataGridView).First
+        Dim Entries As Func(Of BudgetEntryGrid, String()) = Function(G) G.EntryTable.Select().Select(Function(R) $"{CDbl(R("Quantity"))} {R("JobId")} {R("Description")}").OrderBy(Function(S) S).ToArray
+        Dim Expected As New List(Of String)(Entries(Grid))
         Dim Blank As Integer = Dgv.Rows.Count - 1
         ClickCell(Dgv, "Description", Blank)
         ClickCell(Dgv, "Quantity", 0)
         Assert.Equal(Blank + 1, Dgv.Rows.Count)
-        ClickCell(Dgv, "Quantity", Blank)
-        Dgv.EditingControl.Text = "400"
-        ClickCell(Dgv, "JobId", Blank)
-        Dim Combo As ComboBox = Dgv.Controls.OfType(Of ComboBox).First
-        Combo.SelectedItem = Combo.Items.Cast(Of Infragistics.Win.ValueListItem).First(Function(I) I.DisplayText = "N00024-25-C-4101")
-        GetType(ComboBox).GetMethod("OnSelectionChangeCommitted", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Combo, {EventArgs.Empty})
-        Application.DoEvents()
-        ClickCell(Dgv, "Description", Blank)
-        Dgv.EditingControl.Text = "Design"
-        ClickCell(Dgv, "Quantity", 0)
-        Assert.Equal("Design", Assert.Single(Grid.EntryTable.Select("", "", DataViewRowState.Added))("Description"))
+        For Each Typed In {({"400", "N00024-25-C-4101", "Design"}), ({"120", "W912DY-25-F-0012", "Survey"})}
+            Blank = Dgv.Rows.Count - 1
+            ClickCell(Dgv, "Quantity", Blank)
+            Dgv.EditingControl.Text = Typed(0)
+            ClickCell(Dgv, "JobId", Blank)
+            Dim Combo As ComboBox = Dgv.Controls.OfType(Of ComboBox).First
+            Combo.SelectedItem = Combo.Items.Cast(Of Infragistics.Win.ValueListItem).First(Function(I) I.DisplayText = Typed(1))
+            GetType(ComboBox).GetMethod("OnSelectionChangeCommitted", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Combo, {EventArgs.Empty})
+            Application.DoEvents()
+            ClickCell(Dgv, "Description", Blank)
+            Dgv.EditingControl.Text = Typed(2)
+            ClickCell(Dgv, "Quantity", 0)
+            ' Each commit leaves the entries and one blank row.
+            Assert.Equal(Blank + 2, Dgv.Rows.Count)
+            Expected.Add($"{CDbl(Typed(0))} {Services.Model.Jobs.Flatten.First(Function(J) J.Name = Typed(1)).id} {Typed(2)}")
+        Next
         View.Close()
         View = Launch(Sub(D) Choose(D, "optExisting", Item:="Budget for 2027"))
         ' I20 counts hours entries only; I21 shows the same hours and amount. Bob Jones's 2026
@@ -308,6 +320,12 @@ Public Class BudgetTests
             Assert.Equal(400.0, Cells.OfType(Of Double).First)
             Assert.Equal(400 * BobRate, Amount(Cells), 6)
         Next
+        ' Both new entries and every earlier one, with their hours.
+        AppHost.Run("view:OpenView?Name=Personnel")
+        Emp = TabForm(View, "Personnel")
+        Ctl(Of ListView)(Emp, "lv").Items.Cast(Of ListViewItem).First(Function(I) I.Text = "Bob Jones").Selected = True
+        Application.DoEvents()
+        Assert.Equal(Expected.OrderBy(Function(S) S), Entries(Field(Emp, "_EntryGrid")))
         Assert.Empty(AppHost.Errors)
     End Sub
 

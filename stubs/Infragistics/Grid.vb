@@ -633,6 +633,11 @@ Namespace Infragistics.Win.UltraWinGrid
         Private Sub List_ListChanged(sender As Object, e As ListChangedEventArgs)
             Select Case e.ListChangedType
                 Case ListChangedType.ItemAdded
+                    ' Mono's data view raises ItemAdded again when an added item is committed, and Mono's
+                    ' grid appends a row for each one: the row past the list's end goes at once.
+                    Dim cm As CurrencyManager = GetCurrencyManager()
+                    Dim last As Integer = _dgv.Rows.Count - If(_dgv.AllowUserToAddRows, 2, 1)
+                    If cm IsNot Nothing AndAlso last >= cm.Count AndAlso Not _dgv.Rows(last).IsNewRow Then _dgv.Rows.RemoveAt(last)
                     If e.NewIndex >= 0 AndAlso e.NewIndex < _dgv.Rows.Count Then
                         Dim r As DataGridViewRow = _dgv.Rows(e.NewIndex)
                         If Not r.IsNewRow Then RaiseInitializeRow(r, False)
@@ -808,8 +813,24 @@ Namespace Infragistics.Win.UltraWinGrid
                 If _dgv.IsCurrentCellInEditMode Then _dgv.CancelEdit()
                 Dim cm As CurrencyManager = GetCurrencyManager()
                 If cm IsNot Nothing Then
-                    If r.Index = cm.Position Then cm.CancelCurrentEdit()
-                    If r.Index < cm.Count Then cm.RemoveAt(r.Index)
+                    ' Removing a row cancels a pending new item elsewhere (Mono), so that one is committed first.
+                    If r.Index = cm.Position Then cm.CancelCurrentEdit() Else cm.EndCurrentEdit()
+                    ' The moves Mono makes while it removes the row are no user's (the rows lag behind the list),
+                    ' and Mono keeps the old current address when a row above it goes: another current row's
+                    ' cell is made current again.
+                    Dim current As Object = If(_dgv.CurrentRow Is r, Nothing, _dgv.CurrentRow?.DataBoundItem)
+                    Dim col As Integer = _dgv.CurrentCellAddress.X
+                    _suppressEvents += 1
+                    Try
+                        If r.Index < cm.Count Then cm.RemoveAt(r.Index)
+                        Dim j As Integer = IndexOfItem(current)
+                        If j >= 0 AndAlso col >= 0 Then
+                            _dgv.CurrentCell = Nothing
+                            _dgv.CurrentCell = _dgv.Rows(j).Cells(col)
+                        End If
+                    Finally
+                        _suppressEvents -= 1
+                    End Try
                 Else
                     _dgv.Rows.Remove(r)
                 End If
@@ -1354,38 +1375,57 @@ Namespace Infragistics.Win.UltraWinGrid
                                           End Sub))
         End Sub
 
-        Private _templateRow As DataGridViewRow
+        Private _templateItem As Object
         Private _templateValues As Object()
 
         ''' <summary>
         ''' Adds the row the user starts in the template row, in the column entered. Like the original
-        ''' template, a row the user leaves as it was added is taken back.
+        ''' template, a row the user leaves as it was added is taken back. The row is known by its list
+        ''' item, because Mono makes new grid rows when the list resets.
         ''' </summary>
         Friend Sub AddFromTemplate(colIndex As Integer)
             Dim w As UltraGridRow = AddNewRow()
             If w Is Nothing Then Return
             If colIndex >= 0 Then _dgv.CurrentCell = w.GridRow.Cells(colIndex)
-            _templateRow = w.GridRow
-            _templateValues = ItemValues(w.GridRow)
+            _templateItem = w.GridRow.DataBoundItem
+            _templateValues = ItemValues(_templateItem)
         End Sub
 
-        Private Function ItemValues(r As DataGridViewRow) As Object()
-            Dim item As Object = r.DataBoundItem
+        Private Function ItemValues(item As Object) As Object()
             If item Is Nothing OrElse _props Is Nothing Then Return New Object() {}
             Return _props.Cast(Of PropertyDescriptor).Select(Function(pd) pd.GetValue(item)).ToArray
+        End Function
+
+        ''' <summary>The item's index in the bound list (a data view's row views by their rows), or -1.</summary>
+        Private Function IndexOfItem(item As Object) As Integer
+            Dim cm As CurrencyManager = GetCurrencyManager()
+            If cm Is Nothing OrElse item Is Nothing Then Return -1
+            Dim drv As DataRowView = TryCast(item, DataRowView)
+            For i As Integer = 0 To cm.Count - 1
+                Dim o As Object = cm.List(i)
+                If o Is item OrElse (drv IsNot Nothing AndAlso TypeOf o Is DataRowView AndAlso DirectCast(o, DataRowView).Row Is drv.Row) Then Return i
+            Next
+            Return -1
         End Function
 
         Private Sub Dgv_CurrentCellChanged(sender As Object, e As EventArgs)
             If _suppressEvents > 0 OrElse _applyingFilters Then Return
             CloseCombo(True)
             Dim r As DataGridViewRow = _dgv.CurrentRow
-            If _templateRow IsNot Nothing AndAlso _templateRow IsNot r Then
+            If _templateItem IsNot Nothing AndAlso (r Is Nothing OrElse r.Index <> IndexOfItem(_templateItem)) Then
                 ' Taken back once the move that left it is done.
-                Dim added As DataGridViewRow = _templateRow, values As Object() = _templateValues
-                _templateRow = Nothing
+                Dim item As Object = _templateItem, values As Object() = _templateValues
+                _templateItem = Nothing
                 If IsHandleCreated Then
                     BeginInvoke(New MethodInvoker(Sub()
-                                                      If added.DataGridView Is _dgv AndAlso ItemValues(added).SequenceEqual(values) Then DeleteRow(Wrap(added))
+                                                      Dim i As Integer = IndexOfItem(item)
+                                                      If i < 0 OrElse i >= _dgv.Rows.Count OrElse Not ItemValues(item).SequenceEqual(values) Then Return
+                                                      If _dgv.CurrentCellAddress.Y <> i Then
+                                                          ' The cell the user went to stays in edit mode.
+                                                          Dim editing As Boolean = _dgv.IsCurrentCellInEditMode
+                                                          DeleteRow(Wrap(_dgv.Rows(i)))
+                                                          If editing AndAlso _dgv.CurrentCell IsNot Nothing AndAlso Not _dgv.IsCurrentCellInEditMode Then _dgv.BeginEdit(True)
+                                                      End If
                                                   End Sub))
                 End If
             End If
