@@ -810,7 +810,16 @@ Namespace Infragistics.Win.UltraWinGrid
             If r.IsNewRow OrElse r.Index < 0 Then Return False
             CloseCombo(False)
             Try
-                If _dgv.IsCurrentCellInEditMode Then _dgv.CancelEdit()
+                ' An edit in another row is ended as leaving the cell ends it, and begun again once the row
+                ' is gone.
+                Dim current As Object = If(_dgv.CurrentRow Is r, Nothing, _dgv.CurrentRow?.DataBoundItem)
+                Dim col As Integer = _dgv.CurrentCellAddress.X
+                Dim editing As Boolean = _dgv.IsCurrentCellInEditMode
+                If editing AndAlso current IsNot Nothing Then
+                    _dgv.EndEdit()
+                ElseIf editing Then
+                    _dgv.CancelEdit()
+                End If
                 Dim cm As CurrencyManager = GetCurrencyManager()
                 If cm IsNot Nothing Then
                     ' Removing a row cancels a pending new item elsewhere (Mono), so that one is committed first.
@@ -818,12 +827,11 @@ Namespace Infragistics.Win.UltraWinGrid
                     ' The moves Mono makes while it removes the row are no user's (the rows lag behind the list),
                     ' and Mono keeps the old current address when a row above it goes: another current row's
                     ' cell is made current again.
-                    Dim current As Object = If(_dgv.CurrentRow Is r, Nothing, _dgv.CurrentRow?.DataBoundItem)
-                    Dim col As Integer = _dgv.CurrentCellAddress.X
+                    Dim j As Integer = -1
                     _suppressEvents += 1
                     Try
                         If r.Index < cm.Count Then cm.RemoveAt(r.Index)
-                        Dim j As Integer = IndexOfItem(current)
+                        j = IndexOfItem(current)
                         If j >= 0 AndAlso col >= 0 Then
                             _dgv.CurrentCell = Nothing
                             _dgv.CurrentCell = _dgv.Rows(j).Cells(col)
@@ -831,6 +839,7 @@ Namespace Infragistics.Win.UltraWinGrid
                     Finally
                         _suppressEvents -= 1
                     End Try
+                    If editing AndAlso j >= 0 AndAlso col >= 0 Then _dgv.BeginEdit(True)
                 Else
                     _dgv.Rows.Remove(r)
                 End If
@@ -1420,12 +1429,7 @@ Namespace Infragistics.Win.UltraWinGrid
                     BeginInvoke(New MethodInvoker(Sub()
                                                       Dim i As Integer = IndexOfItem(item)
                                                       If i < 0 OrElse i >= _dgv.Rows.Count OrElse Not ItemValues(item).SequenceEqual(values) Then Return
-                                                      If _dgv.CurrentCellAddress.Y <> i Then
-                                                          ' The cell the user went to stays in edit mode.
-                                                          Dim editing As Boolean = _dgv.IsCurrentCellInEditMode
-                                                          DeleteRow(Wrap(_dgv.Rows(i)))
-                                                          If editing AndAlso _dgv.CurrentCell IsNot Nothing AndAlso Not _dgv.IsCurrentCellInEditMode Then _dgv.BeginEdit(True)
-                                                      End If
+                                                      If _dgv.CurrentCellAddress.Y <> i Then DeleteRow(Wrap(_dgv.Rows(i)))
                                                   End Sub))
                 End If
             End If
