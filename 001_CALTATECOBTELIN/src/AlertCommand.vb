@@ -51,6 +51,7 @@ Public Class AlertCommand
             dlg.SetImage(Image)
         End If
         dlg.ShowDialog(My.Forms.MainForm)
+        dlg.Dispose()
     End Sub
 
 End Class
