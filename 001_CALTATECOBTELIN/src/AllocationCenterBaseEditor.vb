@@ -19,7 +19,6 @@ Public Class AllocationCenterBaseEditor
     End Property
 
     Public Sub UpdateAllocationUnits()
-        If Pool Is Nothing Then Exit Sub
         ' Grid columns only exist once UpdateDisplay has bound the table, so before the first pool
         ' is set there is no column 2 to rename.
         If Grid.Columns.Count < 3 Then Exit Sub
@@ -124,7 +123,7 @@ Public Class AllocationCenterBaseEditor
 
 
         For Each row As DataRow In BaseTable.Rows
-            If row.Item("Value") > 0 Then
+            If Not IsDBNull(row.Item("Value")) AndAlso row.Item("Value") > 0 Then
                 Dim BaseComponent As New ValueBasedComponent
                 BaseComponent.Source = Services.Model.CostPools.Item(row.Item("id"))
                 BaseComponent.Value = row.Item("Value")
