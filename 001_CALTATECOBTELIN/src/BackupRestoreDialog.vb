@@ -81,7 +81,7 @@ Public Class BackupRestoreDialog
             ShowFinished()
 
         Catch ex As Exception
-            SetError(ex.Message)
+            SetError("{0}", ex.Message)
         End Try
 
     End Sub
@@ -112,9 +112,19 @@ Public Class BackupRestoreDialog
             Return
         End Try
 
-        ' The current model file is deleted before the copy. If the copy then fails, no model file
+        ' The backup is first copied to a temporary file, so the current model file is only
+        ' deleted once the backup has been read. If the final copy then fails, no model file
         ' is left, which is why the error asks the user to copy the backup by hand.
         Dim ModelFile As String = Services.Model.ModelFile
+        Dim TempFile As String
+
+        Try
+            TempFile = System.IO.Path.GetTempFileName()
+            System.IO.File.Copy(Filename, TempFile, True)
+        Catch ex As Exception
+            SetError("Unable to restore your rate model.  Error: {0}", ex.Message)
+            Return
+        End Try
 
         Try
             If System.IO.File.Exists(ModelFile) Then
@@ -126,10 +136,16 @@ Public Class BackupRestoreDialog
         End Try
 
         Try
-            System.IO.File.Copy(Filename, ModelFile, True)
+            System.IO.File.Copy(TempFile, ModelFile, True)
         Catch ex As Exception
             SetError("Unable to restore your rate model.  Please close OBTELIN and manually copy your backup file to {0}.  Error: {1}", ModelFile, ex.Message)
             Return
+        End Try
+
+        Try
+            System.IO.File.Delete(TempFile)
+        Catch ex As Exception
+
         End Try
 
         Try
