@@ -160,7 +160,7 @@ Public Class BudgetAccountDetail
             If String.IsNullOrEmpty(name) Then
                 name = "Other"
             End If
-            Data.AddBudget(name, DBUtil.GetRowValue(Of Integer)(row, "Amount", 0))
+            Data.AddBudget(name, DBUtil.GetRowValue(Of Decimal)(row, "Amount", 0))
         Next
         LoadActualData(Data, ActualAccount, "Other")
     End Sub
@@ -170,7 +170,7 @@ Public Class BudgetAccountDetail
             If String.IsNullOrEmpty(desc) Then
                 desc = BudgetAccount.Name
             End If
-            Data.AddBudget(desc, DBUtil.GetRowValue(Of Integer)(row, "Amount", 0))
+            Data.AddBudget(desc, DBUtil.GetRowValue(Of Decimal)(row, "Amount", 0))
         Next
 
         Dim defaultLabel As String = BudgetAccount.Name
