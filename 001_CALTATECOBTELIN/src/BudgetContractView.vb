@@ -50,7 +50,7 @@ Public Class BudgetContractView
         Me.InsertCommand.Parameters.Add("TotalFundedAmount", DbType.Double)
         Me.InsertCommand.Parameters.Add("ContractCeiling", DbType.Double)
         Me.InsertCommand.Parameters.Add("IsActive", DbType.Boolean)
-        Me.InsertCommand.Parameters.Add("Sequence", DbType.Boolean)
+        Me.InsertCommand.Parameters.Add("Sequence", DbType.Int32)
         Me.InsertCommand.Parameters.Add("Excluded", DbType.Boolean)
         Me.InsertCommand.Parameters.Add("BillingMethod", DbType.Int32)
         Me.InsertCommand.Parameters.Add("Fee", DbType.Double)
