@@ -188,11 +188,11 @@ Public Class BudgetLaborDistribution
                 ' 1,020.00. Other units leave hours blank, so they add nothing to the hours total,
                 ' and the amount is quantity × the entry's own rate.
                 If Unit = 1 Then
-                    ws.Cells(Row, HoursCol).Value = DBUtil.GetRowValue(Of Integer)(EntryRow, "Quantity", 0)
+                    ws.Cells(Row, HoursCol).Value = DBUtil.GetRowValue(Of Decimal)(EntryRow, "Quantity", 0)
                     ws.Cells(Row, AmountCol).Value = DBUtil.GetRowValue(Of Decimal)(EntryRow, "Quantity", 0) * DBUtil.GetRowValue(Of Decimal)(EntryRow, "HourlyRate", 0)
                 Else
                     ws.Cells(Row, HoursCol).Value = ""
-                    ws.Cells(Row, AmountCol).Value = DBUtil.GetRowValue(Of Integer)(EntryRow, "Quantity", 0) * DBUtil.GetRowValue(Of Integer)(EntryRow, "Rate", 0)
+                    ws.Cells(Row, AmountCol).Value = DBUtil.GetRowValue(Of Decimal)(EntryRow, "Quantity", 0) * DBUtil.GetRowValue(Of Decimal)(EntryRow, "Rate", 0)
                 End If
                 ws.Cells(Row, AmountCol).NumberFormat = FormatStrings.Currency
 
