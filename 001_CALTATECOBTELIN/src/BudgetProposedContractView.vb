@@ -53,7 +53,7 @@ Public Class BudgetProposedContractView
         InsertCommand.Parameters.Add("TotalFundedAmount", DbType.Double)
         InsertCommand.Parameters.Add("ContractCeiling", DbType.Double)
         InsertCommand.Parameters.Add("IsActive", DbType.Boolean)
-        InsertCommand.Parameters.Add("Sequence", DbType.Boolean)
+        InsertCommand.Parameters.Add("Sequence", DbType.Int32)
         InsertCommand.Parameters.Add("Excluded", DbType.Boolean)
         InsertCommand.Parameters.Add("BillingMethod", DbType.Int32)
         InsertCommand.Parameters.Add("Fee", DbType.Double)
@@ -333,11 +333,6 @@ Public Class BudgetProposedContractView
     Private Sub AddJob()
         ApplyChanges()
 
-        ' Changes were just applied on the line above. Clearing CurrentJob makes the ShowJob
-        ' triggered by selecting the new item skip a second apply.
-        CurrentJob = Nothing
-
-
         Dim Job As New Job
         Job.id = StringUtil.NewId()
         Job.Name = GetNextJobName()
@@ -372,8 +367,14 @@ Public Class BudgetProposedContractView
             InsertCommand.ExecuteNonQuery()
         Catch ex As Exception
             ExceptionManager.ShowError(ex)
+            lv.Items.Remove(trnItem)
+            Budget.Model.Jobs.Remove(Job)
             Return
         End Try
+
+        ' Changes were applied at the start of this method. Clearing CurrentJob makes the ShowJob
+        ' triggered by selecting the new item skip a second apply.
+        CurrentJob = Nothing
 
         trnItem.Selected = True
 
@@ -438,6 +439,7 @@ Public Class BudgetProposedContractView
 
                 If OkToDelete Then
                     Budget.DeleteJob(j)
+                    CurrentJob = Nothing
 
                     ' The index is captured before removal, so the item that followed the deleted
                     ' one is selected. Example: with 3 items, deleting index 2 leaves 2 items, so
