@@ -334,19 +334,22 @@ Public Class BudgetReportView
 
                 ' Save workbook
                 wv.GetLock()
-                wv.ActiveWorkbook.SaveAs(ofd.FileName, ExcelUtil.FileFormatFromName(ofd.FileName))
-                wv.ReleaseLock()
+                Try
+                    wv.ActiveWorkbook.SaveAs(ofd.FileName, ExcelUtil.FileFormatFromName(ofd.FileName))
+                Finally
+                    wv.ReleaseLock()
 
-                Application.DoEvents()
+                    Application.DoEvents()
 
-                Select Case OldMode
-                    Case ViewModeEnum.Report
-                        UpdateViewMode(ViewModeEnum.Report) ' Back to report view
+                    Select Case OldMode
+                        Case ViewModeEnum.Report
+                            UpdateViewMode(ViewModeEnum.Report) ' Back to report view
 
-                    Case ViewModeEnum.Worksheet
-                        'Nothing
+                        Case ViewModeEnum.Worksheet
+                            'Nothing
 
-                End Select
+                    End Select
+                End Try
             End If
         End If
     End Sub
@@ -457,10 +460,10 @@ Public Class BudgetReportView
         End If
         ' CInt rounds the margin to the nearest whole number, e.g. 0.75 becomes 1, so fractional
         ' margins are not preserved.
-        settings.Margins.Left = CInt(ws.PageSetup.LeftMargin)
-        settings.Margins.Top = CInt(ws.PageSetup.TopMargin)
-        settings.Margins.Right = CInt(ws.PageSetup.RightMargin)
-        settings.Margins.Bottom = CInt(ws.PageSetup.BottomMargin)
+        settings.Margins.Left = CInt(ws.PageSetup.LeftMargin * 100 / 72)
+        settings.Margins.Top = CInt(ws.PageSetup.TopMargin * 100 / 72)
+        settings.Margins.Right = CInt(ws.PageSetup.RightMargin * 100 / 72)
+        settings.Margins.Bottom = CInt(ws.PageSetup.BottomMargin * 100 / 72)
 
         psd = New System.Windows.Forms.PageSetupDialog
         psd.PageSettings = settings
@@ -471,10 +474,10 @@ Public Class BudgetReportView
             Else
                 ws.PageSetup.Orientation = PageOrientation.Portrait
             End If
-            ws.PageSetup.LeftMargin = settings.Margins.Left
-            ws.PageSetup.TopMargin = settings.Margins.Top
-            ws.PageSetup.RightMargin = settings.Margins.Right
-            ws.PageSetup.BottomMargin = settings.Margins.Bottom
+            ws.PageSetup.LeftMargin = settings.Margins.Left * 72 / 100
+            ws.PageSetup.TopMargin = settings.Margins.Top * 72 / 100
+            ws.PageSetup.RightMargin = settings.Margins.Right * 72 / 100
+            ws.PageSetup.BottomMargin = settings.Margins.Bottom * 72 / 100
         End If
 
         wv.ReleaseLock()
