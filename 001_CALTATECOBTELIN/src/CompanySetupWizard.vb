@@ -101,9 +101,9 @@ Public Class CompanySetupWizard
     End Sub
     Public Sub ShowImportModel()
         SetButton1(True, True, "", "ShowChooseModel")
-        ' Next starts disabled; txtTemplateFile_TextChanged enables it once the path names an
-        ' existing file.
-        SetButton2(True, False, "", "DoImportModel")
+        ' Next starts enabled only if the path already names an existing file;
+        ' txtTemplateFile_TextChanged keeps it in step as the path changes.
+        SetButton2(True, System.IO.File.Exists(txtTemplateFile.Text), "", "DoImportModel")
         SetButton3(True, True, "", "DoCancel")
         tbc.SelectedTab = tbc.Tabs("ImportModel")
     End Sub
@@ -132,21 +132,27 @@ Public Class CompanySetupWizard
         Try
             _Model = New Xml.XmlDocument
             _Model.Load(txtTemplateFile.Text)
+            tvAccounts.Nodes.Clear()
             ' The "cm" prefix must be registered against this document's NameTable after every
             ' load, because all cm: XPath queries use nm.
             nm = New Xml.XmlNamespaceManager(_Model.NameTable)
             nm.AddNamespace("cm", CostModel.NAMESPACE_URI)
             ShowModel()
         Catch ex As Exception
-            SetError(ex.Message)
+            SetError("{0}", ex.Message)
         End Try
     End Sub
 
     Public Sub DoLoadModel()
+        If _Model IsNot Nothing Then
+            ShowModel()
+            Return
+        End If
         Try
-            Dim x As New Xml.XmlTextReader(ResourceLoader.GetResourceStream(Me.SelectedModelName))
-            _Model = New Xml.XmlDocument
-            _Model.Load(x)
+            Using x As New Xml.XmlTextReader(ResourceLoader.GetResourceStream(Me.SelectedModelName))
+                _Model = New Xml.XmlDocument
+                _Model.Load(x)
+            End Using
             nm = New Xml.XmlNamespaceManager(_Model.NameTable)
             nm.AddNamespace("cm", CostModel.NAMESPACE_URI)
             ShowModel()
@@ -518,7 +524,7 @@ Public Class CompanySetupWizard
         ' An empty id means the add failed; ResponseMessage is shown on the error page.
         Dim qba As String = aa.AddAccount()
         If String.IsNullOrEmpty(qba) Then
-            SetError(aa.ResponseMessage)
+            SetError("{0}", aa.ResponseMessage)
             Return False
         End If
 
