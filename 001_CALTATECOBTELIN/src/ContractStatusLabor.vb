@@ -430,8 +430,9 @@ Public Class ContractStatusLabor
     Private Sub WriteGrandTotal(ByVal Name As String, ByVal RowList As IntegerRange)
         ws.Cells(r, ColIndex.ItemName).Value = Name
 
-        ' Only the amount columns are summed on the grand total row.
-        For Each c As Integer In ColIndex.DollarsColumns
+        ' The hours and amount columns are summed on the grand total row; the percentage columns
+        ' in the range are overwritten by the ratio formulas below.
+        For c As Integer = ColIndex.PriorHours To ColIndex.BalanceDollars
             If RowList.IsContiguous Then
                 ws.Cells(r, c).Formula = String.Format("=SUM({0}:{1})", _
                             ws.Cells(RowList.First, c).Address, _
