@@ -59,11 +59,11 @@ Public Class ContractStatusTM
         Dim Hours As Double
         Dim Amount As Double
         Dim ItemFullName As String
-        ' LastTxnDate is one value shared by every line of every invoice, not one per item. A
-        ' line's nonzero rate replaces the item rate only when its invoice date is later than
-        ' every invoice seen so far. Later lines of that same invoice do not pass, because the
+        ' LastTxnDates holds one date per item. A line's nonzero rate replaces the item rate
+        ' only when its invoice date is later than every invoice seen so far for that item.
+        ' A later line for the same item on that same invoice does not pass, because the
         ' test is strictly greater.
-        Dim LastTxnDate As Date = Nothing
+        Dim LastTxnDates As New Dictionary(Of ServiceItem, Date)
         Dim IsPending As Boolean = False
         For Each InvoiceNode As XmlElement In q.Response.SelectNodes("//InvoiceRet")
             ' An absent or unparsable date leaves TxnDate at Date.MinValue. It then passes the
@@ -133,9 +133,11 @@ Public Class ContractStatusTM
                                 'This line has a rate, and the item may not have a rate yet
                                 item.Rate = Rate
                             End If
+                            Dim LastTxnDate As Date = Nothing
+                            LastTxnDates.TryGetValue(item, LastTxnDate)
                             If TxnDate > LastTxnDate Then
                                 'this is the most recent record for this item name so far, so make its rate the item's rate
-                                LastTxnDate = TxnDate
+                                LastTxnDates(item) = TxnDate
                                 If Rate <> 0 Then
                                     item.Rate = Rate
                                 End If
@@ -156,7 +158,7 @@ Public Class ContractStatusTM
         Dim Hours As Double
         Dim Amount As Double
         Dim ItemFullName As String
-        Dim LastTxnDate As Date = Nothing
+        Dim LastTxnDates As New Dictionary(Of ServiceItem, Date)
         Dim IsPending As Boolean = False
         For Each CreditMemoNode As XmlElement In q.Response.SelectNodes("//CreditMemoRet")
             TxnDate = Nothing
@@ -215,9 +217,11 @@ Public Class ContractStatusTM
                                 'This line has a rate, and the item may not have a rate yet
                                 item.Rate = Rate
                             End If
+                            Dim LastTxnDate As Date = Nothing
+                            LastTxnDates.TryGetValue(item, LastTxnDate)
                             If TxnDate > LastTxnDate Then
                                 'this is the most recent record for this item name so far, so make its rate the item's rate
-                                LastTxnDate = TxnDate
+                                LastTxnDates(item) = TxnDate
                                 If Rate <> 0 Then
                                     item.Rate = Rate
                                 End If
