@@ -100,6 +100,7 @@ Public Class ContractView
 
                     y += fldHeight
                     y = RenderDirectCostEntry(container, acc.Accounts, x, y)
+                    x -= xIndent
                 Else
                     Dim txt As New TextBox()
                     txt.Tag = acc.id
