@@ -81,7 +81,7 @@ Public Class ContractViewOrig
                 node.Text = iJob.Name
                 node.Tag = iJob
 
-                If iJobParent.IsActive Then
+                If iJob.IsActive Then
                     node.ForeColor = Color.Black
                 Else
                     node.ForeColor = Color.Gray
