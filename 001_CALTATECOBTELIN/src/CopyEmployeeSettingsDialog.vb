@@ -136,6 +136,9 @@ Public Class CopyEmployeeSettingsDialog
         Catch ex As Exception
             tran.Rollback()
             Throw ex
+        Finally
+            tran.Dispose()
+            cmd.Dispose()
         End Try
     End Function
 
