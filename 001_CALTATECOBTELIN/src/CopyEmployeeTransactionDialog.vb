@@ -122,19 +122,17 @@ Public Class CopyEmployeeTransactionDialog
         ' Entries table.
         sbSqlStatement.Append("insert into Entries values ( ")
 
-        Dim cmd As New SQLiteCommand
+        Using cmd As New SQLiteCommand
 
         Dim iCount As Integer = 0
 
         For Each sFieldName In CopyFields
-            If SourceEntryRow(sFieldName) IsNot DBNull.Value Then
                 cmd.Parameters.AddWithValue(sFieldName, SourceEntryRow(sFieldName))
                 If iCount > 0 Then
                     sbSqlStatement.Append(",")
                 End If
                 sbSqlStatement.AppendFormat("@{0}", sFieldName)
                 iCount += 1
-            End If
         Next
         sbSqlStatement.Append(");")
 
@@ -175,6 +173,7 @@ Public Class CopyEmployeeTransactionDialog
             tr.Rollback()
             Throw ex
         End Try
+        End Using
 
     End Function
 
