@@ -134,9 +134,12 @@ Public Class CostAllocationWorkbook
         fd.FileName = "Cost Allocation.xlsx"
         If fd.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
             Me.wv.GetLock()
-            ' The file format follows the extension of the chosen file name.
-            Me.wv.ActiveWorkbook.SaveAs(fd.FileName, ExcelUtil.FileFormatFromName(fd.FileName))
-            Me.wv.ReleaseLock()
+            Try
+                ' The file format follows the extension of the chosen file name.
+                Me.wv.ActiveWorkbook.SaveAs(fd.FileName, ExcelUtil.FileFormatFromName(fd.FileName))
+            Finally
+                Me.wv.ReleaseLock()
+            End Try
         End If
     End Sub
     Public Sub RefreshReport()
@@ -177,10 +180,10 @@ Public Class CostAllocationWorkbook
         Else
             psvd.Landscape = False
         End If
-        psvd.Margins.Left = pgs.LeftMargin
-        psvd.Margins.Top = pgs.TopMargin
-        psvd.Margins.Right = pgs.RightMargin
-        psvd.Margins.Bottom = pgs.BottomMargin
+        psvd.Margins.Left = CInt(pgs.LeftMargin * 100 / 72)
+        psvd.Margins.Top = CInt(pgs.TopMargin * 100 / 72)
+        psvd.Margins.Right = CInt(pgs.RightMargin * 100 / 72)
+        psvd.Margins.Bottom = CInt(pgs.BottomMargin * 100 / 72)
 
         Dim dlg As New PageSetupDialog() With {
             .PageSettings = psvd
@@ -191,10 +194,10 @@ Public Class CostAllocationWorkbook
             Else
                 pgs.Orientation = PageOrientation.Portrait
             End If
-            pgs.LeftMargin = psvd.Margins.Left
-            pgs.TopMargin = psvd.Margins.Top
-            pgs.RightMargin = psvd.Margins.Right
-            pgs.BottomMargin = psvd.Margins.Bottom
+            pgs.LeftMargin = psvd.Margins.Left * 72 / 100
+            pgs.TopMargin = psvd.Margins.Top * 72 / 100
+            pgs.RightMargin = psvd.Margins.Right * 72 / 100
+            pgs.BottomMargin = psvd.Margins.Bottom * 72 / 100
         End If
         Me.wv.ReleaseLock()
     End Sub
@@ -291,7 +294,7 @@ Public Class CostAllocationWorkbook
                 End If
                 ws.Cells(r, Me.cCost).Interior.Color = Me.GetComponentCellColor(c)
                 ws.Cells(r, Me.cSource).Value = c.Pool.ShortName
-                ws.Hyperlinks.Add(ws.Cells(r, Me.cSource), "", Me.Refs(pc.SourceId), "", c.Pool.ShortName)
+                ws.Hyperlinks.Add(ws.Cells(r, Me.cSource), "", Me.GetSheetRef(c), "", c.Pool.ShortName)
             Else
                 ws.Cells(r, Me.cCost).Value = pc.GetAllocation(Me.DateRange, RateTypeEnum.Actual)
                 ws.Cells(r, Me.cSource).Value = "General Ledger"
@@ -420,7 +423,7 @@ Public Class CostAllocationWorkbook
                         End If
                         ws.Cells(r, Me.cCost).Interior.Color = Me.GetComponentCellColor(Component)
                         ws.Cells(r, cSource).Value = Component.Pool.ShortName
-                        ws.Hyperlinks.Add(ws.Cells(r, Me.cSource), "", Me.Refs(Component.id), "", Component.Source.ShortName)
+                        ws.Hyperlinks.Add(ws.Cells(r, Me.cSource), "", Me.GetSheetRef(Component), "", Component.Source.ShortName)
                         rPoolTotalEnd = r
                         r += 1
                     End If
@@ -438,7 +441,7 @@ Public Class CostAllocationWorkbook
                 End If
                 ws.Cells(r, Me.cCost).Interior.Color = Me.GetComponentCellColor(c)
                 ws.Cells(r, Me.cSource).Value = c.Pool.ShortName
-                ws.Hyperlinks.Add(ws.Cells(r, Me.cSource), "", Me.Refs(pc.SourceId), "", c.Pool.ShortName)
+                ws.Hyperlinks.Add(ws.Cells(r, Me.cSource), "", Me.GetSheetRef(c), "", c.Pool.ShortName)
             Else
                 ws.Cells(r, Me.cCost).Value = pc.GetAllocation(Me.DateRange, RateTypeEnum.Actual)
                 ws.Cells(r, Me.cSource).Value = "General Ledger"
