@@ -397,6 +397,7 @@ Public Class CostProposalBuilder
     Public Sub AddSchedule(ByVal Node As Xml.XmlElement)
 
         Owner.wv.GetLock()
+        Try
 
         Dim name As String = Node.GetAttribute("Name")
 
@@ -432,7 +433,9 @@ Public Class CostProposalBuilder
 
         End If
 
-        Owner.wv.ReleaseLock()
+        Finally
+            Owner.wv.ReleaseLock()
+        End Try
     End Sub
 
     Private Function CreateSchedule(ByVal Node As Xml.XmlElement, Optional ByVal Sequence As Integer = 0) As Schedule
@@ -525,6 +528,7 @@ Public Class CostProposalBuilder
     Public Sub RemoveSchedule(ByVal Name As String)
 
         Owner.wv.GetLock()
+        Try
 
         ' Dependents are gathered before the schedules go, and only those still present afterwards
         ' are rebuilt. An unknown name removes nothing but still rebuilds the TOC.
@@ -547,7 +551,9 @@ Public Class CostProposalBuilder
 
         GetScheduleByKey("_TOC").Build()
 
-        Owner.wv.ReleaseLock()
+        Finally
+            Owner.wv.ReleaseLock()
+        End Try
     End Sub
 
     Public Function HasAnySchedule(ByVal Name As String) As Boolean
@@ -571,6 +577,7 @@ Public Class CostProposalBuilder
         Calculate()
 
         Owner.wv.GetLock()
+        Try
 
         For Each s As Schedule In Schedules
             ' Clearing Built makes BuildSchedules rebuild every schedule, not just new ones.
@@ -581,7 +588,9 @@ Public Class CostProposalBuilder
 
         Owner.wv.Refresh()
 
-        Owner.wv.ReleaseLock()
+        Finally
+            Owner.wv.ReleaseLock()
+        End Try
     End Sub
 
     Public Sub Highlight()
