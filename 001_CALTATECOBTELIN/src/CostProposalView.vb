@@ -81,10 +81,13 @@ Public Class CostProposalView
         dlg.FileName = "Incurred Cost Proposal.xlsx"
         If dlg.ShowDialog() = DialogResult.OK Then
             Me.wv.GetLock()
-            ' The file format comes from the extension the user picked, not from the default .xlsx
-            ' name.
-            Me.wv.ActiveWorkbook.SaveAs(dlg.FileName, ExcelUtil.FileFormatFromName(dlg.FileName))
-            Me.wv.ReleaseLock()
+            Try
+                ' The file format comes from the extension the user picked, not from the default .xlsx
+                ' name.
+                Me.wv.ActiveWorkbook.SaveAs(dlg.FileName, ExcelUtil.FileFormatFromName(dlg.FileName))
+            Finally
+                Me.wv.ReleaseLock()
+            End Try
         End If
     End Sub
 
@@ -115,10 +118,10 @@ Public Class CostProposalView
         Else
             pageSettings.Landscape = False
         End If
-        pageSettings.Margins.Left = CInt(setup.LeftMargin)
-        pageSettings.Margins.Top = CInt(setup.TopMargin)
-        pageSettings.Margins.Right = CInt(setup.RightMargin)
-        pageSettings.Margins.Bottom = CInt(setup.BottomMargin)
+        pageSettings.Margins.Left = CInt(setup.LeftMargin * 100 / 72)
+        pageSettings.Margins.Top = CInt(setup.TopMargin * 100 / 72)
+        pageSettings.Margins.Right = CInt(setup.RightMargin * 100 / 72)
+        pageSettings.Margins.Bottom = CInt(setup.BottomMargin * 100 / 72)
 
         dlg = New PageSetupDialog
         ' The dialog edits this same PageSettings object, so the values read back after OK are the
@@ -131,10 +134,10 @@ Public Class CostProposalView
             Else
                 setup.Orientation = PageOrientation.Portrait
             End If
-            setup.LeftMargin = pageSettings.Margins.Left
-            setup.TopMargin = pageSettings.Margins.Top
-            setup.RightMargin = pageSettings.Margins.Right
-            setup.BottomMargin = pageSettings.Margins.Bottom
+            setup.LeftMargin = pageSettings.Margins.Left * 72 / 100
+            setup.TopMargin = pageSettings.Margins.Top * 72 / 100
+            setup.RightMargin = pageSettings.Margins.Right * 72 / 100
+            setup.BottomMargin = pageSettings.Margins.Bottom * 72 / 100
         End If
 
         Me.wv.ReleaseLock()
