@@ -7,7 +7,8 @@ Public Class DoCompanySetupWizardCommand
 
     Public Overrides Sub OnExecute()
         ' Modal over Services.Main; the result is not used here.
-        Dim wiz As New CompanySetupWizard
-        wiz.ShowDialog(Services.Main)
+        Using wiz As New CompanySetupWizard
+            wiz.ShowDialog(Services.Main)
+        End Using
     End Sub
 End Class
