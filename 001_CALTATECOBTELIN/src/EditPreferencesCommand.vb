@@ -6,6 +6,7 @@ Public Class EditPreferencesCommand
         Dim Dialog As PreferencesDialog = New PreferencesDialog
         ' Modal over Services.Main; the result is not checked here.
         Dim Result As DialogResult = Dialog.ShowDialog(Services.Main)
+        Dialog.Dispose()
     End Sub
 
 
