@@ -131,9 +131,10 @@ Public Class HelpView
 
     Private Sub GetOnlineTOC()
         Try
-            Dim client As New System.Net.WebClient
             Dim tocText As String
-            tocText = client.DownloadString(New Uri(My.Resources.HelpURL & "/toc.xml"))
+            Using client As New System.Net.WebClient
+                tocText = client.DownloadString(New Uri(My.Resources.HelpURL & "/toc.xml"))
+            End Using
             If tocText.Length > 0 Then
                 _BaseURL = My.Resources.HelpURL
                 Dim i As Integer = 0
@@ -157,8 +158,22 @@ Public Class HelpView
                 End If
             End If
         Catch ex As Exception
-            ' ignore any errors
+            ' Replaces the loading placeholder so the contents tree does not wait forever.
+            Try
+                If Me.InvokeRequired Then
+                    Me.Invoke(New BasicDelegate(AddressOf ShowTOCError))
+                Else
+                    ShowTOCError()
+                End If
+            Catch
+                ' The form may already be closed.
+            End Try
         End Try
+    End Sub
+
+    Private Sub ShowTOCError()
+        tvTOC.Nodes.Clear()
+        tvTOC.Nodes.Add("Contents could not be loaded.")
     End Sub
 
     Private Sub tvTOC_AfterSelect(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles tvTOC.AfterSelect
