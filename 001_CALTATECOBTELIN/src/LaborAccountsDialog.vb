@@ -89,7 +89,7 @@ Public Class LaborAccountsDialog
     End Sub
 
     Private Sub tvAccounts_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles tvAccounts.MouseMove
-        If _DownPoint.IsEmpty = False AndAlso Me.tvAccounts.SelectedNode IsNot Nothing Then
+        If _DownPoint.IsEmpty = False AndAlso e.Button <> System.Windows.Forms.MouseButtons.None AndAlso Me.tvAccounts.SelectedNode IsNot Nothing Then
             Dim X As Integer = Math.Abs(e.X - _DownPoint.X)
             Dim Y As Integer = Math.Abs(e.Y - _DownPoint.Y)
             ' A drag starts once the pointer is more than 3 pixels from the press point on either
@@ -140,9 +140,9 @@ Public Class LaborAccountsDialog
 
     Private Sub dbIndirect_ItemAdded(ByVal sender As Object, ByVal e As DropBox.ListItemEventArgs) Handles dbIndirect.ItemAdded
         Dim Account As Account = Services.Model.Accounts.Find(e.Item.Key)
-        ' Adds to the existing flags, so an account still carrying DirectLabor reloads into the
-        ' direct list.
-        Account.ReportingCategory = Account.ReportingCategory Or ReportingCategoryFlags.IndirectLabor Or ReportingCategoryFlags.ThirdLevel
+        ' Adds to the existing flags and drops DirectLabor, so the account reloads into the
+        ' indirect list.
+        Account.ReportingCategory = (Account.ReportingCategory And Not ReportingCategoryFlags.DirectLabor) Or ReportingCategoryFlags.IndirectLabor Or ReportingCategoryFlags.ThirdLevel
     End Sub
 
     Private Sub dbIndirect_ItemRemoved(ByVal sender As Object, ByVal e As DropBox.ListItemEventArgs) Handles dbIndirect.ItemRemoved
