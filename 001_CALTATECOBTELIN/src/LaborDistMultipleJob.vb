@@ -85,7 +85,7 @@ Public Class LaborDistMultipleJob
 		ws.Cells(r, 4).Value = "Name" : ws.Cells(r, 4).HorizontalAlignment = SpreadsheetGear.HAlign.Left
 
 		' This tests the report's Title property, not a parameter.
-		If Title = "Direct Labor" Then
+		If Title = "Contract Labor Detail" Then
 			ws.Cells(r, 5).Value = "Item"
 		Else
 			ws.Cells(r, 5).Value = ""
