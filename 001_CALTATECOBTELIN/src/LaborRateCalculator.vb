@@ -45,6 +45,7 @@ Public Class LaborRateCalculator
             End If
 
             If TypeOf (Control) Is TextBox Then
+                RemoveHandler Control.Validated, AddressOf OnTextBoxValidated
                 AddHandler Control.Validated, AddressOf OnTextBoxValidated
             End If
 
@@ -256,6 +257,10 @@ Public Class LaborRateCalculator
             ws.AddControl("HoursPerYear", txtHoursPerYear, "n0")
             ws.AddControl("HourlyBase", lblHourlyBase, "n2")
 
+            Dim OldControls As New List(Of Control)
+            For Each oc As Control In pnlRates.Controls
+                OldControls.Add(oc)
+            Next
             pnlRates.Controls.Clear()
 
             _DirectLaborAccount = Nothing
@@ -283,7 +288,7 @@ Public Class LaborRateCalculator
                 Next
 
                 Dim CurrentRow As Integer
-                Dim Bold As New Font(Me.Font, FontStyle.Bold)
+                Dim Bold As Font = _BoldFont
 
                 ' Column header
                 pnlRates.RowStyles.Clear()
@@ -350,6 +355,10 @@ Public Class LaborRateCalculator
 
                 _Rendered = True
             End If
+
+            For Each oc As Control In OldControls
+                oc.Dispose()
+            Next
         End If
     End Sub
 
