@@ -224,6 +224,7 @@ Public Class LaborRateWorksheet
             ws.Cells(r, c1).Value = fSum(PoolSubtotals, c1)
             ws.Cells(r, c2).Value = fSum(PoolSubtotals, c2)
             ws.Cells(r, c3).Value = fRef(r, c2)
+            cMap("TotalDirectAllocation") = adr(r, c1)
             ws.Cells(r, c1, r, c3).Borders(BordersIndex.EdgeTop).LineStyle = LineStyle.Double
 
             CurrentSubtotalRow = r
@@ -296,12 +297,12 @@ Public Class LaborRateWorksheet
             ws.Cells(r, c0).Value = ind("Total {0}", Pool.ShortName)
             ws.Cells(r, c1).Formula = fSum(firstRow, c1, r - 1, c1)
             ws.Cells(r, c2).Formula = fSum(firstRow, c2, r - 1, c2)
-            ws.Cells(r, c3).Formula = fRef(r, c2)
+            ws.Cells(r, c3).Value = fRef(r, c2)
             ws.Cells(r, c1, r, c3).Borders(BordersIndex.EdgeTop).LineStyle = LineStyle.Double
 
             ' Maps to the rate column, not the allocation column. OnBuildReport reads it to
             ' decide whether to default a rate to 100%.
-            cMap.Add("TotalDirectAllocation", adr(r, c1))
+            cMap("TotalDirectAllocation") = adr(r, c1)
             r += 1
         End If
 
