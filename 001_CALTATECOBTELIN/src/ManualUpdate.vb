@@ -23,6 +23,7 @@ Imports CALTATEC.OBTELIN.Core
     Public Overrides Sub OnExecute()
         Dim monitorStart As ProcessStartInfo = Nothing
         Dim updaterStart As ProcessStartInfo = Nothing
+        Dim monitorProcess As Process = Nothing
 
         Dim dlg As UpdateCheck = New UpdateCheck()
         If Updater IsNot Nothing Then
@@ -44,7 +45,7 @@ Imports CALTATEC.OBTELIN.Core
                     monitorStart.Arguments &= " -DEBUG"
                     updaterStart.Arguments &= " -DEBUG"
                 End If
-                Process.Start(monitorStart)
+                monitorProcess = Process.Start(monitorStart)
             End If
 
             ' If the updater fails to start or throws, the app stays open instead of shutting down
@@ -54,6 +55,10 @@ Imports CALTATEC.OBTELIN.Core
                     Return
                 End If
             Catch ex As Exception
+                If monitorProcess IsNot Nothing AndAlso Not monitorProcess.HasExited Then
+                    monitorProcess.Kill()
+                End If
+                MessageBox.Show(Services.Main, ex.Message)
                 Return
             End Try
 
