@@ -300,9 +300,10 @@ Namespace OrgChart
             ' The root is drawn as a larger heading, with no box and no connectors to its
             ' children.
             If IsRoot Then
-                Dim font As Drawing.Font = New Drawing.Font("Segoe UI", 18)
-                Dim S As SizeF = g.MeasureString(Name, font)
-                g.DrawString(Name, font, Brushes.Black, midX - (S.Width / 2), Top + 4)
+                Using font As Drawing.Font = New Drawing.Font("Segoe UI", 18)
+                    Dim S As SizeF = g.MeasureString(Name, font)
+                    g.DrawString(Name, font, Brushes.Black, midX - (S.Width / 2), Top + 4)
+                End Using
             End If
             If Not IsRoot Then
                 g.DrawRectangle(Pens.Black, r)
