@@ -74,7 +74,9 @@ Public Class OrgChartView
         ' The box is never smaller than the visible area, so the white canvas fills the panel; a
         ' larger chart makes the panel scroll.
         pic.Size = New Size(Math.Max(js.Width, parent.Width - pic.Left), Math.Max(js.Height, parent.Height - pic.Top))
+        Dim previous = pic.Image
         pic.Image = js
+        If previous IsNot Nothing Then previous.Dispose()
     End Sub
 
     Public Sub ApplyChanges() Implements IBudgetSubView.ApplyChanges
@@ -103,7 +105,7 @@ Public Class OrgChartView
         ' scale to 0 through 2.
         Dim scale = sZoom.Value / 100
         Dim sourceRect As New Rectangle(0, 0, CInt(source.Width * scale), CInt(source.Height * scale))
-        Dim parentSize = New Size(Math.Max(source.Width, pic.Parent.Width - pic.Left), Math.Max(source.Height, pic.Parent.Height - pic.Top))
+        Dim parentSize = New Size(Math.Max(sourceRect.Width, pic.Parent.Width - pic.Left), Math.Max(sourceRect.Height, pic.Parent.Height - pic.Top))
         Dim targetWidth = 0
         Dim targetHeight = 0
         If Cropped Then
@@ -115,7 +117,7 @@ Public Class OrgChartView
         End If
         ' Uncropped, the canvas covers the visible area for display; cropped, it is exactly the
         ' scaled chart, so pages hold no extra blank area.
-        Dim target As New Drawing.Bitmap(targetWidth, targetHeight)
+        Dim target As New Drawing.Bitmap(Math.Max(1, targetWidth), Math.Max(1, targetHeight))
         Using g = Graphics.FromImage(target)
             g.InterpolationMode = InterpolationMode.High
             g.SmoothingMode = SmoothingMode.HighQuality
@@ -130,6 +132,11 @@ Public Class OrgChartView
         Dim settings = PrintDocument.DefaultPageSettings
         Dim source = GetScaledImage(True)
 
+        If _PageImages IsNot Nothing Then
+            For Each oldPage In _PageImages
+                oldPage.Dispose()
+            Next
+        End If
         _PageImages = New List(Of Image)
 
         ' Page settings are in hundredths of an inch, so divide by 100 and multiply by DPI for
@@ -178,6 +185,7 @@ Public Class OrgChartView
                 _PageImages.Add(page)
             Next
         Next
+        source.Dispose()
         _CurrentPage = 0
     End Sub
 
