@@ -6,7 +6,9 @@ Public Class QueryTester
             If String.IsNullOrEmpty(_TempFile) Then
                 ' The .xml extension lets the browser pane show the response as XML. The path is
                 ' made once per form and reused, so each fetch overwrites the last response.
-                _TempFile = My.Computer.FileSystem.GetTempFileName & ".xml"
+                Dim baseName As String = My.Computer.FileSystem.GetTempFileName
+                _TempFile = baseName & ".xml"
+                IO.File.Delete(baseName)
             End If
             Return _TempFile
         End Get
