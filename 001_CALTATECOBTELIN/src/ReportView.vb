@@ -204,8 +204,8 @@ Public Class ReportView
             tool = CType(GetTool(e.Tool.Key), Infragistics.Win.UltraWinToolbars.TextBoxTool)
 
             If IsNumeric(tool.Text) Then
-                Dim value As Integer = Integer.Parse(tool.Text)
-                If value > 1980 AndAlso value < 2050 Then
+                Dim value As Integer
+                If Integer.TryParse(tool.Text, value) AndAlso value > 1980 AndAlso value < 2050 Then
                     _Builder.BudgetYear = value
                 End If
             End If
@@ -385,7 +385,7 @@ Public Class ReportView
                         Me.UseWaitCursor = True
                         Dim fn As String = sf.FileName
                         Dim rType As Type = baseBuilder.GetType()
-                        Dim usedSheetNames As New HashSet(Of String)
+                        Dim usedSheetNames As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
 
                         Dim workbookSet As IWorkbookSet = Factory.GetWorkbookSet()
                         ' The new workbook starts with one placeholder sheet. Job sheets are
@@ -484,16 +484,19 @@ Public Class ReportView
             ' Prevent any changes while we save
             Application.DoEvents()
             wv.GetLock()
-            ' The file format follows the extension of the chosen file name.
-            wv.ActiveWorkbook.SaveAs(Filename, ExcelUtil.FileFormatFromName(Filename))
-            wv.ReleaseLock()
-            Application.DoEvents()
+            Try
+                ' The file format follows the extension of the chosen file name.
+                wv.ActiveWorkbook.SaveAs(Filename, ExcelUtil.FileFormatFromName(Filename))
+            Finally
+                wv.ReleaseLock()
+                Application.DoEvents()
 
-            ' Restore original view mode
-            Select Case originalMode
-                Case ViewModeEnum.Report
-                    UpdateViewMode(ViewModeEnum.Report)
-            End Select
+                ' Restore original view mode
+                Select Case originalMode
+                    Case ViewModeEnum.Report
+                        UpdateViewMode(ViewModeEnum.Report)
+                End Select
+            End Try
 
         End If
     End Sub
@@ -619,10 +622,10 @@ Public Class ReportView
             setup.Landscape = False
         End If
 
-        setup.Margins.Left = sh.LeftMargin
-        setup.Margins.Top = sh.TopMargin
-        setup.Margins.Right = sh.RightMargin
-        setup.Margins.Bottom = sh.BottomMargin
+        setup.Margins.Left = CInt(sh.LeftMargin * 100 / 72)
+        setup.Margins.Top = CInt(sh.TopMargin * 100 / 72)
+        setup.Margins.Right = CInt(sh.RightMargin * 100 / 72)
+        setup.Margins.Bottom = CInt(sh.BottomMargin * 100 / 72)
         Dim dia As New PageSetupDialog
         dia.PageSettings = setup
         If dia.ShowDialog = Global.System.Windows.Forms.DialogResult.OK Then
@@ -631,10 +634,10 @@ Public Class ReportView
             Else
                 sh.Orientation = PageOrientation.Portrait
             End If
-            sh.LeftMargin = setup.Margins.Left
-            sh.TopMargin = setup.Margins.Top
-            sh.RightMargin = setup.Margins.Right
-            sh.BottomMargin = setup.Margins.Bottom
+            sh.LeftMargin = setup.Margins.Left * 72 / 100.0
+            sh.TopMargin = setup.Margins.Top * 72 / 100.0
+            sh.RightMargin = setup.Margins.Right * 72 / 100.0
+            sh.BottomMargin = setup.Margins.Bottom * 72 / 100.0
         End If
         Me.wv.ReleaseLock()
     End Sub
