@@ -105,7 +105,7 @@ Public Class ReportingCategoriesEditor
     End Sub
 
     Private Sub tvAccounts_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles tvAccounts.MouseMove
-        If Not _DownPoint.IsEmpty Then
+        If Not _DownPoint.IsEmpty AndAlso e.Button <> System.Windows.Forms.MouseButtons.None Then
             Dim iDeltaX As Integer = Math.Abs(e.X - _DownPoint.X)
             Dim iDeltaY As Integer = Math.Abs(e.Y - _DownPoint.Y)
             ' A drag starts only after the pointer moves more than 3 pixels on either axis from
