@@ -73,8 +73,8 @@ Public Class SchedD
             ws.Names.Add(RefKey("ClaimedBase{0}", Pool.RefName), fRef(r, AllocationCol))
             ws.Cells(r, NotesCol).Formula = fSum(SubtotalRow, NotesCol, TotalRow, NotesCol)
             ws.Cells(r, NotesCol).NumberFormat = FormatStrings.Percentage
-            ws.Cells(TotalRow, AmountCol, TotalRow, NotesCol).Borders(BordersIndex.EdgeBottom).LineStyle = LineStyle.Double
-            ws.Cells(r, AmountCol, r, NotesCol).Borders(BordersIndex.EdgeBottom).LineStyle = LineStyle.Continuous
+            ws.Cells(TotalRow, AmountCol, TotalRow, NotesCol).Borders(BordersIndex.EdgeBottom).LineStyle = LineStyle.Continuous
+            ws.Cells(r, AmountCol, r, NotesCol).Borders(BordersIndex.EdgeBottom).LineStyle = LineStyle.Double
             r += 1
         Else
             ws.Names.Add(RefKey("ClaimedBase{0}", Pool.RefName), fRef(SubtotalRow, AllocationCol))
