@@ -265,14 +265,13 @@ Public Class SchedF
     End Sub
 
     Private Function GetTotalBPBase(ByVal Pool As CostPool) As String
-        Dim BPFlags As ReportingCategoryFlags = ReportingCategoryFlags.IRD Or ReportingCategoryFlags.BP
+        Dim BPFlags As ReportingCategoryFlags = ReportingCategoryFlags.RD Or ReportingCategoryFlags.BP
         Dim s As New System.Text.StringBuilder
         For Each CostComp As CostComponent In Pool.BaseComponents
             Dim Acct As Account = CostComp.OriginalAccount()
             If Acct IsNot Nothing Then
-                ' Both the IR&D and the B&P bits must be set on the account. Either one alone
-                ' does not match.
-                If (Acct.ReportingCategory And BPFlags) = BPFlags Then
+                ' Either the IR&D or the B&P bit set on the account is enough to match.
+                If (Acct.ReportingCategory And BPFlags) <> 0 Then
                     ' These keys are registered by SchedE.WriteIndirect, so SchedE must be
                     ' built first. A component with no registered ref is skipped.
                     Dim Ref = SchedE.GetRef("BaseComponent:" & CostComp.id, False)
