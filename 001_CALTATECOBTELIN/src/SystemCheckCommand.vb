@@ -11,6 +11,7 @@ Imports CALTATEC.OBTELIN.Core
         ' Shown modally, owned by the main window; the command returns when it closes.
         Dim dlg As SystemCheckDialog = New SystemCheckDialog()
         dlg.ShowDialog(Services.Main)
+        dlg.Dispose()
     End Sub
 
 End Class
