@@ -34,6 +34,12 @@ Public Class SystemCheckDialog
         ' Disabled during the run so the DoEvents calls in the writers cannot start a second run.
         cmdStart.Enabled = False
         InitReport()
+        If ReportElement Is Nothing Then
+            cmdStart.Enabled = True
+            Return
+        End If
+        Ticket = ""
+        CompanyFile = ""
 
         ' Services.QBConnection is closed before the tests open their own connection. Any error
         ' from closing it is ignored.
@@ -82,7 +88,7 @@ Public Class SystemCheckDialog
         Try
             WriteResponse("Version: {0}", My.Application.Info.Version)
         Catch ex As Exception
-            WriteError(ex, "Unable to read OBTELIN version - {0}")
+            WriteError(ex, "Unable to read OBTELIN version")
             Return False
         End Try
 
@@ -496,7 +502,7 @@ Public Class SystemCheckDialog
             Err.AppendLine(BaseException.Message)
         End If
 
-        WriteError(Err.ToString)
+        WriteError("{0}", Err.ToString)
     End Sub
 
     Private Sub WriteError(Ex As Exception)
@@ -509,7 +515,7 @@ Public Class SystemCheckDialog
             Err.AppendLine(BaseException.Message)
         End If
 
-        WriteError(Err.ToString)
+        WriteError("{0}", Err.ToString)
     End Sub
 
     Private Sub cmdSave_Click(sender As Object, e As EventArgs) Handles cmdSave.Click
@@ -521,10 +527,10 @@ Public Class SystemCheckDialog
 
         If d.ShowDialog() = Windows.Forms.DialogResult.OK Then
             Try
-                Dim sw As New StreamWriter(d.FileName)
-                ' Writes the live DOM, so the file holds the results and not just the template.
-                sw.Write(RootElement.OuterHtml)
-                sw.Close()
+                Using sw As New StreamWriter(d.FileName)
+                    ' Writes the live DOM, so the file holds the results and not just the template.
+                    sw.Write(RootElement.OuterHtml)
+                End Using
             Catch ex As Exception
                 ExceptionManager.ShowError("Error saving diagnostic report - {0}", ex.Message)
             End Try
@@ -554,6 +560,7 @@ Public Class SystemCheckDialog
                 Dim WaitCount As Integer = 10000
                 For i = 0 To WaitCount
                     If ReportElement IsNot Nothing Then Exit For
+                    System.Windows.Forms.Application.DoEvents()
                     System.Threading.Thread.Sleep(100)
                     ReportElement = ReportDocument.GetElementById("Report")
                 Next
@@ -561,6 +568,7 @@ Public Class SystemCheckDialog
 
             If ReportElement Is Nothing Then
                 ExceptionManager.ShowError("Unable to initialize the diagnostic report.  Please contact CALTATEC techincal support.")
+                Return
             End If
 
             ReportElement.InnerHtml = ""
