@@ -106,6 +106,7 @@ Public Class UpdateCheck
     Private Sub Updater_PercentChange(ByVal sender As Object, ByVal e As System.EventArgs) Handles Updater.ProgressChange
         ' Updater events may arrive on another thread. Invoke runs the update on the UI thread and
         ' blocks the raising thread until it finishes.
+        If Me.IsDisposed OrElse Not Me.IsHandleCreated Then Return
         If Me.InvokeRequired Then
             Me.Invoke(New BasicDelegate(AddressOf UpdateProgress))
         Else
@@ -157,10 +158,19 @@ Public Class UpdateCheck
 
     Private Delegate Sub BasicDelegate()
     Private Sub Updater_StatusChange(ByVal sender As Object, ByVal e As System.EventArgs) Handles Updater.StatusChange
+        If Me.IsDisposed OrElse Not Me.IsHandleCreated Then Return
         If Me.InvokeRequired Then
             Me.Invoke(New BasicDelegate(AddressOf UpdateStatus))
         Else
             UpdateStatus()
         End If
+    End Sub
+
+    Private Sub UpdateCheck_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+        If Me.Updater Is Nothing Then Return
+        Select Case Me.Updater.Status
+            Case Updater.StatusEnum.CheckingForUpdates, Updater.StatusEnum.Downloading
+                Me.Updater.Cancel()
+        End Select
     End Sub
 End Class
