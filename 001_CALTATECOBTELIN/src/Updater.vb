@@ -201,7 +201,7 @@ Public Class Updater
                 Directory.CreateDirectory(Me.TempFolder)
 
             Catch ex As Exception
-                SetStatus(StatusEnum.Failed, Message)
+                SetStatus(StatusEnum.Failed, ex.Message)
                 Exit Sub
 
             End Try
@@ -240,19 +240,27 @@ Public Class Updater
                 If Not DirTarget.Exists Then DirTarget.Create()
                 Dim TargetFileInfo As New FileInfo(FileTarget)
                 Dim FileSource As String = UpdateURL & FileName
-                Dim br As New BinaryReader(wc.OpenRead(FileSource))
-                Dim bw As New BinaryWriter(TargetFileInfo.OpenWrite)
-                Dim buffer() As Byte = Array.CreateInstance(GetType(Byte), BufferSize)
-                Dim bytesRead As Integer = br.Read(buffer, 0, BufferSize)
-                Do While bytesRead > 0 AndAlso Not Cancelled
-                    bw.Write(buffer, 0, bytesRead)
-                    BytesDownloaded += bytesRead
-                    TotalBytesDownloaded += bytesRead
-                    Me.Progress = CInt(TotalBytesDownloaded * 100 \ Me.TotalDownloadSize)
-                    bytesRead = br.Read(buffer, 0, BufferSize)
-                Loop
-                bw.Close()
-                br.Close()
+                Dim br As BinaryReader = Nothing
+                Dim bw As BinaryWriter = Nothing
+                Try
+                    br = New BinaryReader(wc.OpenRead(FileSource))
+                    bw = New BinaryWriter(TargetFileInfo.OpenWrite)
+                    Dim buffer() As Byte = Array.CreateInstance(GetType(Byte), BufferSize)
+                    Dim bytesRead As Integer = br.Read(buffer, 0, BufferSize)
+                    Do While bytesRead > 0 AndAlso Not Cancelled
+                        bw.Write(buffer, 0, bytesRead)
+                        BytesDownloaded += bytesRead
+                        TotalBytesDownloaded += bytesRead
+                        Me.Progress = CInt(TotalBytesDownloaded * 100 \ Me.TotalDownloadSize)
+                        bytesRead = br.Read(buffer, 0, BufferSize)
+                    Loop
+                Catch ex As Exception
+                    SetStatus(StatusEnum.Failed, String.Format("Unable to download updates at this time.  Please try again later - {0}", ex.Message))
+                    Exit Sub
+                Finally
+                    If bw IsNot Nothing Then bw.Close()
+                    If br IsNot Nothing Then br.Close()
+                End Try
                 If Cancelled Then Exit Sub
 
                 '********** Validate the received file
