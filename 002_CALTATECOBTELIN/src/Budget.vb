@@ -228,10 +228,10 @@ Public Class Budget
     End Function
 
     Public Sub UpdateDefaultEscalation(ByVal OldValue As Decimal, ByVal NewValue As Decimal)
-        ' Rates within 0.01 of OldValue are replaced, so entries that differ only by rounding
+        ' Rates within 0.00005 of OldValue are replaced, so entries that differ only by rounding
         ' still match, and entries with other rates are left alone. Both values must be in the
         ' stored form, which EnsureEscalation writes as DefaultEscalation / 100.
-        Using UpdateRates As New SQLiteCommand("update Entries set Rate=@NewValue where Unit=5 and abs(Rate - @OldValue) < 0.01", Connection)
+        Using UpdateRates As New SQLiteCommand("update Entries set Rate=@NewValue where Unit=5 and abs(Rate - @OldValue) < 0.00005", Connection)
             UpdateRates.Parameters.AddWithValue("NewValue", NewValue)
             UpdateRates.Parameters.AddWithValue("OldValue", OldValue)
             UpdateRates.ExecuteNonQuery()
@@ -501,7 +501,7 @@ Public Class Budget
         InsertJobs.Parameters.Add("TotalFundedAmount", DbType.Double)
         InsertJobs.Parameters.Add("ContractCeiling", DbType.Double)
         InsertJobs.Parameters.Add("IsActive", DbType.Boolean)
-        InsertJobs.Parameters.Add("Sequence", DbType.Boolean)
+        InsertJobs.Parameters.Add("Sequence", DbType.Int32)
         InsertJobs.Parameters.Add("Excluded", DbType.Boolean)
         InsertJobs.Parameters.Add("BillingMethod", DbType.Int32)
         InsertJobs.Parameters.Add("Fee", DbType.Double)
@@ -527,7 +527,7 @@ Public Class Budget
         UpdateJobs.Parameters.Add("TotalFundedAmount", DbType.Double)
         UpdateJobs.Parameters.Add("ContractCeiling", DbType.Double)
         UpdateJobs.Parameters.Add("IsActive", DbType.Boolean)
-        UpdateJobs.Parameters.Add("Sequence", DbType.Boolean)
+        UpdateJobs.Parameters.Add("Sequence", DbType.Int32)
         UpdateJobs.Prepare()
 
         Try
