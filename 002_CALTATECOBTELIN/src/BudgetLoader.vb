@@ -358,7 +358,7 @@ Public Class BudgetLoader
                     cmd.Parameters.Add("TotalFundedAmount", DbType.Double)
                     cmd.Parameters.Add("ContractCeiling", DbType.Double)
                     cmd.Parameters.Add("IsActive", DbType.Boolean)
-                    cmd.Parameters.Add("Sequence", DbType.Boolean)
+                    cmd.Parameters.Add("Sequence", DbType.Int32)
                     cmd.Parameters.Add("Excluded", DbType.Boolean)
                     cmd.Parameters.Add("BillingMethod", DbType.Int32)
                     cmd.Parameters.Add("Fee", DbType.Double)
@@ -975,7 +975,7 @@ Public Class BudgetLoader
     Private Function LoadBaseData() As Boolean
 
         Using Transaction As SQLiteTransaction = Connection.BeginTransaction
-            Dim Cmd As SQLiteCommand
+            Dim Cmd As SQLiteCommand = Nothing
             Try
                 Cmd = New SQLiteCommand("insert into BaseData(DataKey, Value) values (@DataKey, @Value);", Me.Connection, Transaction)
                 Cmd.Parameters.Add("DataKey", DbType.String)
@@ -1008,6 +1008,8 @@ Public Class BudgetLoader
                 Transaction.Rollback()
                 ExceptionManager.ShowError(ex, "Unable to load base year data from QuickBooks.  Default account escalation will not be available")
                 Return False
+            Finally
+                If Cmd IsNot Nothing Then Cmd.Dispose()
             End Try
         End Using
     End Function
