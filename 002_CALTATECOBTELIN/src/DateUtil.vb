@@ -10,7 +10,10 @@ Public Class DateUtil
         End If
 
         If IsNumeric(Name) Then
-            Dim Val As Integer = Integer.Parse(Name)
+            Dim Val As Integer
+            If Not Integer.TryParse(Name, Val) Then
+                Return DefaultValue
+            End If
             If Val >= 1 AndAlso Val <= 12 Then
                 Return Val
             Else
@@ -76,7 +79,7 @@ Public Class DateUtil
         Dim Range As DateRange = CurrentFiscalYear(StartMonth)
 
         Dim StartDate As Date = Range.Start.AddYears(-1)
-        Dim EndDate As Date = Range.End.AddYears(-1)
+        Dim EndDate As Date = Range.Start.AddDays(-1)
 
         Return New DateRange(StartDate, EndDate)
     End Function
@@ -88,7 +91,7 @@ Public Class DateUtil
     ''' before.
     ''' </summary>
     Public Shared Function FiscalYear(EndDate As Date) As DateRange
-        Return New DateRange(EndDate.AddYears(-1).AddDays(1), EndDate)
+        Return New DateRange(EndDate.AddDays(1).AddYears(-1), EndDate)
     End Function
 
     Public Shared Function ParseBudgetYear(Value As String) As Integer
@@ -141,7 +144,7 @@ Public Class DateUtil
         Remainder = Days Mod 7
 
         'add in the remainder days
-        If EndDate.DayOfWeek < StartDate.DayOfWeek Then
+        If Remainder > 0 AndAlso EndDate.DayOfWeek < StartDate.DayOfWeek Then
             ' When the end weekday is lower, the leftover days wrap over a weekend, so 2 are taken
             ' off. Thursday to the next Monday is 5 days, and 5 - 2 = 3.
             Return WorkingDays + (Remainder - 2)
