@@ -412,7 +412,7 @@ Public Class QBConnection
             If Me.IsInSession Then
                 ' Taken so the close cannot interleave with a request holding the lock.
                 SyncLock LockObject
-                    CloseConnection()
+                    If Not _IsBusy AndAlso Math.Abs(Environment.TickCount - _LastUsed) >= Me.TimeoutInterval Then CloseConnection()
                 End SyncLock
             End If
         End If
