@@ -309,9 +309,9 @@ Public Class LaunchBudgetDialog
             ' it.
             Dim dtFiscalEnd As Date = New Date(GetBudgetYear(), Services.Model.Company.FiscalYearEnd, 1).AddMonths(1)
             Dim dtCurrentEnd As Date = dtFiscalEnd.AddDays(-1)
-            Dim dtCurrentStart As Date = dtCurrentEnd.AddYears(-1).AddDays(1)
+            Dim dtCurrentStart As Date = dtFiscalEnd.AddYears(-1)
             Dim CurrentYear As New DateRange(dtCurrentStart, dtCurrentEnd)
-            Dim PreviousYear As New DateRange(dtCurrentStart.AddYears(-1), dtCurrentEnd.AddYears(-1))
+            Dim PreviousYear As New DateRange(dtFiscalEnd.AddYears(-2), dtCurrentStart.AddDays(-1))
             BudgetFile = manager.CreateNew(Services.Model, BudgetYear, Name, Name, CurrentYear, PreviousYear)
             ' An empty path from the manager counts as failure, so the dialog stays open.
             If String.IsNullOrEmpty(BudgetFile) Then
