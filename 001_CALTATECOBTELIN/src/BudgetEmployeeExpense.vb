@@ -262,7 +262,7 @@ Public Class BudgetEmployeeExpense
                 ws.Cells(Row, AccountCol).Value = Indent(acct.Name, Level)
                 ws.Cells(Row, JobCol).Value = JobName
                 ws.Cells(Row, DescCol).Value = DBUtil.GetRowValue(Of String)(EntryRow, "Description", "")
-                ws.Cells(Row, HoursCol).Value = DBUtil.GetRowValue(Of Integer)(EntryRow, "Quantity", 0)
+                ws.Cells(Row, HoursCol).Value = DBUtil.GetRowValue(Of Decimal)(EntryRow, "Quantity", 0)
                 ws.Cells(Row, AmountCol).Value = DBUtil.GetRowValue(Of Decimal)(EntryRow, "Amount", 0D)
                 ws.Cells(Row, AmountCol).NumberFormat = FormatStrings.Currency
                 offset = 1
