@@ -123,7 +123,7 @@ Public Class RateModelEditor
     Private Sub tvAccounts_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles tvAccounts.MouseMove
         ' An empty _DownPoint means no press is pending. A press at exactly (0,0) therefore never
         ' starts a drag.
-        If Not _DownPoint.IsEmpty Then
+        If Not _DownPoint.IsEmpty AndAlso e.Button <> System.Windows.Forms.MouseButtons.None Then
             Dim dx As Integer = Math.Abs(e.X - _DownPoint.X)
             Dim dy As Integer = Math.Abs(e.Y - _DownPoint.Y)
             ' A drag starts once the mouse moves more than 3 pixels on either axis. For example, a
@@ -197,7 +197,7 @@ Public Class RateModelEditor
     End Sub
 
     Private Sub tvAllocations_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles tvAllocations.MouseMove
-        If Not _DownPoint.IsEmpty Then
+        If Not _DownPoint.IsEmpty AndAlso e.Button <> System.Windows.Forms.MouseButtons.None Then
             Dim dx As Integer = Math.Abs(e.X - _DownPoint.X)
             Dim dy As Integer = Math.Abs(e.Y - _DownPoint.Y)
             If (dx > 3 OrElse dy > 3) Then
