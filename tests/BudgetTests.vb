@@ -430,10 +430,18 @@ Public Class BudgetTests
         Year.Text = "1850"
         Validate(Year)
         Assert.Equal(CStr(Today.Year + 1), Year.Text)
+        ' Escalated accounts at the old default follow the new one; a rate the user set stays.
+        View.Budget.EnsureEscalation(Acct("6510").id)
+        View.Budget.EnsureEscalation(Acct("6520").id)
+        Using Cmd As New SQLiteCommand("update Entries set Rate=0.005 where Unit=5 and AccountId=@p0", View.Budget.Connection)
+            Cmd.Parameters.AddWithValue("p0", Acct("6520").id)
+            Cmd.ExecuteNonQuery()
+        End Using
         ' I9, I10: Jane reports to Tom; her title, pay and supervisor go to Bob.
         AppHost.Run("view:OpenView?Name=Personnel")
         Dim Emp As Form = TabForm(View, "Personnel")
         Assert.Equal("3", Scalar("select Value from Settings where Name='DefaultEscalation'"))
+        Assert.Equal({0.03, 0.005}, {"6510", "6520"}.Select(Function(N) CDbl(Scalar("select Rate from Entries where Unit=5 and AccountId=@p0", Acct(N).id))))
         Dim List As ListView = Ctl(Of ListView)(Emp, "lv")
         List.Items.Cast(Of ListViewItem).First(Function(I) I.Text = "Jane Smith").Selected = True
         Ctl(Of ComboBox)(Emp, "cmbSupervisor").SelectedValue = "80000204-1735689600"

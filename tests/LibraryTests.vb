@@ -75,6 +75,14 @@ Public Class DateRangeTests
     End Sub
 
     <Fact>
+    Public Sub WorkingDaysAndFiscalYearsKeepEveryDay()
+        ' Two whole weeks from a Tuesday to a Monday are ten working days.
+        Assert.Equal(10, DateUtil.GetWorkingDays(#10/1/2024#, #10/14/2024#))
+        ' A fiscal year ending 28 February 2025 starts on 1 March 2024, after the leap day.
+        Assert.Equal(#3/1/2024#, DateUtil.FiscalYear(#2/28/2025#).Start)
+    End Sub
+
+    <Fact>
     Public Sub StorageStringRoundTrips()
         Dim Custom As New DateRange(New Date(2025, 10, 1), New Date(2026, 9, 30))
         Dim Back As DateRange = DateRange.FromStorageString(Custom.ToStorageString, Nothing)

@@ -208,6 +208,8 @@ Public Class ReportTests
         Assert.Equal({1000.0, 46000, 100, 4600, 1100}, Enumerable.Range(1, 5).Select(Function(I) Beside(Ws, "Engineer", I + 1)).ToArray)
         Assert.Equal(175000.0, Beside(Ws, "Engineer", 11), 2)
         Assert.Equal(230500.0, Beside(Ws, "Total", 11, Find(Ws, "Travel")(0)), 2)
+        ' The grand total's hours to date and their share of all 1,700 budgeted hours.
+        Assert.Equal({1100.0, Math.Round(1100.0 / 1700, 6)}, {6, 7}.Select(Function(I) Math.Round(Beside(Ws, "Total", I, Find(Ws, "Travel")(0)), 6)))
         ' A job with no labor lines gives an empty report with its total row, not an error in A1.
         V.Builder.SelectedJob = Job("Acme Aerospace:Proposal Support")
         Ws = V.Builder.Worksheet

@@ -72,7 +72,11 @@ Public Class SetupTests
     Public Sub SetupWizardImportsTheBuiltInTemplateWithFacilities()
         AppHost.Start()
         NewCompany()
-        Assert.Equal("Company setup completed successfully", RunWizard("Standard", Facilities:=True))
+        ' The accounts page left with Back and entered again with Next keeps the template's tree.
+        Assert.Equal("Company setup completed successfully", RunWizard("Standard", Edit:=Sub(W)
+                                                                                             Click(W, "Button1")
+                                                                                             Click(W, "Button2")
+                                                                                         End Sub, Facilities:=True))
         Dim Accounts As List(Of XElement) = CompanyAccounts()
         Dim Template As XDocument = XDocument.Load(GetType(MainForm).Assembly.GetManifestResourceStream("CALTATEC.OBTELIN.f_Standard"))
         Assert.Equal(2 + Template.Descendants.Count(Function(E) E.Name.LocalName = "Account"), Accounts.Count)
@@ -247,6 +251,9 @@ Public Class SetupTests
         Assert.Equal(ContractTypeEnum.None, Services.Model.FindJobByFullName("Navy:N00024-25-C-4101").ContractType)
         Assert.Equal(Accounts, Services.Model.Accounts.Flatten.Count)
         Assert.Contains(AppHost.Main.MdiChildren, Function(F) TypeOf F Is HomeView)
+        ' The current model file chosen as the backup is restored, not deleted.
+        Assert.Equal("You rate model has been successfully restored", BackupRestore(True, Services.Model.ModelFile))
+        Assert.Equal(File.ReadAllText(Backup), File.ReadAllText(Services.Model.ModelFile))
     End Sub
 
     <Fact>

@@ -204,5 +204,14 @@ Public Class UpdateTests
         Assert.Null(Updater.GetUpdaterCommand)
         Assert.Empty(NewestUpdateFolder.GetFiles)
         NewestUpdateFolder.Delete(True)
+        ' A file gone from the site before its download fails the download with the reason.
+        Updater = New Updater
+        Updater.StartCheckForUpdates()
+        AppHost.WaitFor(Function() Updater.Status = Updater.StatusEnum.ReadyToDownload, 30)
+        File.Delete(Note)
+        Updater.StartDownloadUpdates()
+        Assert.True(AppHost.WaitFor(Function() Updater.Status = Updater.StatusEnum.Failed, 30))
+        Assert.StartsWith("Unable to download updates at this time.  Please try again later - ", Updater.Message)
+        NewestUpdateFolder.Delete(True)
     End Sub
 End Class
