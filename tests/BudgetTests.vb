@@ -4,7 +4,7 @@ Imports System.Data.SQLite
 Imports Infragistics.Win.UltraWinToolbars
 
 ''' <summary>
-''' The budget module (issue 14, jobs I1-I25): budgets beside the company copy, created, opened,
+''' The budget module (jobs I1-I25): budgets beside the company copy, created, opened,
 ''' copied and deleted from LaunchBudget, edited in BudgetView's sub-views and reported on.
 ''' </summary>
 Public Class BudgetTests

@@ -4,7 +4,7 @@ Imports System.Xml
 Imports SpreadsheetGear
 
 ''' <summary>
-''' Issue 13 (H1-H5): the incurred-cost proposal and its schedule chooser and operations, the cost
+''' Jobs H1-H5: the incurred-cost proposal and its schedule chooser and operations, the cost
 ''' allocation workbook and the labor rate calculator, on the sample company.
 ''' </summary>
 Public Class WorkbookTests
