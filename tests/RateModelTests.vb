@@ -308,11 +308,11 @@ Public Class RateModelTests
         Assert.True(Ctl(Of RadioButton)(View, "optDirect").Checked)
         Ctl(Of RadioButton)(View, "optTravel").Checked = True
         Tree.SelectedNode = Top
-        Assert.Equal(ReportingCategoryFlags.Direct Or ReportingCategoryFlags.Travel, CType(Acct("Direct Costs:Travel").ReportingCategory, ReportingCategoryFlags))
+        Assert.Equal(ReportingCategoryFlags.Direct Or ReportingCategoryFlags.Travel, Acct("Direct Costs:Travel").ReportingCategory)
         ' Leaving the view saves the model.
         AppHost.Run("GoHome")
         Dim Saved As CostModel = Reloaded()
-        Assert.Equal(ReportingCategoryFlags.Direct Or ReportingCategoryFlags.Travel, CType(Saved.Accounts.Find(Acct("Direct Costs:Travel").id).ReportingCategory, ReportingCategoryFlags))
+        Assert.Equal(ReportingCategoryFlags.Direct Or ReportingCategoryFlags.Travel, Saved.Accounts.Find(Acct("Direct Costs:Travel").id).ReportingCategory)
     End Sub
 
     Private Shared Sub Drop(Box As DropBox, Account As Account)
@@ -336,8 +336,8 @@ Public Class RateModelTests
         ByBit8.Items.Remove(Travel.id)
         AppHost.Run("view:FileSave")
         Dim Saved As CostModel = Reloaded()
-        Assert.Equal(ReportingCategoryFlags.IndirectLabor, CType(Saved.Accounts.Find(Labor.id).ReportingCategory, ReportingCategoryFlags))
-        Assert.Equal(ReportingCategoryFlags.Travel, CType(Saved.Accounts.Find(Travel.id).ReportingCategory, ReportingCategoryFlags))
+        Assert.Equal(ReportingCategoryFlags.IndirectLabor, Saved.Accounts.Find(Labor.id).ReportingCategory)
+        Assert.Equal(ReportingCategoryFlags.Travel, Saved.Accounts.Find(Travel.id).ReportingCategory)
     End Sub
 
     <Fact>
@@ -352,7 +352,7 @@ Public Class RateModelTests
                                                        Ctl(Of Button)(D, "cmdOK").PerformClick()
                                                    End Sub, Sub() Call New LaborDistributionReport().EditReportSetup())
         Dim Saved As CostModel = Reloaded()
-        Assert.Equal(ReportingCategoryFlags.ThirdLevel Or ReportingCategoryFlags.DirectLabor, CType(Saved.Accounts.Find(Direct.id).ReportingCategory, ReportingCategoryFlags))
+        Assert.Equal(ReportingCategoryFlags.ThirdLevel Or ReportingCategoryFlags.DirectLabor, Saved.Accounts.Find(Direct.id).ReportingCategory)
         Assert.NotEqual(0, Saved.Accounts.Find(Indirect.id).ReportingCategory And ReportingCategoryFlags.IndirectLabor)
     End Sub
 End Class

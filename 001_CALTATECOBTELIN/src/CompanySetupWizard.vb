@@ -299,7 +299,7 @@ Public Class CompanySetupWizard
     Private Sub ModelOptionCheckChanged(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim rb As RadioButton = CType(sender, RadioButton)
         If _Models IsNot Nothing AndAlso rb.Checked AndAlso rb.Tag IsNot Nothing Then
-            Me.BaseModelName = CType(sender, RadioButton).Tag
+            Me.BaseModelName = rb.Tag
             Dim xModel As Xml.XmlElement = _Models.SelectSingleNode(String.Format("/CostModels/Model[@Name='{0}']", Me.BaseModelName))
             If xModel Is Nothing Then
                 lblModelDescription.Text = ""

@@ -629,8 +629,7 @@ Public Class CostAllocationWorkbook
         If Me._ShowColors Then
             ws.Cells(r, co).Interior.Color = cost
         End If
-        Dim TotalRow As Integer = r
-        TotalRows.Add(TotalRow)
+        TotalRows.Add(r)
         TotalColors.Add(cost)
         r += 2
         For Each p As CostPool In Services.Model.CostPools

@@ -52,8 +52,7 @@ Public Class LaborDistributionReport
             qr.DateRange = DateRange
             qr.Account = acct
             qr.Execute()
-            Dim res As System.Xml.XmlDocument = qr.Response
-            resDirect.Add(acct, res)
+            resDirect.Add(acct, qr.Response)
         Next
 
 

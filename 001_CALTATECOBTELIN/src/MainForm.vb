@@ -346,7 +346,7 @@ Public Class MainForm
             End If
         ElseIf TypeOf Tool Is TextBoxTool Then
             Dim tbTool As TextBoxTool = CType(Tool, TextBoxTool)
-            Value = CType(tbTool, TextBoxTool).Text
+            Value = tbTool.Text
             Text = Value
         End If
 

@@ -102,7 +102,7 @@ Public MustInherit Class PoolBasedSchedule
         End If
         ' Write returns the row count, so this is the last row of the tree, which is its top-level
         ' total.
-        Me.TotalRow = CType(r + count - 1, Integer)
+        Me.TotalRow = r + count - 1
 
         ' The base and rate follow only for Monetary pools, starting right after the pool total.
         r = Me.TotalRow + 1
@@ -734,7 +734,7 @@ Public Class RowWriter
                     ' Only the last row of each child is kept, which is its total row or its
                     ' single detail row. Parent totals therefore add child subtotals and never
                     ' count nested rows twice.
-                    l2.Add(CType(r2 + x - 1, Integer))
+                    l2.Add(r2 + x - 1)
                     r2 += x
                 End If
             Next
@@ -742,7 +742,7 @@ Public Class RowWriter
             '   after the children, someone may want to write another row (an 'Other' row)
             x = WriteDetail(Item, r2, Level + 1, True)
             If x > 0 Then
-                l2.Add(CType(r2 + x - 1, Integer))
+                l2.Add(r2 + x - 1)
                 r2 += x
             End If
 

@@ -397,7 +397,7 @@ Public Class AccountList
         For Each Item As Account In Me
             If (Item.ReportingCategory And Flag) = Flag Then
                 ' Any shared bit with Exclude rejects the account.
-                If (CInt(Item.ReportingCategory) And Exclude) = 0 Then
+                If (Item.ReportingCategory And Exclude) = 0 Then
                     If (Not LeafOnly) OrElse (Not Item.HasChildren) Then Result.Add(Item)
                 End If
             End If

@@ -470,7 +470,7 @@ Imports System.Xml
                 Dim x As System.Xml.Xsl.XslCompiledTransform
                 x = New Xml.Xsl.XslCompiledTransform(True)
                 x.Load(xslreader, Xml.Xsl.XsltSettings.TrustedXslt, New Xml.XmlUrlResolver)
-                x.Transform(OldFile, CType(NewFile, String))
+                x.Transform(OldFile, NewFile)
 
                 Return True
             Catch ex As Exception

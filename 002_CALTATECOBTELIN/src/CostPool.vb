@@ -225,8 +225,7 @@ Public Class CostPool
 
             Dim NewComponent As New AccountBasedComponent()
             NewComponent.Source = Source
-            Dim newBaseComponent = BaseComponents.Add(NewComponent)
-            Return newBaseComponent
+            Return BaseComponents.Add(NewComponent)
         End If
         Return Nothing
     End Function

@@ -40,8 +40,8 @@ Public Class InvoicesQuery
         If Jobs.Count = 0 Then
             ' An empty Jobs list is filled with every job in the model. The list keeps them, so
             ' later builds use the same jobs.
-            For Each nextJob As Object In Model.Jobs
-                Jobs.Add(CType(nextJob, Job))
+            For Each nextJob As Job In Model.Jobs
+                Jobs.Add(nextJob)
             Next
         End If
 

@@ -332,7 +332,7 @@ Public Class ModelElementList(Of T As ModelElement)
     Public Function ToArray() As ModelElement()
         Dim Result As New List(Of ModelElement)
         For Each Item As T In Me
-            Result.Add(CType(Item, ModelElement))
+            Result.Add(Item)
         Next
         Return Result.ToArray
     End Function

@@ -49,7 +49,7 @@ Public Class XWriter
     ''' Opens a StreamWriter on the file, which Close releases.
     ''' </summary>
     Public Sub New(ByVal Filename As String)
-        Me.New(CType(New StreamWriter(Filename), TextWriter))
+        Me.New(New StreamWriter(Filename))
     End Sub
 
 #End Region
