@@ -553,7 +553,7 @@ Public Class BudgetEntryGrid
     ''' * 250 gives 250. Missing values count as 0.
     ''' </summary>
     Private Sub UpdateAmount(ByVal Row As DataRow)
-        If DBUtil.GetRowValue(Of Integer)(Row, "Unit", 0) = 5 Then
+        If DBUtil.GetRowValue(Of Integer)(Row, "Unit", 0) = BudgetUnitEnum.PercentChange Then
             Row("Amount") = DBUtil.GetRowValue(Of Double)(Row, "Quantity", 0) * (1 + DBUtil.GetRowValue(Of Double)(Row, "Rate", 0))
         Else
             Row("Amount") = DBUtil.GetRowValue(Of Double)(Row, "Quantity", 0) * DBUtil.GetRowValue(Of Double)(Row, "Rate", 0)
@@ -675,7 +675,7 @@ Public Class BudgetEntryGrid
         Me.JobId = ""
         Me.Description = ""
         Me.Quantity = 0
-        Me.Unit = 1   'hours
+        Me.Unit = BudgetUnitEnum.Hours
         Me.Rate = 0
 
         'set visible columns
@@ -733,7 +733,7 @@ Public Class BudgetEntryGrid
         Me.JobId = ""
         Me.Description = ""
         Me.Quantity = 0
-        Me.Unit = 1   'hours
+        Me.Unit = BudgetUnitEnum.Hours
         Me.Rate = 0
 
         'set visible columns
@@ -774,7 +774,7 @@ Public Class BudgetEntryGrid
         Me.JobId = ""
         Me.Description = ""
         Me.Quantity = 0
-        Me.Unit = 1   'hours
+        Me.Unit = BudgetUnitEnum.Hours
         Me.Rate = 0
 
         'set visible columns
@@ -819,7 +819,7 @@ Public Class BudgetEntryGrid
         Me.JobId = ""
         Me.Description = ""
         Me.Quantity = 1
-        Me.Unit = 0  'dollar
+        Me.Unit = BudgetUnitEnum.Dollars
         Me.Rate = 0
 
         'load units combo boxes
@@ -863,7 +863,7 @@ Public Class BudgetEntryGrid
         Me.JobId = ""
         Me.Description = ""
         Me.Quantity = 1
-        Me.Unit = 0  'dollar
+        Me.Unit = BudgetUnitEnum.Dollars
         Me.Rate = 0
 
         'load units combo boxes
@@ -911,7 +911,7 @@ Public Class BudgetEntryGrid
         Me.EmployeeId = ""
         Me.Description = ""
         Me.Quantity = 0
-        Me.Unit = 1   'hours
+        Me.Unit = BudgetUnitEnum.Hours
         Me.Rate = 0
 
         'set visible columns
@@ -1016,7 +1016,7 @@ Public Class BudgetEntryGrid
         Me.EmployeeId = ""
         Me.Description = ""
         Me.Quantity = 1
-        Me.Unit = 0  'dollar
+        Me.Unit = BudgetUnitEnum.Dollars
         Me.Rate = 0
 
         'set visible columns
@@ -1061,7 +1061,7 @@ Public Class BudgetEntryGrid
         Me.EmployeeId = ""
         Me.Description = "Escalation from Base Period"
         Me.Quantity = 0
-        Me.Unit = 5   'cost escalator
+        Me.Unit = BudgetUnitEnum.PercentChange
         Me.Rate = 0
 
         'set visible columns
@@ -1094,7 +1094,7 @@ Public Class BudgetEntryGrid
         Me.EmployeeId = ""
         Me.Description = "Budgeted Amount"
         Me.Quantity = 1
-        Me.Unit = 0
+        Me.Unit = BudgetUnitEnum.Dollars
         Me.Rate = 0
 
         'set visible columns
@@ -1124,7 +1124,7 @@ Public Class BudgetEntryGrid
         Me.EmployeeId = ""
         Me.Description = ""
         Me.Quantity = 0
-        Me.Unit = 1   'hours
+        Me.Unit = BudgetUnitEnum.Hours
         Me.Rate = 0
 
         'set visible columns
@@ -1172,7 +1172,7 @@ Public Class BudgetEntryGrid
         Me.EmployeeId = ""
         Me.Description = ""
         Me.Quantity = 0
-        Me.Unit = 1   'hours
+        Me.Unit = BudgetUnitEnum.Hours
         Me.Rate = 0
 
         'set visible columns
@@ -1217,7 +1217,7 @@ Public Class BudgetEntryGrid
         Me.EmployeeId = ""
         Me.Description = ""
         Me.Quantity = 1
-        Me.Unit = 1   'hours
+        Me.Unit = BudgetUnitEnum.Hours
         Me.Rate = 0
 
         'load units combo boxes
@@ -1265,7 +1265,7 @@ Public Class BudgetEntryGrid
         Me.JobId = ""
         Me.Description = ""
         Me.Quantity = 1
-        Me.Unit = 1
+        Me.Unit = BudgetUnitEnum.Hours
         Me.Rate = 0
 
         'set visible columns
@@ -1305,7 +1305,7 @@ Public Class BudgetEntryGrid
         Me.EmployeeId = ""
         Me.Description = ""
         Me.Quantity = 0
-        Me.Unit = 0  'dollar
+        Me.Unit = BudgetUnitEnum.Dollars
         Me.Rate = 0
 
         'set visible columns
@@ -1366,7 +1366,7 @@ Public Class BudgetEntryGrid
     ''' </summary>
     Private Sub Grid_BeforeEnterEditMode(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Grid.BeforeEnterEditMode
         If Me.Grid.ActiveCell.Column.Key = "Rate" AndAlso _
-           DBUtil.GetValue(Of Integer)(Grid.ActiveRow.Cells("Unit").Value, 0) = 5 _
+           DBUtil.GetValue(Of Integer)(Grid.ActiveRow.Cells("Unit").Value, 0) = BudgetUnitEnum.PercentChange _
         Then
             'budget is being entered in as percents, but stored as decimals
             Grid.ActiveCell.Value = Grid.ActiveCell.Value * 100
@@ -1381,7 +1381,7 @@ Public Class BudgetEntryGrid
     ''' </summary>
     Private Sub Grid_BeforeExitEditMode(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinGrid.BeforeExitEditModeEventArgs) Handles Grid.BeforeExitEditMode
         If Me.Grid.ActiveCell.Column.Key = "Rate" AndAlso _
-           DBUtil.GetValue(Of Integer)(Grid.ActiveRow.Cells("Unit").Value, 0) = 5 _
+           DBUtil.GetValue(Of Integer)(Grid.ActiveRow.Cells("Unit").Value, 0) = BudgetUnitEnum.PercentChange _
         Then
             Dim s As String = Grid.ActiveCell.Text
             Dim Pct As Single = 0

@@ -187,7 +187,7 @@ Public Class BudgetLaborDistribution
                 ' Unit 1 is hours: amount = hours × the employee's hourly rate, e.g. 40 × 25.50 =
                 ' 1,020.00. Other units leave hours blank, so they add nothing to the hours total,
                 ' and the amount is quantity × the entry's own rate.
-                If Unit = 1 Then
+                If Unit = BudgetUnitEnum.Hours Then
                     ws.Cells(Row, HoursCol).Value = DBUtil.GetRowValue(Of Decimal)(EntryRow, "Quantity", 0)
                     ws.Cells(Row, AmountCol).Value = DBUtil.GetRowValue(Of Decimal)(EntryRow, "Quantity", 0) * DBUtil.GetRowValue(Of Decimal)(EntryRow, "HourlyRate", 0)
                 Else

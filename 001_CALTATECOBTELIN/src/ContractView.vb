@@ -143,7 +143,7 @@ Public Class ContractView
                 Case "VisibleCustomers"
                     include = Not Job.Excluded
                 Case "AllContracts"
-                    include = (Job.ContractType <> 0)
+                    include = (Job.ContractType <> ContractTypeEnum.None)
             End Select
 
             ' When there is search text, the name match alone decides inclusion and the filter
@@ -156,7 +156,7 @@ Public Class ContractView
                 Dim item As New ListViewItem()
                 item.Text = Indent(Job.Name, Job.Level)
                 item.Tag = Job
-                If Job.ContractType <> 0 Then
+                If Job.ContractType <> ContractTypeEnum.None Then
                     any = True
                     item.SubItems.Add(TypeLabels(Job.ContractType))
                     item.SubItems.Add(Job.ContractNumber)
@@ -321,7 +321,7 @@ Public Class ContractView
         gbDetail.Visible = True
 
         ' Contract type 0 is the "None" button. Its details are blanked and can't be edited.
-        If Job.ContractType = 0 Then
+        If Job.ContractType = ContractTypeEnum.None Then
             txtContractNumber.Text = ""
             txtJobNumber.Text = ""
             txtContractDescription.Text = ""
@@ -559,7 +559,7 @@ Public Class ContractView
     Private Sub UpdateListView(ByVal Job As Job)
         For Each item As ListViewItem In lv.Items
             If item.Tag Is Job Then
-                If Job.ContractType = 0 Then
+                If Job.ContractType = ContractTypeEnum.None Then
                     item.SubItems(1).Text = ""
                     item.SubItems(2).Text = ""
                 Else

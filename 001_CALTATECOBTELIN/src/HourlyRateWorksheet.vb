@@ -85,7 +85,7 @@ Public Class HourlyRateWorksheet
             ws.Cells(r, c_label).Value = ""
             ws.Cells(r, c_salary).Value = 0
             ' Column 2 is c_salary. For example, 52,000 / 2080 = 25.00.
-            ws.Cells(r, c_base).Formula = String.Format("={0}/(40*52)", adr(r, 2))
+            ws.Cells(r, c_base).Formula = String.Format("={0}/(40*52)", adr(r, c_salary))
 
             i = c_pools
             For Each pool As CostPool In Pools

@@ -139,9 +139,9 @@ Public Class LaborDistMultipleJob
 				ws.Cells(r, 1).Value = Indent("Total " & RowIndices.Name, 2 * Depth)
 				If RowElement.LocalName = "TotalRow" Then
 					ws.Cells(r, 1, r, 7).Font.Bold = True
-					ws.Cells(r, 6, r, 7).Borders(CType(2, SpreadsheetGear.BordersIndex)).LineStyle = CType(7, SpreadsheetGear.LineStyle)
+					ws.Cells(r, 6, r, 7).Borders(SpreadsheetGear.BordersIndex.EdgeBottom).LineStyle = SpreadsheetGear.LineStyle.Double
 				Else
-					ws.Cells(r, 6, r, 7).Borders(CType(5, SpreadsheetGear.BordersIndex)).LineStyle = CType(6, SpreadsheetGear.LineStyle)
+					ws.Cells(r, 6, r, 7).Borders(SpreadsheetGear.BordersIndex.EdgeTop).LineStyle = SpreadsheetGear.LineStyle.Continuous
 				End If
 				' Leaves a blank row after each total.
 				r += 2

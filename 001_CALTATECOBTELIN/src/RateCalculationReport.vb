@@ -282,7 +282,7 @@ Public Class RateCalculationReport
     Protected Sub WriteWrapRates()
 
 
-        Dim WrapAccounts As List(Of Account) = Services.Model.Accounts.FindAllFlag(CType(136, ReportingCategoryFlags))
+        Dim WrapAccounts As List(Of Account) = Services.Model.Accounts.FindAllFlag(ReportingCategoryFlags.DirectLabor)
 
         If WrapAccounts.Count > 0 Then
             Me.ws.Cells(r, NameCol).Value = "Wrap Rates"

@@ -65,7 +65,7 @@ Public Class SchedI
 
         ws.Cells(hr1, 1, hr2, 15).WrapText = True
         ws.Cells(hr1, 1, hr2, 15).Font.Bold = True
-        ws.Cells(hr1, 1, hr2, 15).HorizontalAlignment = 2
+        ws.Cells(hr1, 1, hr2, 15).HorizontalAlignment = SpreadsheetGear.HAlign.Center
 
         ' There are two header rows, hr1 and hr2. BuildWorksheet and GetRows both start from
         ' this value.
@@ -234,9 +234,9 @@ Public Class SchedI
         ws.Cells(Row, 13, Row, 14).NumberFormat = FormatStrings.Currency
 
         If Item.ValueType = "ROOT" Then
-            ws.Cells(Row, 5, Row, 15).Borders(2).LineStyle = 7
+            ws.Cells(Row, 5, Row, 15).Borders(SpreadsheetGear.BordersIndex.EdgeBottom).LineStyle = SpreadsheetGear.LineStyle.Double
         Else
-            ws.Cells(Row, 5, Row, 15).Borders(5).LineStyle = 6
+            ws.Cells(Row, 5, Row, 15).Borders(SpreadsheetGear.BordersIndex.EdgeTop).LineStyle = SpreadsheetGear.LineStyle.Continuous
         End If
 
         ws.Cells(Row, 1, Row, 15).Font.Bold = True

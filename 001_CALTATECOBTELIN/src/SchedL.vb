@@ -79,7 +79,7 @@ Partial Public Class SchedL
         ws.Cells(r, 4).Value = "Reference"
 
         ws.Cells(r, 1, r, 4).Font.Bold = True
-        ws.Cells(r, 1, r, 4).HorizontalAlignment = 2
+        ws.Cells(r, 1, r, 4).HorizontalAlignment = SpreadsheetGear.HAlign.Center
 
     End Sub
 
@@ -101,7 +101,7 @@ Partial Public Class SchedL
 
         ws.Cells(r, 3).Value = "Per IRS Form 941"
         ws.Cells(r, 3).Font.Bold = True
-        ws.Cells(r, 3).HorizontalAlignment = 2
+        ws.Cells(r, 3).HorizontalAlignment = SpreadsheetGear.HAlign.Center
 
         r += 1
         ' r1 and r2 bound the seven reconciliation lines that the total sums.
@@ -133,7 +133,7 @@ Partial Public Class SchedL
         ws.Cells(r, 3).Value = fSum(r1, 3, r2, 3)
         ws.Cells(r, 3).Font.Bold = True
         ws.Cells(r, 3).NumberFormat = FormatStrings.Currency
-        ws.Cells(r, 3).Borders(2).LineStyle = 7
+        ws.Cells(r, 3).Borders(SpreadsheetGear.BordersIndex.EdgeBottom).LineStyle = SpreadsheetGear.LineStyle.Double
 
     End Sub
 
@@ -216,7 +216,7 @@ Partial Public Class SchedL
                 ws.Cells(Row, 2).Value = "Total Labor Distribution"
                 ws.Cells(Row, 3).Value = fSum(Refs, 3)
                 ws.Cells(Row, 3).NumberFormat = FormatStrings.Currency
-                ws.Cells(Row, 3, Row, 3).Borders(2).LineStyle = 7
+                ws.Cells(Row, 3, Row, 3).Borders(SpreadsheetGear.BordersIndex.EdgeBottom).LineStyle = SpreadsheetGear.LineStyle.Double
                 ws.Cells(Row, 2, Row, 3).Font.Bold = True
 
                 Return 2

@@ -189,7 +189,7 @@ Public Class Budget
         End Using
         ' An account that already holds exactly one entry whose Unit compares equal to 5 is left
         ' as is.
-        If AccountEntries.Rows.Count = 1 AndAlso DBUtil.Compare(Of Integer)(AccountEntries.Rows(0), "Unit", 5, 0) = 0 Then
+        If AccountEntries.Rows.Count = 1 AndAlso DBUtil.Compare(Of Integer)(AccountEntries.Rows(0), "Unit", BudgetUnitEnum.PercentChange, 0) = 0 Then
             Return True
         Else
             Dim BaseAmount As Double

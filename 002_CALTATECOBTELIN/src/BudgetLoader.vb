@@ -736,7 +736,7 @@ Public Class BudgetLoader
                                         cmd.Parameters("JobId").Value = JobId
                                         cmd.Parameters("EmployeeId").Value = employeeId
                                         cmd.Parameters("Excluded").Value = 0
-                                        cmd.Parameters("Unit").Value = 1
+                                        cmd.Parameters("Unit").Value = CInt(BudgetUnitEnum.Hours)
                                         cmd.Parameters("Quantity").Value = empJobAcctHours(fullname)(JobId)(AccountId)
                                         cmd.Parameters("Rate").Value = 0D
                                         cmd.Parameters("Description").Value = ""
@@ -759,7 +759,7 @@ Public Class BudgetLoader
                                     cmd.Parameters("JobId").Value = ""
                                     cmd.Parameters("EmployeeId").Value = employeeId
                                     cmd.Parameters("Excluded").Value = 0
-                                    cmd.Parameters("Unit").Value = 1
+                                    cmd.Parameters("Unit").Value = CInt(BudgetUnitEnum.Hours)
                                     cmd.Parameters("Quantity").Value = empAcctHours(fullname)(acctId)
                                     cmd.Parameters("Rate").Value = 0D
                                     cmd.Parameters("Description").Value = ""

@@ -87,7 +87,7 @@ Public Class ModelReader
 
         ' XPath 1.0 has no default namespace, so every query must use the cm prefix bound here to
         ' match elements in the model's namespace.
-        nm.AddNamespace("cm", "http://schemas.syrofen.com/CostModel")
+        nm.AddNamespace(CostModel.NAMESPACE_PREFIX, CostModel.NAMESPACE_URI)
 
         _IsOpen = True
         ReadModel()

@@ -86,7 +86,7 @@ Public Class ModelWriter
     ''' matter to it.
     ''' </summary>
     Private Sub WriteCostModel()
-        w.Root("CostModel", "http://schemas.syrofen.com/CostModel")
+        w.Root("CostModel", CostModel.NAMESPACE_URI)
         w.Attribute("Company", _Model.Company.Filename, "")
         w.Attribute("Version", _Model.Version)
         WriteCostPools()
@@ -217,7 +217,7 @@ Public Class ModelWriter
         ' A job is written only if it has a contract type, or if it is excluded while its parent
         ' is not. So only the top of an excluded branch is recorded. Children are visited either
         ' way.
-        If (Job.ContractType <> 0 OrElse (Job.Excluded AndAlso (Job.ParentJob Is Nothing OrElse Job.ParentJob.Excluded = False))) Then
+        If (Job.ContractType <> ContractTypeEnum.None OrElse (Job.Excluded AndAlso (Job.ParentJob Is Nothing OrElse Job.ParentJob.Excluded = False))) Then
             w.Element("Job")
 
             w.Attribute("id", Job.id)

@@ -447,29 +447,29 @@ Public Class DataCache
         Get
             ' Keys are prefixed 1, 2 or 3 so account amounts, rates and job amounts sharing an
             ' id and period never collide, e.g. "1!<DateKey>!<AccountId>".
-            Return GetValue(CacheKey(1, DateRange.DateKey, AccountId))
+            Return GetValue(CacheKey(CInt(CacheTypeEnum.AccountAmount), DateRange.DateKey, AccountId))
         End Get
         Set(value As Double)
-            SetValue(CacheKey(1, DateRange.DateKey, AccountId), value)
+            SetValue(CacheKey(CInt(CacheTypeEnum.AccountAmount), DateRange.DateKey, AccountId), value)
         End Set
     End Property
 
     Public Property Rate(DateRange As DateRange, PoolId As String) As Double
         Get
-            Return GetValue(CacheKey(2, DateRange.DateKey, PoolId))
+            Return GetValue(CacheKey(CInt(CacheTypeEnum.IndirectRate), DateRange.DateKey, PoolId))
         End Get
         Set(value As Double)
-            SetValue(CacheKey(2, DateRange.DateKey, PoolId), value)
+            SetValue(CacheKey(CInt(CacheTypeEnum.IndirectRate), DateRange.DateKey, PoolId), value)
         End Set
     End Property
 
     Public Property JobAccountAmount(DateRange As DateRange, JobId As String, AccountId As String) As Double
         Get
-            Return GetValue(CacheKey(3, DateRange.DateKey, JobId, AccountId))
+            Return GetValue(CacheKey(CInt(CacheTypeEnum.JobAccount), DateRange.DateKey, JobId, AccountId))
 
         End Get
         Set(value As Double)
-            SetValue(CacheKey(3, DateRange.DateKey, JobId, AccountId), value)
+            SetValue(CacheKey(CInt(CacheTypeEnum.JobAccount), DateRange.DateKey, JobId, AccountId), value)
         End Set
     End Property
 
