@@ -1,4 +1,4 @@
-Imports CALTATEC.OBTELIN.Linq
+Imports System.Linq
 
 <Serializable()> _
 Public Class CostPool
