@@ -79,7 +79,7 @@ Public Class BudgetAccountSummary
 
 
     ''' <summary>
-    ''' Builds the tree the RowWriter walks. Only accounts of the Revenue class become top-level
+    ''' Builds the tree the RowWriter walks. Only accounts of the Expense class become top-level
     ''' rows, and accounts without children return an empty list.
     ''' </summary>
     Public Overridable Function OnGetChildren(ByVal Item As CellInfo) As List(Of CellInfo)
@@ -90,7 +90,7 @@ Public Class BudgetAccountSummary
 
             Case "Accounts"
                 For Each a As Account In Budget.Model.Accounts
-                    If a.AccountClass = AccountClassEnum.Revenue Then
+                    If a.AccountClass = AccountClassEnum.Expense Then
                         list.Add(New CellInfo("TopAccount", a))
                     End If
                 Next

@@ -36,7 +36,7 @@ Public Class BudgetAccountView
     Private Sub LoadAccounts()
         tvAccounts.Nodes.Clear()
         For Each Account As Account In Me.Budget.Model.Accounts
-            If Account.AccountClass = AccountClassEnum.Revenue Then
+            If Account.AccountClass = AccountClassEnum.Expense Then
                 tvAccounts.Nodes.Add(CreateTreeNode(Account))
             End If
         Next
