@@ -35,7 +35,7 @@ Public Class BudgetReportView
         End Set
     End Property
 
-    Private Sub ReportView_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub BudgetReportView_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' The designer places the view at a small fixed size. Bringing it to the front docks it
         ' last, so it fills the space left below the top-docked formula bar and covers the picker
         ' controls that share the panel.

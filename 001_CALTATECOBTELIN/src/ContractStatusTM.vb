@@ -240,11 +240,11 @@ Public Class ContractStatusTM
         q.Execute()
         For Each row As XmlElement In q.Response.SelectNodes("//DataRow")
             Dim ItemFullName As String
-            Dim ws As XmlElement = row.SelectSingleNode("ColData[@colID='5']")
-            If ws Is Nothing Then
+            Dim ItemCol As XmlElement = row.SelectSingleNode("ColData[@colID='5']")
+            If ItemCol Is Nothing Then
                 ItemFullName = "Non Payroll Items"
             Else
-                ItemFullName = ws.GetAttribute("value")
+                ItemFullName = ItemCol.GetAttribute("value")
                 If Not Me.ItemFullNames.Contains(ItemFullName) Then
                     Me.ItemFullNames.Add(ItemFullName)
                 End If

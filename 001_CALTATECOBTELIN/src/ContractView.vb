@@ -11,7 +11,7 @@ Public Class ContractView
     Private TypeLabels As Dictionary(Of Integer, String)
     Private _BoldFont As Font
 
-    Private Sub ContractView2_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
+    Private Sub ContractView_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
 
         Me.Icon = My.Resources.contract
         Me.BackColor = Color.White

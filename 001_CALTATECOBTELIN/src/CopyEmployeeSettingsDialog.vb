@@ -49,7 +49,7 @@ Public Class CopyEmployeeSettingsDialog
 
     End Sub
 
-    Private Sub CopyEmployeeDataDialog_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub CopyEmployeeSettingsDialog_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         LoadEmployees()
 
         lblSourceName.Text = DBUtil.GetRowValue(SourceEmpRow, "Name", "")

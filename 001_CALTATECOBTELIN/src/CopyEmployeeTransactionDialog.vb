@@ -70,7 +70,7 @@ Public Class CopyEmployeeTransactionDialog
 
     End Sub
 
-    Private Sub CopyEmployeeDataDialog_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
+    Private Sub CopyEmployeeTransactionDialog_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
         LoadEmployees()
         CheckState()
     End Sub

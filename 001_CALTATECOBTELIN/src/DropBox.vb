@@ -158,7 +158,7 @@ Public Class DropBox
         RaiseEvent ListCleared(Me, e)
     End Sub
 
-    Private Sub Box4_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
+    Private Sub DropBox_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         ' The list keeps a 2-pixel margin on each side plus the indent. For example, Width 200 and
         ' Indent 10 place it at x 12, 186 wide.
         lst.Location = New Point(2 + _Indent, 2)

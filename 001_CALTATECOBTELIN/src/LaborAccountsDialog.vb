@@ -19,7 +19,7 @@ Public Class LaborAccountsDialog
     ''' <summary>
     ''' Saves the model each time the form loses focus; any exception from the save is discarded.
     ''' </summary>
-    Private Sub AccountInfoView_Deactivate(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Deactivate
+    Private Sub LaborAccountsDialog_Deactivate(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Deactivate
         Try
             Services.Model.Save()
         Catch ex As Exception

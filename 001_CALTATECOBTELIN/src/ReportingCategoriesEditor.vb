@@ -11,7 +11,7 @@ Public Class ReportingCategoriesEditor
         LoadAccounts()
     End Sub
 
-    Private Sub AccountInfoView_Deactivate(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Deactivate
+    Private Sub ReportingCategoriesEditor_Deactivate(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Deactivate
         ' Any exception from the save is discarded, so losing focus never raises an error.
         Try
             Services.Model.Save()

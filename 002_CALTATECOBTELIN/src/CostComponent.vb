@@ -134,10 +134,10 @@ Public MustInherit Class CostComponent
     ''' its source. Matching is by reference, and the component's own pool is skipped.
     ''' </summary>
     Public Function IsAllocated() As Boolean
-        For Each mAllocationCenter As CostPool In Model.CostPools
-            If mAllocationCenter.PoolClass = PoolClassEnum.Indirect Then
-                If mAllocationCenter Is Pool Then Continue For
-                For Each mComponent As CostComponent In mAllocationCenter.PoolComponents
+        For Each OtherPool As CostPool In Model.CostPools
+            If OtherPool.PoolClass = PoolClassEnum.Indirect Then
+                If OtherPool Is Pool Then Continue For
+                For Each mComponent As CostComponent In OtherPool.PoolComponents
                     If mComponent.SourceType = ComponentSourceEnum.Component Then
                         If CType(mComponent, ComponentBasedComponent).Source Is Me Then
                             Return True
@@ -155,10 +155,10 @@ Public MustInherit Class CostComponent
     ''' </summary>
     Public Function GetAllocatedTo() As List(Of CostComponent)
         Dim mComponents As New List(Of CostComponent)
-        For Each mAllocationCenter As CostPool In Model.CostPools
-            If mAllocationCenter.PoolClass = PoolClassEnum.Indirect Then
-                If mAllocationCenter Is Pool Then Continue For
-                For Each mComponent As CostComponent In mAllocationCenter.PoolComponents
+        For Each OtherPool As CostPool In Model.CostPools
+            If OtherPool.PoolClass = PoolClassEnum.Indirect Then
+                If OtherPool Is Pool Then Continue For
+                For Each mComponent As CostComponent In OtherPool.PoolComponents
                     If mComponent.SourceType = ComponentSourceEnum.Component Then
                         If CType(mComponent, ComponentBasedComponent).Source Is Me Then
                             mComponents.Add(mComponent)
@@ -175,10 +175,10 @@ Public MustInherit Class CostComponent
     ''' </summary>
     Public Function GetIncludedIn() As List(Of CostComponent)
         Dim mComponents As New List(Of CostComponent)
-        For Each mAllocationCenter As CostPool In Model.CostPools
-            If mAllocationCenter.PoolClass = PoolClassEnum.Indirect Then
-                If mAllocationCenter Is Pool Then Continue For
-                For Each mComponent As CostComponent In mAllocationCenter.BaseComponents
+        For Each OtherPool As CostPool In Model.CostPools
+            If OtherPool.PoolClass = PoolClassEnum.Indirect Then
+                If OtherPool Is Pool Then Continue For
+                For Each mComponent As CostComponent In OtherPool.BaseComponents
                     If mComponent.SourceType = ComponentSourceEnum.Component Then
                         If CType(mComponent, ComponentBasedComponent).Source Is Me Then
                             mComponents.Add(mComponent)
