@@ -3,7 +3,7 @@ Imports System.Reflection
 Imports System.Resources
 
 ''' <summary>
-''' Issues 7 and 5: what the start and every screen load is there. UIConfig.xml holds every tool
+''' What the start and every screen load is there. UIConfig.xml holds every tool
 ''' key, menu and view the code looks up; every image it names and every formatted string is in
 ''' the program's resources; every form and view can be made and shown.
 ''' </summary>

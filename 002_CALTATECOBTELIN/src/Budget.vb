@@ -850,7 +850,7 @@ Public Class Budget
             RemoveEntries.Add(row("EntryId"))
         Next
 
-        ' Remove any entries with Unit=PercentOfPay (5) that are not associated with Accounts that can be escalated
+        ' Remove any entries with Unit=PercentChange (5) that are not associated with Accounts that can be escalated
         Dim CurrentAccount As Account = Nothing
         ' The ordering by AccountId lets Find run once per account instead of once per entry.
         Dim EscalationEntries As DataTable = DBUtil.GetTable(Connection, "select EntryId, AccountId from Entries where Unit=5 and IfNull(AccountId,'') <> '' order by AccountId;")
@@ -1396,7 +1396,7 @@ Public Class Budget
                     EntryAmount = Decimal.Zero
                     EntryRow.Item("Amount") = Decimal.Zero
                 ElseIf GetRowValue(Of Integer)(EntryRow, "Unit", 0) = BudgetUnitEnum.PercentChange Then
-                    ' A percent-of-pay entry yields its quantity grown by the rate. For example,
+                    ' A percent-change entry yields its quantity grown by the rate. For example,
                     ' Quantity 10000 and Rate 0.03 give 10300. For an escalation entry the
                     ' quantity is the base-period amount, so this is the escalated base.
                     EntryAmount = GetRowValue(Of Decimal)(EntryRow, "Quantity", Decimal.Zero) * (1 + GetRowValue(Of Decimal)(EntryRow, "Rate", Decimal.Zero))
