@@ -1,8 +1,8 @@
 Imports System.IO
 
 ''' <summary>
-''' The QuickBooks answers through the library's own classes: the queries, CostModel.Load and
-''' CalculateRates answer from a copy of the sample company. Expected values are read from that company XML.
+''' The library's own classes against QuickBooks: the queries, CostModel.Load and CalculateRates
+''' answer from a copy of the sample company. Expected values are read from that company XML.
 ''' </summary>
 Public Class QuickBooksTests
     Implements IDisposable

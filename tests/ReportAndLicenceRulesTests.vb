@@ -2,10 +2,10 @@ Imports System.IO
 Imports SpreadsheetGear
 
 ''' <summary>
-''' The rules that the report and licence classes carry for their callers: JobColumnBuilder's columns for a
-''' job tree and the total formulas CostReport writes from their ranges, SubtotalStack's ranges for
-''' a report's subtotals, and LicenseManager's LicenseCheckFailed for licence data it cannot read
-''' (the other statuses are in LicenceTests).
+''' The rules the report and licence classes carry for their callers: JobColumnBuilder's columns
+''' for a job tree and the total formulas CostReport writes from their ranges, SubtotalStack's
+''' ranges for a report's subtotals, and LicenseManager's LicenseCheckFailed for licence data it
+''' cannot read (the other statuses are in LicenceTests).
 ''' </summary>
 Public Class ReportAndLicenceRulesTests
     Implements IDisposable
