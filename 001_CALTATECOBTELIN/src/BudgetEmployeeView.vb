@@ -588,6 +588,7 @@ Public Class BudgetEmployeeView
             trans.Commit()
         Catch ex As Exception
             trans.Rollback()
+            ExceptionManager.ShowError(ex, "Error deleting employee")
         End Try
     End Sub
 
@@ -620,9 +621,7 @@ Public Class BudgetEmployeeView
     End Sub
 
     Private Sub RecalcLabor()
-        ' TotalHours is an Integer, so the running sum is rounded to a whole number after each
-        ' addition. Adding 7.5 twice gives 8 and then 16, not 15.
-        Dim TotalHours As Integer = 0
+        Dim TotalHours As Single = 0
         If Not CurrentEmpRow Is Nothing Then
             Dim EmpId As String = DBUtil.GetRowValue(CurrentEmpRow, "EmployeeId", "")
             If Not String.IsNullOrEmpty(EmpId) Then
@@ -638,7 +637,7 @@ Public Class BudgetEmployeeView
                                 ' below from the grid cells instead. Unsaved edits are then
                                 ' included without being counted twice.
                                 If Not EntryGrid.AccountIds.Contains(r.GetString(0)) Then
-                                    TotalHours += DBUtil.GetValue(r.GetValue(1), 0)
+                                    TotalHours += DBUtil.GetValue(Of Single)(r.GetValue(1), 0)
                                 End If
                             Loop
                         End Using
