@@ -159,8 +159,8 @@ Public Class BudgetEntryGrid
     ''' <summary>
     ''' Writes pending edits through one transaction on Budget.Connection. The adapter's own Update
     ''' is not used; parameters are copied from the row by name instead. Any exception rolls the
-    ''' transaction back and is swallowed. Because AcceptChanges is then skipped, the rows keep
-    ''' their pending states and a later call sends them again.
+    ''' transaction back and is shown. Because AcceptChanges is then skipped, the rows keep their
+    ''' pending states and a later call sends them again.
     ''' </summary>
     Public Sub SaveChanges()
         If _EntryTable Is Nothing Then
@@ -264,6 +264,7 @@ Public Class BudgetEntryGrid
             Me.EntryTable.AcceptChanges()
         Catch ex As Exception
             sqlTr.Rollback()
+            ExceptionManager.ShowError(ex, "Error saving budget entries")
         End Try
     End Sub
 
@@ -1181,7 +1182,7 @@ Public Class BudgetEntryGrid
 
         'options
         Me.Columns("Quantity").Header.Caption = "Hours"
-        Me.Columns("Quantity").Format = "i"
+        Me.Columns("Quantity").Format = "###0"
         Me.StretchCols = {"EmployeeId", "Description"}
 
         'set up employee combo
@@ -1374,10 +1375,9 @@ Public Class BudgetEntryGrid
     End Sub
 
     ''' <summary>
-    ''' When Unit is 5, the typed text is turned back into a decimal. A magnitude above 1 is read as
-    ''' a percent, otherwise as a decimal already: "3.5" becomes 0.035, "-2" becomes -0.02, but
-    ''' "0.5" stays 0.5 (50%) and "1" stays 1 (100%). The result is rounded to 4 places, so "3.456"
-    ''' gives 0.0346. Text that does not parse leaves the cell value unchanged.
+    ''' When Unit is 5, the typed percent is turned back into a decimal: "3.5" becomes 0.035, "-2"
+    ''' becomes -0.02 and "0.5" becomes 0.005. The result is rounded to 4 places, so "3.456" gives
+    ''' 0.0346. Text that does not parse leaves the cell value unchanged.
     ''' </summary>
     Private Sub Grid_BeforeExitEditMode(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinGrid.BeforeExitEditModeEventArgs) Handles Grid.BeforeExitEditMode
         If Me.Grid.ActiveCell.Column.Key = "Rate" AndAlso _
@@ -1386,12 +1386,7 @@ Public Class BudgetEntryGrid
             Dim s As String = Grid.ActiveCell.Text
             Dim Pct As Single = 0
             If Single.TryParse(s, Pct) Then
-                Dim Dec As Double = 0
-                If Pct > 1 OrElse Pct < -1 Then
-                    Dec = Math.Round(Pct / 100, 4)
-                Else
-                    Dec = Math.Round(Pct, 4)
-                End If
+                Dim Dec As Double = Math.Round(Pct / 100, 4)
                 Grid.ActiveCell.Value = Dec
             End If
         End If
