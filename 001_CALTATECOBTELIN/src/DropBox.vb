@@ -89,9 +89,9 @@ Public Class DropBox
         If e.Button = Windows.Forms.MouseButtons.Right Then
 
             ' Right-click selects the row under the pointer so the menu's Opening check and Delete
-            ' act on that row. For example, Y 30 with ItemHeight 13 floors to row 2. Clicks below
-            ' the last item leave the selection unchanged.
-            Dim idx As Integer = CInt(Math.Floor(e.Y / lst.ItemHeight))
+            ' act on that row. For example, Y 30 with ItemHeight 13 floors to row 2 of those in
+            ' view, counted from TopIndex. Clicks below the last item leave the selection unchanged.
+            Dim idx As Integer = CInt(Math.Floor(e.Y / lst.ItemHeight)) + lst.TopIndex
             If idx >= 0 AndAlso idx < Items.Count Then
                 SelectedIndex = idx
             End If
@@ -420,7 +420,7 @@ Public Class DropBox
                 InnerList.Add(item)
                 ' A duplicate key is ignored without error or event, so dropping an item that is
                 ' already listed changes nothing.
-                RaiseEvent ItemAdded(Me, New ListItemEventArgs(Me.Count, item))
+                RaiseEvent ItemAdded(Me, New ListItemEventArgs(Me.Count - 1, item))
             End If
         End Sub
 
