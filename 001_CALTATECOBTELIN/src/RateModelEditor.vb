@@ -265,7 +265,7 @@ Public Class RateModelEditor
     ''' </summary>
     Private Sub ctAddAllocationToPoolComp_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ctAddAllocationToPoolComp.Click
         ' Add to pool components
-        If Not Me.CurrentPool Is Nothing AndAlso Me.CurrentPool.PoolClass = PoolClassEnum.OverheadPool AndAlso Not Me.tvAllocations.SelectedNode Is Nothing AndAlso Not Me.tvAllocations.SelectedNode.Tag Is Nothing Then
+        If Not Me.CurrentPool Is Nothing AndAlso Me.CurrentPool.PoolClass = PoolClassEnum.OverheadPool AndAlso Not Me.tvAllocations.SelectedNode Is Nothing AndAlso TypeOf Me.tvAllocations.SelectedNode.Tag Is CostComponent Then
             Me.CurrentPool.AddPoolComponentFrom(CType(Me.tvAllocations.SelectedNode.Tag, CostComponent))
             UpdatePoolDisplay()
         End If
@@ -276,7 +276,7 @@ Public Class RateModelEditor
     ''' </summary>
     Private Sub ctAddAllocationToBaseComp_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ctAddAllocationToBaseComp.Click
         ' Add to base components
-        If Not Me.CurrentPool Is Nothing AndAlso Me.CurrentPool.PoolClass = PoolClassEnum.OverheadPool AndAlso Not Me.tvAllocations.SelectedNode Is Nothing AndAlso Not Me.tvAllocations.SelectedNode.Tag Is Nothing Then
+        If Not Me.CurrentPool Is Nothing AndAlso Me.CurrentPool.PoolClass = PoolClassEnum.OverheadPool AndAlso Not Me.tvAllocations.SelectedNode Is Nothing AndAlso TypeOf Me.tvAllocations.SelectedNode.Tag Is CostComponent Then
             Me.CurrentPool.AddBaseComponentFrom(CType(Me.tvAllocations.SelectedNode.Tag, CostComponent))
             UpdatePoolDisplay()
         End If
