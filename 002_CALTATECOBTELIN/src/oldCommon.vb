@@ -260,7 +260,7 @@ Public Class DateRange
                 Dim t As Date = New Date(Now.Year, StartMonth, 1).AddDays(-1) ' last day of last quarter
                 Dim s As Date = New Date(t.Year, t.Month - 2, 1) ' start of last quarter
                 _Start = s
-                _End = Now
+                _End = Now.AddMonths(-3)
             Case DateMacroEnum.CurrentMonth, DateMacroEnum.CurrentFiscalMonth
                 _Start = New Date(Now.Year, Now.Month, 1)
                 _End = New Date(Now.Year, Now.Month, Date.DaysInMonth(Now.Year, Now.Month))
