@@ -204,7 +204,9 @@ Public Class BudgetTests
         ' I9: a new hire on a salary (Personnel applies when another tab is chosen).
         AppHost.Run("view:OpenView?Name=Personnel")
         Dim Emp As Form = TabForm(View, "Personnel")
-        ' Tom Lee's total hours count his direct labor from the rows the entry grid shows.
+        ' Tom Lee's total hours count his direct labor from the rows the entry grid shows, a
+        ' quarter hour on each entry too.
+        DBUtil.ExecNonQuery(View.Budget.Connection, "update Entries set Quantity=Quantity+0.25 where EmployeeId='80000204-1735689600' and Unit=1")
         Ctl(Of ListView)(Emp, "lv").Items.Cast(Of ListViewItem).First(Function(I) I.Text = "Tom Lee").Selected = True
         Application.DoEvents()
         Assert.Equal(CDbl(Scalar("select sum(Quantity) from Entries where EmployeeId='80000204-1735689600' and Unit=1")), CDbl(Ctl(Of Label)(Emp, "lblTotalHours").Text))
@@ -476,6 +478,29 @@ Public Class BudgetTests
                                                                  End Sub, Sub() Copy.ShowDialog(Emp))
         End Using
         Assert.Equal(Hours, CDbl(Scalar("select Quantity from Entries where EmployeeId='80000203-1735689600' and JobId='80000102-1735689600'")))
+        ' I13: 6520's escalation of 0.5% entered and left unchanged stays 0.5%, and a save that the
+        ' database refuses is shown.
+        AppHost.Run("view:OpenView?Name=Accounts")
+        Dim Accts As Form = TabForm(View, "Accounts")
+        Dim AcctTree As TreeView = Ctl(Of TreeView)(Accts, "tvAccounts")
+        AcctTree.SelectedNode = Node(AcctTree.Nodes, "6520 · Utilities")
+        Ctl(Of RadioButton)(Accts, "optBMEscalation").PerformClick()
+        Dim Grid As BudgetEntryGrid = Field(Accts, "_EntryGrid")
+        Dim Dgv As DataGridView = DirectCast(Field(Grid, "_Grid"), Control).Controls.OfType(Of DataGridView).First
+        ClickCell(Dgv, "Rate", 0)
+        ClickCell(Dgv, "Description", 0)
+        Assert.Equal(0.005, CDbl(Grid.EntryTable.Rows(0)("Rate")))
+        ClickCell(Dgv, "Rate", 0)
+        Dgv.EditingControl.Text = "4"
+        ClickCell(Dgv, "Description", 0)
+        ' The grid gives up its row when the tree takes the focus.
+        CType(Field(Grid, "_Grid"), Infragistics.Win.UltraWinGrid.UltraGrid).UpdateData()
+        DBUtil.ExecNonQuery(View.Budget.Connection, "create temp trigger Refuse before update on Entries begin select raise(abort, 'refused'); end")
+        AcctTree.SelectedNode = Node(AcctTree.Nodes, "6510 · Rent")
+        DBUtil.ExecNonQuery(View.Budget.Connection, "drop trigger Refuse")
+        Assert.Equal({"Error saving budget entries"}, AppHost.Errors.Select(Function(E) E.Split(vbLf)(0)).Distinct)
+        Assert.Equal(0.005, CDbl(Scalar("select Rate from Entries where Unit=5 and AccountId=@p0", Acct("6520").id)))
+        AppHost.Errors.Clear()
         ' I15: the org chart is drawn, zoomed to 50% and redrawn with page lines.
         AppHost.Run("view:OpenView?Name=OrgChart")
         Dim Chart As Form = TabForm(View, "OrgChart")

@@ -72,6 +72,9 @@ Public Class DateRangeTests
         Dim Twelve As New DateRange(DateMacroEnum.TwelveMonth)
         Assert.Equal(FirstOfThisMonth.AddMonths(-12), Twelve.Start.Date)
         Assert.Equal(FirstOfThisMonth.AddDays(-1), Twelve.End.Date)
+
+        ' Last quarter to date ends on the same day of last quarter, as last month to date does.
+        Assert.Equal(Today.AddMonths(-3), New DateRange(DateMacroEnum.LastQuarterToDate).End.Date)
     End Sub
 
     <Fact>

@@ -133,6 +133,10 @@ Public Class RateModelTests
         Dim Allocations As TreeView = Ctl(Of TreeView)(Ed, "tvAllocations")
         Dim BaseNode As TreeNode = Allocations.Nodes.Cast(Of TreeNode).Single(Function(N) N.Tag Is GA).Nodes(0)
         Raise(Ctl(Of ListView)(Panel, "lvBaseComponents"), "OnDragDrop", DragArgs("Component:" & CType(BaseNode.Tag, CostComponent).id))
+        ' A pool's own node is no component: its menu adds nothing to either list.
+        Allocations.SelectedNode = BaseNode.Parent
+        Allocations.ContextMenuStrip.Items("ctAddAllocationToPoolComp").PerformClick()
+        Allocations.ContextMenuStrip.Items("ctAddAllocationToBaseComp").PerformClick()
         Assert.Equal({Acct("General and Administrative:Office Supplies").Name}, PoolList.Items.Cast(Of ListViewItem).Select(Function(I) I.Text))
         Assert.Equal("Allocation", Ctl(Of ListView)(Panel, "lvBaseComponents").Items(0).SubItems(1).Text)
 
